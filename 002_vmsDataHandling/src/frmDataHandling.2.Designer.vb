@@ -1,0 +1,52 @@
+Partial Class frmDataHandling
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents CloseButton As System.Windows.Forms.Button
+    Friend WithEvents VMSHelpButton As System.Windows.Forms.Button
+    Friend WithEvents NewExeButton As System.Windows.Forms.Button
+    Friend WithEvents TabControl As System.Windows.Forms.TabControl
+    Friend WithEvents RowSel_TabPage As System.Windows.Forms.TabPage
+    Friend WithEvents ColSel_TabPage As System.Windows.Forms.TabPage
+    Friend WithEvents ColAdd_TabPage As System.Windows.Forms.TabPage
+    Friend WithEvents Agg_TabPage As System.Windows.Forms.TabPage
+    Friend WithEvents RowSel_AddCondButton As System.Windows.Forms.Button
+    Friend WithEvents RowSel_AddResultButton As System.Windows.Forms.Button
+    Friend WithEvents RowSel_StrMaxLabel As System.Windows.Forms.Label
+    Friend WithEvents RowSel_StrMaxTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents RowSel_CalcDescLabel As System.Windows.Forms.Label
+    Friend WithEvents RowSel_DelDescLabel As System.Windows.Forms.Label
+    Friend WithEvents DataGridViewTextBoxColumn1 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn2 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn3 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn4 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn5 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents RowSel_UltraGrid As Infragistics.Win.UltraWinGrid.UltraGrid
+    Friend WithEvents RowSel_ultDataSource As Infragistics.Win.UltraWinDataSource.UltraDataSource
+    Friend WithEvents Agg_HSplitContainer As System.Windows.Forms.SplitContainer
+    Friend WithEvents Agg_ItemGroupBox As System.Windows.Forms.GroupBox
+    Friend WithEvents Agg_DataGridView As System.Windows.Forms.DataGridView
+    Friend WithEvents Agg_VSplitContainer As System.Windows.Forms.SplitContainer
+    Friend WithEvents Agg_KeyGroupBox As System.Windows.Forms.GroupBox
+    Friend WithEvents Agg_KeyCheckedListBox As System.Windows.Forms.CheckedListBox
+    Friend WithEvents Agg_OpGroupBox As System.Windows.Forms.GroupBox
+    Friend WithEvents Agg_WeightLabel As System.Windows.Forms.Label
+    Friend WithEvents Agg_WeightComboBox As System.Windows.Forms.ComboBox
+    Friend WithEvents ColSel_DataGridView As System.Windows.Forms.DataGridView
+    Friend WithEvents Agg_GridColumnName As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Agg_GridColumnCount As System.Windows.Forms.DataGridViewCheckBoxColumn
+    Friend WithEvents Agg_GridColumnSum As System.Windows.Forms.DataGridViewCheckBoxColumn
+    Friend WithEvents Agg_GridColumnAve As System.Windows.Forms.DataGridViewCheckBoxColumn
+    Friend WithEvents Agg_GridColumnVar As System.Windows.Forms.DataGridViewCheckBoxColumn
+    Friend WithEvents Agg_GridColumnMin As System.Windows.Forms.DataGridViewCheckBoxColumn
+    Friend WithEvents Agg_GridColumnMax As System.Windows.Forms.DataGridViewCheckBoxColumn
+    Friend WithEvents Agg_GridColumnSumSq As System.Windows.Forms.DataGridViewCheckBoxColumn
+    Friend WithEvents Agg_GridColumnPro As System.Windows.Forms.DataGridViewCheckBoxColumn
+    Friend WithEvents TargetTableTreeView As System.Windows.Forms.TreeView
+    Friend WithEvents TargetTableLabel As System.Windows.Forms.Label
+    Friend WithEvents BaseSplitContainer As System.Windows.Forms.SplitContainer
+    Friend WithEvents TargetContextMenu As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents TargetMenuItem_delete As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TargetMenuItem_visible As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TargetMenuItem_replay As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ErrMsgLabel As System.Windows.Forms.Label
+End Class

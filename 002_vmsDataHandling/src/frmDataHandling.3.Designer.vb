@@ -1,0 +1,63 @@
+Partial Class frmDataHandling
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents DataInfoRowLabel As System.Windows.Forms.Label
+    Friend WithEvents DataInfoColLabel As System.Windows.Forms.Label
+    Friend WithEvents Agg_CountByKeyCheckBox As System.Windows.Forms.CheckBox
+    Friend WithEvents BigDataPropButton As System.Windows.Forms.Button
+    Friend WithEvents BackSelTblButton As System.Windows.Forms.Button
+    Friend WithEvents TargetMenuItem_createTbl As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TargetMenuItem_sep As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents MakeDBLabel As System.Windows.Forms.Label
+    Friend WithEvents MakeDBComboBox As System.Windows.Forms.ComboBox
+    Friend WithEvents ColSel_ResultLabel As System.Windows.Forms.Label
+    Friend WithEvents ColSel_ResultTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents Agg_ResultLabel As System.Windows.Forms.Label
+    Friend WithEvents Agg_ResultTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents OutputVdtCheckBox As System.Windows.Forms.CheckBox
+    Friend WithEvents DateProc_TabPage As System.Windows.Forms.TabPage
+    Friend WithEvents Date_OrgDataOutputCheckBox As System.Windows.Forms.CheckBox
+    Friend WithEvents Date_TableLayoutPanel2 As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents Date_SepItemGroupBox As System.Windows.Forms.GroupBox
+    Friend WithEvents Date_SepItemCheckBox As System.Windows.Forms.CheckBox
+    Friend WithEvents Date_SepItemDowLabel As System.Windows.Forms.Label
+    Friend WithEvents Date_SepItemDowComboBox As System.Windows.Forms.ComboBox
+    Friend WithEvents Date_SepItemCheckedListBox As System.Windows.Forms.CheckedListBox
+    Friend WithEvents Date_OffsetGroupBox As System.Windows.Forms.GroupBox
+    Friend WithEvents Date_OffsetCheckBox As System.Windows.Forms.CheckBox
+    Friend WithEvents Date_OffsetUnitCheckedListBox As System.Windows.Forms.CheckedListBox
+    Friend WithEvents Date_OffsetUnitLabel As System.Windows.Forms.Label
+    Friend WithEvents Date_OffsetValueTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents Date_PeriodCalcGroupBox As System.Windows.Forms.GroupBox
+    Friend WithEvents Date_PeriodCalcCheckBox As System.Windows.Forms.CheckBox
+    Friend WithEvents Date_PeriodTgtColComboBox As System.Windows.Forms.ComboBox
+    Friend WithEvents Date_PeriodTgtColFmtButton As System.Windows.Forms.Button
+    Friend WithEvents Date_PeriodTgtLabel As System.Windows.Forms.Label
+    Friend WithEvents Date_PeriodCalcDirLabel As System.Windows.Forms.Label
+    Friend WithEvents Date_PeriodTgtDateRadioButton As System.Windows.Forms.RadioButton
+    Friend WithEvents Date_PeriodTgtColRadioButton As System.Windows.Forms.RadioButton
+    Friend WithEvents Date_PeriodTgtColLabel As System.Windows.Forms.Label
+    Friend WithEvents Date_PeriodCalcUnitCheckedListBox As System.Windows.Forms.CheckedListBox
+    Friend WithEvents Date_PeriodCalcUnitLabel As System.Windows.Forms.Label
+    Friend WithEvents Date_ResultTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents Date_TgtGroupBox As System.Windows.Forms.GroupBox
+    Friend WithEvents Date_TgtColComboBox As System.Windows.Forms.ComboBox
+    Friend WithEvents Date_TgtDateRadioButton As System.Windows.Forms.RadioButton
+    Friend WithEvents Date_ResultLabel As System.Windows.Forms.Label
+    Friend WithEvents Date_TgtColRadioButton As System.Windows.Forms.RadioButton
+    Friend WithEvents Date_TgtColLabel As System.Windows.Forms.Label
+    Friend WithEvents Date_TgtColFmtButton As System.Windows.Forms.Button
+    Friend WithEvents CheckBox1 As System.Windows.Forms.CheckBox
+    Friend WithEvents TableLayoutPanel1 As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
+    Friend WithEvents CheckBox2 As System.Windows.Forms.CheckBox
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents ComboBox3 As System.Windows.Forms.ComboBox
+    Friend WithEvents CheckedListBox2 As System.Windows.Forms.CheckedListBox
+    Friend WithEvents GroupBox4 As System.Windows.Forms.GroupBox
+    Friend WithEvents CheckBox4 As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckedListBox1 As System.Windows.Forms.CheckedListBox
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+
+End Class
