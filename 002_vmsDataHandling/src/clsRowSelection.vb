@@ -2041,7 +2041,7 @@ setSortOrder:
 
         '最初のSetInfoタイミングで、全てのユーザーがバンドの１行目を操作したことにする。
         rowSelGrid.DisplayLayout.Bands(1).Columns("列名").ValueList = Me.getDataItemsValueList()
-        rowSelGrid.DisplayLayout.Bands(1).Columns("列名").Style = ColumnStyle.DropDownList
+        rowSelGrid.DisplayLayout.Bands(1).Columns("列名").Style = UltraWinGrid.ColumnStyle.DropDownList
         ' Runs the column setup for the first condition as if the user had picked a column.
         colNameSimulation(rowSelGrid.Rows(0).ChildBands(0).Rows(0).Cells("列名"))
         rowSelGrid.ResumeLayout(False)

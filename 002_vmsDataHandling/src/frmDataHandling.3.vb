@@ -131,7 +131,7 @@ EndProc:
     Private Sub setInfoTabs()
 
         AllDataNames = Nothing
-        For Each tab In m_tabs
+        For Each tab As clsBase In m_tabs
             tab.setInfo()
         Next
     End Sub
