@@ -229,4 +229,209 @@ Partial Public Class frmDataHandling
         End Try
     End Sub
 
+#Region "初期化"
+    ''' <summary>
+    ''' Creates the data tree and the five tab objects and joins them to the form's controls. The
+    ''' tabs get their controls before their own setInitialize, which already touches them.
+    ''' </summary>
+    Private Sub setInitialize()
+        m_dataTree = New clsDataTree
+        m_dataTree.treeView = TargetTableTreeView
+        m_dataTree.contextMenu = TargetContextMenu
+        m_dataTree.m_vmsObj = m_vmsObj
+        m_dataTree.setInitialize(AddressOf printMsgToVMS)
+
+        m_revWord = New BDMCommon.clsRevWord
+        m_RRsvWord = New clsRRsvWord
+
+        m_rowSelection = New clsRowSelection
+        m_rowSelection.rowSelGrid = RowSel_UltraGrid
+        m_rowSelection.RowSel_UltraGrid = RowSel_UltraGrid
+        m_rowSelection.dataSource = RowSel_ultDataSource
+        m_rowSelection.strMaxText = RowSel_StrMaxTextBox
+
+        m_colSelection = New clsColSelection
+        m_colSelection.colSelGrid = ColSel_DataGridView
+        m_colSelection.ColSel_DataGrid = ColSel_DataGridView
+        m_colSelection.resultNameText = ColSel_ResultTextBox
+
+        m_colAddition = New clsColAddition
+        m_colAddition.colAddGrid = ColAdd_DataGridView
+        m_colAddition.ColAdd_DataGrid = ColAdd_DataGridView
+        m_colAddition.colNameList = ColAdd_ListBox
+        m_colAddition.ColAdd_ListBox = ColAdd_ListBox
+        m_colAddition.resultNameText = ColAdd_ResultTextBox
+
+        m_aggregate = New clsAggregate
+        m_aggregate.aggGrid = Agg_DataGridView
+        m_aggregate.Agg_DataGrid = Agg_DataGridView
+        m_aggregate.keyListBox = Agg_KeyCheckedListBox
+        m_aggregate.Agg_KeyListBox = Agg_KeyCheckedListBox
+        m_aggregate.weightComboBox = Agg_WeightComboBox
+        m_aggregate.countCheckBox = Agg_CountByKeyCheckBox
+        m_aggregate.Agg_CountCheckBox = Agg_CountByKeyCheckBox
+        m_aggregate.resultNameText = Agg_ResultTextBox
+        m_aggregate.weightRecordRadio = Agg_WeightRecordRadio
+        m_aggregate.weightStRadio = Agg_WeightStatisticRadio
+
+        m_datetimeProc = New clsDateTimeProc
+        With m_datetimeProc
+            .TgtColRadioButton = Date_TgtColRadioButton
+            .TgtColCombobox = Date_TgtColComboBox
+            .Date_TgtColFmtButton = Date_TgtColFmtButton
+            .TgtColLabel = Date_TgtColLabel
+            .TgtDateRadioButton = Date_TgtDateRadioButton
+            .TgtDateTimePicker = Date_TgtDateTimePicker
+            .OrgDataOutputCheckBox = Date_OrgDataOutputCheckBox
+            .SepItemCheckBox = Date_SepItemCheckBox
+            .SepItemCheckedListBox = Date_SepItemCheckedListBox
+            .SepItemDowComboBox = Date_SepItemDowComboBox
+            .PeriodCalcCheckBox = Date_PeriodCalcCheckBox
+            .PeriodTgtColRadioButton = Date_PeriodTgtColRadioButton
+            .PeriodTgtColComboBox = Date_PeriodTgtColComboBox
+            .Date_PeriodTgtColFmtButton = Date_PeriodTgtColFmtButton
+            .PeriodTgtColLabel = Date_PeriodTgtColLabel
+            .PeriodTgtDateRadioButton = Date_PeriodTgtDateRadioButton
+            .PeriodTgtDateTimePicker = Date_PeriodTgtDateTimePicker
+            .PeriodCalcDirComboBox = Date_PeriodCalcDirComboBox
+            .PeriodCalcUnitCheckedListBox = Date_PeriodCalcUnitCheckedListBox
+            .OffsetCheckBox = Date_OffsetCheckBox
+            .OffsetColRadioButton = Date_OffsetColRadioButton
+            .OffsetColComboBox = Date_OffsetColComboBox
+            .OffsetValueRadioButton = Date_OffsetValueRadioButton
+            .OffsetValueTextBox = Date_OffsetValueTextBox
+            .OffsetUnitCheckedListBox = Date_OffsetUnitCheckedListBox
+            .resultNameText = Date_ResultTextBox
+        End With
+
+        m_tabs = New clsBase() {m_rowSelection, m_colSelection, m_colAddition, m_aggregate, m_datetimeProc}
+        For Each tab As clsBase In m_tabs
+            tab.OutputVdtCheck = OutputVdtCheckBox
+            tab.DBTypeCombo = MakeDBComboBox
+            tab.frmConfirmResult = Me.frmConfirmResult
+            If isForR Then
+                tab.setInitialize(m_dbScript, m_RUtils, AddressOf printMsgToVMS, AddressOf getAllDataNames, AddressOf doExe, _
+                                  AddressOf m_revWord.IsRevWord, AddressOf m_RRsvWord.IsRRsvWord)
+            Else
+                tab.setInitialize(m_dbScript, AddressOf printMsgToVMS, AddressOf getAllDataNames, AddressOf doExe, _
+                                  AddressOf m_revWord.IsRevWord)
+            End If
+        Next
+        ChangeActiveTab(TabControl.SelectedIndex)
+    End Sub
+#End Region
+
+#Region "イベント"
+    Private Sub TabControl_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles TabControl.SelectedIndexChanged
+        ChangeActiveTab(TabControl.SelectedIndex)
+    End Sub
+
+    Private Sub RowSel_AddResultButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RowSel_AddResultButton.Click
+        m_rowSelection.RowSel_AddResult()
+    End Sub
+
+    Private Sub RowSel_AddCondButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RowSel_AddCondButton.Click
+        m_rowSelection.RowSel_AddCond()
+    End Sub
+
+    ''' <summary>
+    ''' The output folder can be changed only while no big-data result exists.
+    ''' </summary>
+    Private Sub BigDataPropButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BigDataPropButton.Click
+        BigDataProperty.EnableOutputFolder = Not existBDOutput()
+        BigDataProperty.ShowDialog(Me)
+    End Sub
+
+    ''' <summary>
+    ''' Re-selecting the tables erases the current results (frmTableSelection asks first).
+    ''' </summary>
+    Private Sub BackSelTblButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BackSelTblButton.Click
+        If Me.frmTableSelection.ShowDialog(Me, m_dbScript, DBTblList) <> Windows.Forms.DialogResult.OK Then Exit Sub
+        DBTblList = CType(Me.frmTableSelection.TableList, String())
+        DBName = Split(DBTblList(0), ".")(0)
+        resetParam(True)
+        setInfoFromInputFile(True)
+    End Sub
+
+    ''' <summary>
+    ''' "なし" (index 2) makes no database output, so the VAP-format box is then disabled.
+    ''' </summary>
+    Private Sub MakeDBComboBox_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MakeDBComboBox.SelectedIndexChanged
+        OutputVdtCheckBox.Enabled = MakeDBComboBox.Enabled AndAlso MakeDBComboBox.SelectedIndex <> 2
+    End Sub
+
+    ''' <summary>
+    ''' Toggles the selected node's check; AfterCheck shows or hides the result.
+    ''' </summary>
+    Private Sub TargetMenuItem_visible_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TargetMenuItem_visible.Click
+        If TargetTableTreeView.SelectedNode Is Nothing Then Exit Sub
+        TargetTableTreeView.SelectedNode.Checked = Not TargetTableTreeView.SelectedNode.Checked
+    End Sub
+
+    ''' <summary>
+    ''' The weighting choice matters only when a weight column (not "なし") is chosen.
+    ''' </summary>
+    Private Sub Agg_WeightComboBox_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Agg_WeightComboBox.SelectedIndexChanged
+        Dim weighted As Boolean = Agg_WeightComboBox.SelectedIndex > 0
+        Agg_WeightCalcLabel.Enabled = weighted
+        Agg_WeightRecordRadio.Enabled = weighted
+        Agg_WeightStatisticRadio.Enabled = weighted
+    End Sub
+
+    Private Sub Date_TgtColRadioButton_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) _
+        Handles Date_TgtColRadioButton.CheckedChanged, Date_TgtDateRadioButton.CheckedChanged
+        Date_TgtColComboBox.Enabled = Date_TgtColRadioButton.Checked
+        Date_TgtColFmtButton.Enabled = Date_TgtColRadioButton.Checked
+        Date_TgtColLabel.Enabled = Date_TgtColRadioButton.Checked
+        Date_TgtDateTimePicker.Enabled = Date_TgtDateRadioButton.Checked
+    End Sub
+
+    Private Sub Date_SepItemCheckBox_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) _
+        Handles Date_SepItemCheckBox.CheckedChanged, Date_SepItemCheckedListBox.SelectedIndexChanged
+        Date_SepItemLabel.Enabled = Date_SepItemCheckBox.Checked
+        Date_SepItemCheckedListBox.Enabled = Date_SepItemCheckBox.Checked
+        ' The weekday format is needed only when the weekday item is ticked.
+        Dim dow As Boolean = Date_SepItemCheckBox.Checked AndAlso Date_SepItemCheckedListBox.CheckedItems.Contains("曜日")
+        Date_SepItemDowLabel.Enabled = dow
+        Date_SepItemDowComboBox.Enabled = dow
+    End Sub
+
+    Private Sub Date_PeriodCalcCheckBox_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) _
+        Handles Date_PeriodCalcCheckBox.CheckedChanged, Date_PeriodTgtColRadioButton.CheckedChanged
+        Dim onPeriod As Boolean = Date_PeriodCalcCheckBox.Checked
+        Dim byCol As Boolean = onPeriod AndAlso Date_PeriodTgtColRadioButton.Checked
+        Date_PeriodTgtLabel.Enabled = onPeriod
+        Date_PeriodTgtColRadioButton.Enabled = onPeriod
+        Date_PeriodTgtDateRadioButton.Enabled = onPeriod
+        Date_PeriodTgtColComboBox.Enabled = byCol
+        Date_PeriodTgtColFmtButton.Enabled = byCol
+        Date_PeriodTgtColLabel.Enabled = byCol
+        Date_PeriodTgtDateTimePicker.Enabled = onPeriod AndAlso Not byCol
+        Date_PeriodCalcDirLabel.Enabled = onPeriod
+        Date_PeriodCalcDirComboBox.Enabled = onPeriod
+        Date_PeriodCalcUnitLabel.Enabled = onPeriod
+        Date_PeriodCalcUnitCheckedListBox.Enabled = onPeriod
+    End Sub
+
+    Private Sub Date_OffsetCheckBox_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) _
+        Handles Date_OffsetCheckBox.CheckedChanged, Date_OffsetColRadioButton.CheckedChanged
+        Dim onOffset As Boolean = Date_OffsetCheckBox.Checked
+        Date_OffsetColRadioButton.Enabled = onOffset
+        Date_OffsetValueRadioButton.Enabled = onOffset
+        Date_OffsetColComboBox.Enabled = onOffset AndAlso Date_OffsetColRadioButton.Checked
+        Date_OffsetValueTextBox.Enabled = onOffset AndAlso Not Date_OffsetColRadioButton.Checked
+        Date_OffsetUnitLabel.Enabled = onOffset
+        Date_OffsetUnitCheckedListBox.Enabled = onOffset
+    End Sub
+
+    ''' <summary>
+    ''' The offset value is a whole number: digits, one leading minus sign and editing keys only.
+    ''' </summary>
+    Private Sub Date_OffsetValueTextBox_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles Date_OffsetValueTextBox.KeyPress
+        If Char.IsDigit(e.KeyChar) OrElse Char.IsControl(e.KeyChar) Then Exit Sub
+        If e.KeyChar = "-"c AndAlso Date_OffsetValueTextBox.SelectionStart = 0 AndAlso Not Date_OffsetValueTextBox.Text.Contains("-") Then Exit Sub
+        e.Handled = True
+    End Sub
+#End Region
+
 End Class
