@@ -11,9 +11,11 @@ Public Class ResourceTests
 
     <Fact>
     Public Sub FormsFindTheirIcons()
-        Using f As New frmConfirmResult
+        modCommon.ActiveDataInfo = New DataInfo("in", True, "", DataType.IsRData)
+        For Each f As Form In {New frmDataHandling, New frmBigDataProperty, New frmConfirmResult, New frmModalMsgBox, New frmTableSelection, New frmTimeFormat}
             Assert.NotNull(f.Icon)
-        End Using
+            f.Dispose()
+        Next
         Assert.NotNull(vmsDataHandling.My.Resources.plus)
     End Sub
 End Class
