@@ -95,7 +95,7 @@ Namespace Host
 
         Private Sub record(ByVal text As String, Optional ByVal toConsole As Boolean = True)
             If toConsole Then Console.WriteLine(text)
-            File.AppendAllText(LogFile, text & Environment.NewLine, Encoding.UTF8)
+            File.AppendAllText(LogFile, text & Environment.NewLine, New UTF8Encoding(False))
         End Sub
 
         Public Sub printMsgToVMS(ByVal msg As String)
