@@ -237,9 +237,7 @@ Namespace Host
         ''' this file builds on its own; Nothing when it is not there.
         ''' </summary>
         Public Function getDllRunNode() As Object
-            Dim runner As Type = GetType(VmsHost).Assembly.GetType("VMSDLLNode.vmsNodeRun")
-            If runner Is Nothing Then Return Nothing
-            Return Activator.CreateInstance(runner, New Object() {Me})
+            Return New VMSDLLNode.vmsNodeRun(Me)
         End Function
 
         ' ---------------- the info file ----------------
