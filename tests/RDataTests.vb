@@ -19,4 +19,11 @@ Public Class RDataTests
         File.WriteAllText(noRid, "vrpparameter,vrpvalue" & vbLf & "REnvID,12" & vbLf)
         Assert.False(RModCommon.isRData(Nothing, noRid))
     End Sub
+
+    <Fact>
+    Public Sub FailingRScriptIsReportedAsFailed()
+        RModCommon.m_RUtils = New VRPCore.RUtils(New Host.VmsHost(TestDb.NewFolder(), 1, "r"))
+        Assert.False(RModCommon.runScript("stop('no such data')", "vrp1", False, True))
+        Assert.True(RModCommon.runScript("x <- 1", "vrp1", False, True))
+    End Sub
 End Class
