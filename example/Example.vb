@@ -8,7 +8,7 @@ Imports System.Reflection
 Module Example
 
     Private Const Usage As String =
-        "example datahandling <folder> <input.vdt>..." & vbLf &
+        "example datahandling <folder> <input.vdt | db:<dsn>,<driver>>..." & vbLf &
         "example rdatahandling <folder> <input.vdt>..." & vbLf &
         "example odbcselect <folder> <settings.vdt>"
 
@@ -20,8 +20,14 @@ Module Example
         End If
         Dim host As New Host.VmsHost(args(1), 1, args(0))
         For i As Integer = 2 To args.Length - 1
-            ' parents get keys 2, 3, ... and their file names as captions
-            host.addParent(CShort(i), Path.GetFileNameWithoutExtension(args(i)), args(i))
+            ' parents get keys 2, 3, ... and their file names as captions; db:<dsn>,<driver> is a
+            ' database icon with that connection, its DSN as caption
+            If args(i).StartsWith("db:") Then
+                Dim conn() As String = (args(i).Substring(3) & ",").Split(","c)
+                host.addDatabaseParent(CShort(i), conn(0), conn(0), "", "", conn(1))
+            Else
+                host.addParent(CShort(i), Path.GetFileNameWithoutExtension(args(i)), args(i))
+            End If
         Next
         Select Case args(0)
             Case "datahandling"

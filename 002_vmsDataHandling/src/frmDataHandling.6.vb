@@ -439,6 +439,7 @@ Partial Public Class frmDataHandling
                                 colResults, partInfo, arrEachPartValid) Then
                     Exit Function
                 End If
+                ReDim inputDataInfo(partInfo.Length - 1)
             End If
 
             ' indexOfResult counts entries across all inputs. It indexes inputDataInfo, partInfo
@@ -467,6 +468,16 @@ Partial Public Class frmDataHandling
                         inputName = inputName + "." + dataRName
                     End If
                     cntAddon = 1
+                    If inputType = DataType.IsRData Then
+                        ' One entry per data frame that realizeRObjByVdt listed for this input's
+                        ' object (its RID); the entries of one input come together.
+                        Dim rid As Integer
+                        isRData(m_vmsObj, dataPath, 0, rid)
+                        cntAddon = 0
+                        Do While indexOfResult + cntAddon < colResults.Length AndAlso colResults(indexOfResult + cntAddon) = rid
+                            cntAddon += 1
+                        Loop
+                    End If
                     IsIsTableType = False
                 End If
 

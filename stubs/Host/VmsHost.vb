@@ -1,7 +1,8 @@
 ' Stand-in for the host program's object that the add-ins receive as vmsObj (late-bound), for the
 ' project-flow object that its getVmsPrjFlow returns and for the licence message window
 ' (prtMessage): one class, all three roles. The host is not rebuilt. Real, small behaviour for the
-' host's files in one work folder; its script engine is not here, so scripts are only recorded.
+' host's files in one work folder; its script engine is not here, so scripts are only recorded
+' (but for scripts that only copy a file with read_file/dump_to_file, which are done).
 '   - info file of the icon: vdmNode<key>.<first output name>.ifo (Shift-JIS, key=value lines)
 '   - an icon's output files: vdmNode<key>.<output name>.vdt
 '   - .vdt of this stand-in: UTF-8 CSV text, first line the column names, then one line per row;
@@ -14,6 +15,7 @@ Imports System.Globalization
 Imports System.IO
 Imports System.Linq
 Imports System.Text
+Imports System.Text.RegularExpressions
 
 Namespace Host
 
@@ -74,10 +76,13 @@ Namespace Host
             Return target
         End Function
 
-        ''' <summary>A parent that is a database icon: no output file, its connection through GetDatabaseInfo.</summary>
-        Public Sub addDatabaseParent(ByVal key As Short, ByVal caption As String, ByVal dataPath As String, ByVal databaseName As String, ByVal serverName As String, ByVal uid As String)
+        ''' <summary>
+        ''' A parent that is a database icon: no output file, its connection through GetDatabaseInfo,
+        ''' whose four values the data-handling add-in takes as DSN, user, password and driver.
+        ''' </summary>
+        Public Sub addDatabaseParent(ByVal key As Short, ByVal caption As String, ByVal dsn As String, ByVal user As String, ByVal password As String, ByVal driver As String)
             registerParent(key, caption, Nothing)
-            m_databases(key) = New String() {dataPath, databaseName, serverName, uid}
+            m_databases(key) = New String() {dsn, user, password, driver}
         End Sub
 
         Private Sub registerParent(ByVal key As Short, ByVal caption As String, ByVal outputFile As String)
@@ -281,9 +286,39 @@ Namespace Host
                 record("[" & name & "] no script file " & scriptFile)
                 Return False
             End If
-            record("[" & name & "] " & scriptFile & " (recorded, not run)")
-            record(File.ReadAllText(scriptFile, SJIS), False)
+            Dim script As String = File.ReadAllText(scriptFile, SJIS)
+            record("[" & name & "] " & scriptFile & If(copyScript(script), " (read_file/dump_to_file done)", " (recorded, not run)"))
+            record(script, False)
             Return True
+        End Function
+
+        ''' <summary>
+        ''' A script of only x = read_file("a"); and dump_to_file(x, "b"); statements is the host's
+        ''' file handling: each dump copies the file read (.vdt as UTF-8, other text as Shift-JIS) to
+        ''' b (.csv in Shift-JIS, as copy_vdt_to_csv; else UTF-8). False for any other script.
+        ''' </summary>
+        Private Function copyScript(ByVal script As String) As Boolean
+            Dim reads As New Dictionary(Of String, String)
+            Dim dumps As New List(Of String())
+            For Each line As String In script.Split(New Char() {ControlChars.Cr, ControlChars.Lf}, StringSplitOptions.RemoveEmptyEntries)
+                Dim m As Match = Regex.Match(line, "^\s*(\w+)\s*=\s*read_file\(\s*""([^""]*)""\s*\);\s*$")
+                If m.Success Then
+                    reads(m.Groups(1).Value) = m.Groups(2).Value
+                    Continue For
+                End If
+                m = Regex.Match(line, "^\s*dump_to_file\(\s*(\w+)\s*,\s*""([^""]*)""\s*\);\s*$")
+                If m.Success AndAlso reads.ContainsKey(m.Groups(1).Value) Then
+                    dumps.Add(New String() {reads(m.Groups(1).Value), m.Groups(2).Value})
+                ElseIf line.Trim() <> "" Then
+                    Return False
+                End If
+            Next
+            For Each d As String() In dumps
+                If Not File.Exists(d(0)) Then Continue For
+                Dim text As String = File.ReadAllText(d(0), If(d(0).EndsWith(".vdt"), Encoding.UTF8, SJIS))
+                File.WriteAllText(d(1), text, If(d(1).EndsWith(".csv"), SJIS, New UTF8Encoding(False)))
+            Next
+            Return dumps.Count > 0
         End Function
 
         ' ---------------- data files (.vdt) ----------------
