@@ -32,9 +32,6 @@ Partial Public Class frmDataHandling
             ' runForR set it back to False.
             m_cancelPushed = True
             m_DBCancelPushed = False
-            ' Marks the first tree selection after loading. AfterSelect uses it once to replay the
-            ' top visible result and then clears it.
-            m_initStart = True
 
             If isForR Then m_RUtils = New VRPCore.RUtils(m_vmsObj)
 
@@ -82,6 +79,10 @@ Partial Public Class frmDataHandling
             If existBDInput() Then BigDataProperty.loadObject()
 
             loadInfoFile()
+            ' Marks the first tree selection after loading (set only now: the tree may select
+            ' while loading). AfterSelect uses it once to replay the top visible result and then
+            ' clears it.
+            m_initStart = True
 
             If RModCommon.isForR Then
                 m_myIcon = quote(m_vmsObj.systemIcon() & "\VRPv13.ico")
@@ -649,6 +650,7 @@ Partial Public Class frmDataHandling
                 If tmpDataInfo.Node.FullPath = selectNode.FullPath Then
                     selectImage(0) = tmpDataInfo.DataPath
                     name = tmpDataInfo.Name
+                    tmpDataInfo.Visible = selectNode.Checked
                     Exit For
                 End If
             Next

@@ -294,7 +294,21 @@ ExitLabel:
                     GoTo ExitLabel
                 End If
             Next
-
+            ' An empty result gets no .vdt; it is left out with runByOne's "empty" messages.
+            Dim emptyNames As New List(Of String)
+            For i = dcmd.Count - 1 To 0 Step -1
+                If Not System.IO.File.Exists(CType(dcmd.Item(i), String)) Then
+                    emptyNames.Insert(0, CType(dcmd.Keys(i), String))
+                    dcmd.RemoveAt(i)
+                    sngList.RemoveAt(i)
+                End If
+            Next
+            If dcmd.Count = 0 Then
+                MsgBoxInfoModal(If(emptyNames.Count = 1, "実行結果が空のデータです。", "実行結果が全て空のデータです。"))
+                GoTo ExitLabel
+            ElseIf emptyNames.Count > 0 Then
+                MsgBoxInfoModal("実行結果 " & String.Join(",", emptyNames) & " が空のデータです。")
+            End If
 
             Dim count As Integer = dcmd.Count - 1
             For i = 0 To dcmd.Count - 1
