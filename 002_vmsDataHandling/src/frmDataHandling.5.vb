@@ -266,7 +266,7 @@ Partial Public Class frmDataHandling
 
             'V1.00からは、表・グラフビューの起動・パラメータなどは間違いの基と考え
             'ファイル関連はgv2に任せる
-            pr = quote(m_vmsObj.systemCmd & "\dataViewer\" & "gv2client.exe")
+            pr = m_vmsObj.systemCmd & "\dataViewer\" & "gv2client.exe"
 
             'ファイルをCreate後、明示的にCloseを呼ぶ
             lockFile = CStr(m_vmsObj.getOneTempFile() & ".lock.txt")

@@ -53,7 +53,8 @@ Namespace Host
             m_tempDir = Path.Combine(WorkFolder, "tmp")
             Directory.CreateDirectory(m_tempDir)
             systemRoot = Path.Combine(WorkFolder, "system")
-            systemCmd = Path.Combine(systemRoot, "Cmd")
+            ' the host's programs: the viewer stand-in is built into Cmd\dataViewer beside the program
+            systemCmd = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Cmd")
             systemIcon = Path.Combine(systemRoot, "Icon")
             systemUserRoot = Path.Combine(WorkFolder, "user")
             Directory.CreateDirectory(systemUserRoot)
