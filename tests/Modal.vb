@@ -22,7 +22,9 @@ Public Class Modal
                                        If Not f.Modal OrElse Not f.Visible OrElse seen.Contains(f) Then Continue For
                                        seen.Add(f)
                                        Messages.Add(TextOf(f))
-                                       m_responder(f)
+                                       ' answered from the message loop, so that a dialog the answer opens is answered too
+                                       Dim dialog As Form = f
+                                       f.BeginInvoke(New Action(Sub() m_responder(dialog)))
                                    Next
                                End Sub
             t.Start()
