@@ -148,7 +148,7 @@ Module ModRScript
         ' Every element must be a String, or ToArray throws InvalidCastException. An empty list
         ' gives an empty script.
         getRunScript _
-            = String.Join(vbCrLf, scriptList.ToArray(GetType(String)))
+            = String.Join(vbCrLf, DirectCast(scriptList.ToArray(GetType(String)), String()))
 
     End Function
 

@@ -649,6 +649,7 @@ Partial Public Class frmDataHandling
                 If tmpDataInfo.Node.FullPath = selectNode.FullPath Then
                     selectImage(0) = tmpDataInfo.DataPath
                     name = tmpDataInfo.Name
+                    tmpDataInfo.Visible = selectNode.Checked
                     Exit For
                 End If
             Next

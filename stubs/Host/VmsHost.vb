@@ -135,8 +135,9 @@ Namespace Host
         End Sub
 
         ''' <summary>
-        ''' Keeps the output names (getOutputVdtFile). Unless m_ifoFile is blank, the info file name
-        ''' follows the first output name, where the add-in has moved its info files.
+        ''' Unless m_ifoFile is blank, keeps the output names (getOutputVdtFile) and the info file
+        ''' name follows the first output name, where the add-in has moved its info files. A blank
+        ''' m_ifoFile (initSet declaring the icon's kinds) leaves the icon's files as they are.
         ''' </summary>
         Private Sub setIO(ByVal name As String, ByVal nInput As Integer, ByVal inputName() As String, ByVal inputChangeable As Boolean,
                           ByVal nOutput As Integer, ByVal outputName() As String, ByVal outputChangeable As Boolean, ByVal rest As String)
@@ -150,8 +151,8 @@ Namespace Host
             Next
             record("[" & name & "] inputs " & nInput & " (" & String.Join(",", ins) & ", changeable " & inputChangeable &
                    "), outputs " & nOutput & " (" & String.Join(",", outs) & ", changeable " & outputChangeable & ")" & rest)
-            m_outputNames = outs.ToArray()
             If m_ifoFile <> "" Then
+                m_outputNames = outs.ToArray()
                 m_ifoFile = infoFileName(If(nOutput > 0 AndAlso outs(0) <> "", outs(0), "noName"))
             End If
         End Sub

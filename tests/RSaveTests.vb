@@ -1,0 +1,260 @@
+Imports System.Text
+Imports System.Text.RegularExpressions
+Imports vmsDataHandling
+
+''' <summary>
+''' Results saved, reopened and re-run (issue 10, items 4 to 7): the R variant on R data, and the
+''' host-script variant up to the host's script engine.
+''' </summary>
+Public Class RSaveTests
+    Private Shared ReadOnly SJIS As Encoding = Encoding.GetEncoding(932)
+
+    ''' <summary>The R variant as the host holds it, with its dialog reachable.</summary>
+    Private Class RProbe
+        Inherits clsStartRDataHandling
+        Public ReadOnly Property Form As frmDataHandling
+            Get
+                Return m_mainForm
+            End Get
+        End Property
+    End Class
+
+    Private Class HostProbe
+        Inherits clsStartVmsDataHandling
+        Public ReadOnly Property Form As frmDataHandling
+            Get
+                Return m_mainForm
+            End Get
+        End Property
+    End Class
+
+    ''' <summary>
+    ''' The host stand-in records scripts and runs none. For the host-script variant to get a result
+    ''' through the dialog, this host does the engine's part that the dialog checks: each file a
+    ''' dump_to_file names gets a copy of the data the script read, and write_to_text_file writes its value.
+    ''' </summary>
+    Private Class EngineHost
+        Inherits Host.VmsHost
+        Public Sub New(ByVal folder As String)
+            MyBase.New(folder, 1, "dh")
+        End Sub
+
+        Public Shadows Function runMyScript(ByVal scriptFile As String, ByVal caption As String) As Boolean
+            If Not MyBase.runMyScript(scriptFile, caption) Then Return False
+            Dim script As String = File.ReadAllText(scriptFile, SJIS)
+            Dim input As String = Regex.Match(script, "read_file\(\s*""([^""]*)""").Groups(1).Value
+            For Each m As Match In Regex.Matches(script, "dump_to_file\([^,]*,\s*""([^""]*)""")
+                File.Copy(input, m.Groups(1).Value, True)
+            Next
+            For Each m As Match In Regex.Matches(script, "write_to_text_file\(([^,]*),\s*""([^""]*)""")
+                File.WriteAllText(m.Groups(2).Value, m.Groups(1).Value)
+            Next
+            Return True
+        End Function
+    End Class
+
+    ''' <summary>Runs an R expression in Rscript (arguments in commandArgs(TRUE)); its printed output.</summary>
+    Private Shared Function RRun(ByVal expr As String, ParamArray args() As String) As String
+        Dim psi As New Diagnostics.ProcessStartInfo("Rscript", "--vanilla -e """ & expr & """ " &
+                                                    String.Join(" ", args.Select(Function(a) """" & a & """"))) With {
+            .UseShellExecute = False, .RedirectStandardOutput = True}
+        Using p As Diagnostics.Process = Diagnostics.Process.Start(psi)
+            Dim out As String = p.StandardOutput.ReadToEnd()
+            p.WaitForExit()
+            Return out.Trim()
+        End Using
+    End Function
+
+    ''' <summary>The README's R data: vrp1 of R environment 1 holds the data frame sales; its pointer .vdt is the input.</summary>
+    Private Shared Function RHost() As Host.VmsHost
+        Dim host As New Host.VmsHost(TestDb.NewFolder(), 1, "dh")
+        Dim dir As String = Path.Combine(host.systemUserRoot, "RSession", "1")
+        Directory.CreateDirectory(dir)
+        RRun("vrp1 <- list(sales = data.frame(id = 1:3, name = c('apple', 'orange', 'apple'), price = c(120.5, 80, 150))); " &
+             "save(vrp1, file = commandArgs(TRUE)[1])", Path.Combine(dir, ".RData"))
+        Dim vdt As String = Path.Combine(host.WorkFolder, "sales.vdt")
+        File.WriteAllText(vdt, "vrpparameter,vrpvalue" & vbLf & "REnvID,1" & vbLf & "RID,1" & vbLf & "name,sales" & vbLf)
+        host.addParent(2, "sales", vdt, "sales")
+        Return host
+    End Function
+
+    ''' <summary>Column selection of id and price under the selected data, executed.</summary>
+    Private Shared Sub SelectColumns(ByVal f As frmDataHandling, ByVal result As String)
+        f.TabControl.SelectedIndex = 1
+        For i As Integer = 0 To f.ColSel_DataGridView.RowCount - 1
+            f.ColSel_DataGridView(0, i).Value = (f.ColSel_DataGridView(1, i).Value.ToString() <> "name")
+        Next
+        f.ColSel_ResultTextBox.Text = result
+        Dim m As New Modal
+        m.Run(Sub() f.NewExeButton.PerformClick())
+        Assert.Empty(m.Messages)
+    End Sub
+
+    ''' <summary>Ticks "don't show again" and answers Yes.</summary>
+    Private Shared Sub YesNoAgain(ByVal f As Form)
+        Dim box As frmModalMsgBox = TryCast(f, frmModalMsgBox)
+        If box IsNot Nothing Then box.CheckBox.Checked = True
+        Modal.Accept(f)
+    End Sub
+
+    ''' <summary>
+    ''' A dialog session of the R variant: result cs (columns id and price of sales) and, when
+    ''' hideSecond, a second result cs2 that the user hides; then Close (the question answered
+    ''' Yes with "don't show again"). The messages of the close.
+    ''' </summary>
+    Private Shared Function SavedR(ByVal host As Host.VmsHost, ByVal hideSecond As Boolean) As List(Of String)
+        Dim start As New RProbe
+        start.initSet(host)
+        Assert.True(start.loadObject(host))
+        Using f As frmDataHandling = start.Form
+            f.Show()
+            Dim root As TreeNode = f.TargetTableTreeView.Nodes(0)
+            SelectColumns(f, "cs")
+            If hideSecond Then
+                f.TargetTableTreeView.SelectedNode = root
+                SelectColumns(f, "cs2")
+                root.Nodes(1).Checked = False
+            End If
+            Dim m As New Modal(AddressOf YesNoAgain)
+            m.Run(Sub() f.CloseButton.PerformClick())
+            Return m.Messages
+        End Using
+    End Function
+
+    ''' <summary>The host's run of the icon; a failed run would open the dialog, which is then closed.</summary>
+    Private Shared Function Run(ByVal start As clsStartBaseDataHandling) As Boolean
+        Dim ok As Boolean
+        Dim m As New Modal
+        m.Run(Sub() ok = start.run())
+        Assert.Empty(m.Messages)
+        Return ok
+    End Function
+
+    Private Shared Function Lines(ByVal file As String) As String()
+        Return IO.File.ReadAllLines(file, SJIS)
+    End Function
+
+    <Fact>
+    Public Sub CloseDeletesHiddenResultsAndSavesInfoFilesOutputsAndRData()
+        Dim host As Host.VmsHost = RHost()
+        Assert.Equal({"非表示データは全て削除されます。よろしいですか？"}, SavedR(host, True))
+
+        ' the info files follow the first result's name
+        Dim ifo As String = Path.Combine(host.WorkFolder, "vdmNode1.cs.ifo")
+        Assert.Equal(ifo, host.getMyInfoFile())
+        Assert.Empty(Directory.GetFiles(host.WorkFolder, "vdmNode1.noName.*"))
+        Dim main() As String = Lines(ifo)
+        Assert.Contains("入力テーブル名=input", main)
+        Assert.Contains("出力テーブル名=cs", main)
+        Assert.Contains("出力データ形式=R", main)
+        Assert.Contains("cs <- vrp.RColSelection(input,""id"",""price"")", main)
+        Dim data() As String = Lines(ifo & "Data")
+        Assert.Contains("非表示削除確認=1", data)
+        Assert.Contains("結果数=2", data)
+        Assert.Contains("結果1=table\cs,1,4,1", data)
+        Assert.Contains("結果2=table\cs2,0,4,1", data)
+        Assert.Contains("実行2=cs2", Lines(ifo & "Spt"))
+        Assert.Contains("列名=id,price", Lines(ifo & "GUI"))
+
+        ' the host is told the one visible output and gets its R-data pointer and .RData
+        Assert.Contains("[setIOInfoS] inputs 1 (input, changeable True), outputs 1 (cs, changeable True)",
+                        File.ReadAllLines(host.LogFile))
+        Assert.Equal({"vrpparameter,vrpvalue", "REnvID,1", "RID,2", "name,cs"},
+                     File.ReadAllLines(host.getOutputVdtFile(0)))
+        Assert.False(File.Exists(Path.Combine(host.WorkFolder, "vdmNode1.cs2.vdt")))
+        Assert.Equal("3 2 cs", RRun("load(commandArgs(TRUE)[1]); load(commandArgs(TRUE)[2]); cat(dim(output), names(vrp2))",
+                                   Path.Combine(host.WorkFolder, "vdmNode1.cs.RData"),
+                                   Path.Combine(host.systemUserRoot, "RSession", "1", ".RData")))
+    End Sub
+
+    <Fact>
+    Public Sub ReopenBringsTreeResultsAndScriptsBack()
+        Dim host As Host.VmsHost = RHost()
+        SavedR(host, True)
+
+        Dim start As New RProbe
+        start.initSet(host)
+        Assert.True(start.loadObject(host))
+        Using f As frmDataHandling = start.Form
+            f.Show()
+            Dim root As TreeNode = f.TargetTableTreeView.Nodes(0)
+            Assert.Equal("sales.sales", root.Text)
+            Assert.Equal({"cs", "cs2"}, root.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
+            Assert.Equal({True, False}, root.Nodes.Cast(Of TreeNode).Select(Function(n) n.Checked))
+
+            ' the saved result is read back from R
+            f.TargetTableTreeView.SelectedNode = root.Nodes(0)
+            Assert.Equal("3 行", f.DataInfoRowLabel.Text)
+            Assert.Equal("2 列", f.DataInfoColLabel.Text)
+            ' the saved scripts and settings: replaying the result brings its tab back
+            Dim m As New Modal
+            m.Run(Sub() f.TargetMenuItem_replay.PerformClick())
+            Assert.Equal({"cs の実行パラメータを再現しますか？"}, m.Messages)
+            Assert.Equal(1, f.TabControl.SelectedIndex)
+            Assert.Equal("cs", f.ColSel_ResultTextBox.Text)
+            Assert.Equal({True, False, True}, Enumerable.Range(0, 3).Select(Function(i) CBool(f.ColSel_DataGridView(0, i).Value)))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RunRecomputesForgetRemovesAndExportWritesTheRSource()
+        Dim host As Host.VmsHost = RHost()
+        SavedR(host, False)
+        Dim output As String = host.getOutputVdtFile(0)
+        Dim rdata As String = Path.ChangeExtension(output, ".RData")
+        Dim session As String = Path.Combine(host.systemUserRoot, "RSession", "1", ".RData")
+
+        Dim start As New RProbe
+        start.initSet(host)
+        Assert.True(start.loadObject(host))
+        start.forgetResult(host)
+        Assert.False(File.Exists(output))
+        Assert.False(File.Exists(rdata))
+        Assert.Equal("FALSE", RRun("load(commandArgs(TRUE)[1]); cat(exists('vrp2'))", session))
+
+        Assert.True(Run(start))
+        Assert.True(File.Exists(output))
+        Assert.True(start.RunMenu("Rソースエクスポート"))
+        Dim dir As String = Path.Combine(host.systemUserRoot, "RSource", "vdmNode1")
+        Assert.Contains("[printMsgToVMS] Rスクリプトが(" & dir & ")にエクスポートされました", File.ReadAllLines(host.LogFile))
+        ' the R source recomputes what run saved
+        Assert.Equal("TRUE TRUE", RRun("source(commandArgs(TRUE)[1]); r <- cs; load(commandArgs(TRUE)[2]); a <- identical(r, output); " &
+                                      "load(commandArgs(TRUE)[3]); cat(a, identical(r, vrp2$cs))",
+                                      Path.Combine(dir, "main.R"), rdata, session))
+        start.Form.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub HostScriptVariantHandsTheHostTheMergedScript()
+        RModCommon.isForR = False
+        Dim host As New EngineHost(TestDb.NewFolder())
+        Dim csv As String = Path.Combine(host.WorkFolder, "sales.csv")
+        File.WriteAllText(csv, "id,name,price" & vbLf & "1,apple,120.5" & vbLf & "2,orange,80" & vbLf & "3,apple,150" & vbLf)
+        Dim input As String = host.addParent(2, "sales", csv)
+
+        Dim start As New HostProbe
+        start.initSet(host)
+        Assert.True(start.loadObject(host))
+        Using f As frmDataHandling = start.Form
+            f.Show()
+            SelectColumns(f, "cs")
+            f.CloseButton.PerformClick()
+        End Using
+        Dim ifo As String = Path.Combine(host.WorkFolder, "vdmNode1.cs.ifo")
+        Assert.True(File.Exists(ifo & "Data") AndAlso File.Exists(ifo & "Spt") AndAlso File.Exists(ifo & "GUI"))
+        Assert.True(File.Exists(host.getOutputVdtFile(0)))
+        Dim main() As String = Lines(ifo)
+        Assert.Contains("出力テーブル名=cs", main)
+        Assert.Contains("cs = table(""id"",""price"");", main)
+        Assert.DoesNotContain(main, Function(l) l.Contains("dump_to_file"))
+
+        start = New HostProbe
+        start.initSet(host)
+        Assert.True(start.loadObject(host))
+        Assert.True(Run(start))
+        start.Form.Dispose()
+        Dim log As String = File.ReadAllText(host.LogFile)
+        Dim last As String = log.Substring(log.LastIndexOf("[runScript]"))
+        Assert.Contains("table = read_file(""" & input & """);" & vbCrLf & "cs = table(""id"",""price"");", last)
+    End Sub
+End Class
