@@ -182,7 +182,9 @@ Public Class RSaveTests
             Assert.Equal({"cs", "cs2"}, root.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
             Assert.Equal({True, False}, root.Nodes.Cast(Of TreeNode).Select(Function(n) n.Checked))
 
-            ' the saved result is read back from R
+            ' the saved result is read back from R (the first selection replays the top result)
+            f.TargetTableTreeView.SelectedNode = Nothing
+            f.TargetTableTreeView.SelectedNode = root
             f.TargetTableTreeView.SelectedNode = root.Nodes(0)
             Assert.Equal("3 行", f.DataInfoRowLabel.Text)
             Assert.Equal("2 列", f.DataInfoColLabel.Text)
