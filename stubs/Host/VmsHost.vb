@@ -239,10 +239,7 @@ Namespace Host
             count = CShort(keys.Length)
         End Sub
 
-        ''' <summary>
-        ''' The host's native import runner (VMSDLLNode.vmsNodeRun in stubs/), found by name so that
-        ''' this file builds on its own; Nothing when it is not there.
-        ''' </summary>
+        ''' <summary>The host's native import runner (VMSDLLNode.vmsNodeRun in stubs/).</summary>
         Public Function getDllRunNode() As Object
             Return New VMSDLLNode.vmsNodeRun(Me)
         End Function
