@@ -11,16 +11,6 @@ Public Class DialogTests
     Private Const Sales As String = "id,name,price,day" & vbLf & "1,apple,120.5,2024/01/05" & vbLf &
         "2,orange,80,2024/02/10" & vbLf & "3,apple,150,2024/03/15" & vbLf
 
-    ''' <summary>The add-in as the host holds it, with its dialog reachable.</summary>
-    Private Class Probe
-        Inherits clsStartVmsDataHandling
-        Public ReadOnly Property Form As frmDataHandling
-            Get
-                Return m_mainForm
-            End Get
-        End Property
-    End Class
-
     ''' <summary>A host whose icon has one input per csv text (captions in1, in2, …); the dialog loaded and shown.</summary>
     Friend Shared Function Open(ByRef host As Host.VmsHost, ParamArray inputs() As String) As frmDataHandling
         RModCommon.isForR = False
@@ -31,7 +21,7 @@ Public Class DialogTests
             File.WriteAllText(f, inputs(i))
             host.addParent(CShort(i + 2), "in" & (i + 1), f)
         Next
-        Dim p As New Probe
+        Dim p As New HostProbe
         p.initSet(host)
         Assert.True(p.loadObject(host))
         p.Form.Show()
@@ -302,27 +292,10 @@ Public Class DialogTests
         End Using
     End Sub
     ''' <summary>The R variant's dialog: R reserved words are refused as result names (R data input).</summary>
-    Private Class RProbe
-        Inherits clsStartRDataHandling
-        Public ReadOnly Property Form As frmDataHandling
-            Get
-                Return m_mainForm
-            End Get
-        End Property
-    End Class
-
     <Fact>
     Public Sub ReservedWordAsResultNameIsRefusedForRData()
-        Dim d As String = TestDb.NewFolder()
-        Dim host As New Host.VmsHost(d, 1, "r")
-        Dim env As String = Path.Combine(host.systemUserRoot, "RSession", "1")
-        Directory.CreateDirectory(env)
-        Using p As Process = Process.Start(New ProcessStartInfo("Rscript", "-e ""vrp1 <- list(s = data.frame(a = 1:2)); save(vrp1, file = commandArgs(TRUE)[1])"" " & Path.Combine(env, ".RData")) With {.UseShellExecute = False})
-            p.WaitForExit()
-        End Using
-        Dim f As String = Path.Combine(d, "r.vdt")
-        File.WriteAllText(f, "vrpparameter,vrpvalue" & vbLf & "REnvID,1" & vbLf & "RID,1" & vbLf & "name,s" & vbLf)
-        host.addParent(2, "r", f)
+        Dim host As New Host.VmsHost(TestDb.NewFolder(), 1, "r")
+        AddRDataInput(host, "r", "s", "data.frame(a = 1:2)")
         Dim addin As New RProbe
         addin.initSet(host)
         Try

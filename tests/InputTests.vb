@@ -1,18 +1,16 @@
-Imports System.Diagnostics
 Imports System.Drawing
-Imports System.Reflection
 Imports vmsDataHandling
 
 ''' <summary>Each input kind reaches the data-handling dialog through initSet/loadObject (issue 9).</summary>
 Public Class InputTests
 
-    ''' <summary>initSet and loadObject as the host calls them, the modal answering what they open; the dialog, or Nothing when loadObject refuses.</summary>
+    ''' <summary>initSet and loadObject as the host calls them (addin a HostProbe or RProbe), the modal answering what they open; the dialog, or Nothing when loadObject refuses.</summary>
     Private Shared Function Load(ByVal addin As clsStartBaseDataHandling, ByVal host As Host.VmsHost, ByVal modal As Modal) As frmDataHandling
         Dim vmsObj As Object = host
         Dim ok As Boolean
         CObj(addin).initSet(host)
         modal.Run(Sub() ok = CObj(addin).loadObject(vmsObj))
-        Dim form As frmDataHandling = GetType(clsStartBaseDataHandling).GetField("m_mainForm", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(addin)
+        Dim form As frmDataHandling = CObj(addin).Form
         If ok Then Return form
         form.Dispose()
         Return Nothing
@@ -41,7 +39,7 @@ Public Class InputTests
         Dim host As New Host.VmsHost(TestDb.NewFolder(), 1, "dh")
         host.addParent(2, "sales", DataFile(host.WorkFolder, "a.vdt", "id,name,price", "1,apple,120.5", "2,orange,80", "3,apple,150"))
         host.addParent(3, "fruit", DataFile(host.WorkFolder, "b.vdt", "name,kind", "kiwi,green"), "prices")
-        Using form As frmDataHandling = Load(New clsStartVmsDataHandling, host, New Modal)
+        Using form As frmDataHandling = Load(New HostProbe, host, New Modal)
             Assert.Equal({"sales", "fruit.prices"}, Roots(form))
             Assert.Equal({"1 行", "2 列"}, SelectRoot(form, 1))
         End Using
@@ -54,7 +52,7 @@ Public Class InputTests
         Dim part1 As String = DataFile(host.WorkFolder, "p1.vdt", "id,name", "1,a", "2,b")
         Dim part2 As String = DataFile(host.WorkFolder, "p2.vdt", "id,name", "3,c")
         host.addParent(2, "big", DataFile(host.WorkFolder, "list.vdt", "vdtFiles", part1, part2))
-        Using form As frmDataHandling = Load(New clsStartVmsDataHandling, host, New Modal)
+        Using form As frmDataHandling = Load(New HostProbe, host, New Modal)
             Assert.Equal({"big"}, Roots(form))
             Assert.Equal(Color.Red, form.TargetTableTreeView.Nodes(0).ForeColor)
             Assert.Equal({"3 行", "2 列"}, SelectRoot(form, 0))
@@ -84,7 +82,7 @@ Public Class InputTests
                                End Sub)
         ' the chosen tables' rows come through the host's script engine (run_sql_on_db), which the
         ' stand-in does not run: loading stops there
-        Assert.Null(Load(New clsStartVmsDataHandling, host, modal))
+        Assert.Null(Load(New HostProbe, host, modal))
         Assert.Equal("接続データベース名： " & TestDb.Dsn, dbName)
         Assert.Equal({"items", "sales"}, tables)
         Assert.Equal("テーブルを 1 つ以上選択してください。", modal.Messages(1))
@@ -96,14 +94,12 @@ Public Class InputTests
         Dim host As New Host.VmsHost(TestDb.NewFolder(), 1, "r")
         Dim state As String = VRPCore.RUtils.stateFile(host.systemUserRoot, 1)
         Directory.CreateDirectory(Path.GetDirectoryName(state))
-        Using r As Process = Process.Start(New ProcessStartInfo("Rscript") With {.UseShellExecute = False, .Arguments =
-            "-e ""vrp1 <- list(x = data.frame(a = 1:3), n = 1, y = data.frame(b = 1.5)); vrp2 <- list(z = data.frame(c = 1:2, d = 3:4)); save(vrp1, vrp2, file = commandArgs(TRUE)[1])"" " & state})
-            r.WaitForExit()
-        End Using
+        RRun("vrp1 <- list(x = data.frame(a = 1:3), n = 1, y = data.frame(b = 1.5)); vrp2 <- list(z = data.frame(c = 1:2, d = 3:4)); " &
+             "save(vrp1, vrp2, file = commandArgs(TRUE)[1])", state)
         ' A names no data frame, so it stands for every data frame of vrp1
         host.addParent(2, "A", DataFile(host.WorkFolder, "a.vdt", "vrpparameter,vrpvalue", "REnvID,1", "RID,1"))
         host.addParent(3, "B", DataFile(host.WorkFolder, "b.vdt", "vrpparameter,vrpvalue", "REnvID,1", "RID,2", "name,z"))
-        Using form As frmDataHandling = Load(New clsStartRDataHandling, host, New Modal)
+        Using form As frmDataHandling = Load(New RProbe, host, New Modal)
             Assert.Equal({"A.x", "A.y", "B.z"}, Roots(form))
             Assert.Equal({"2 行", "2 列"}, SelectRoot(form, 2))
         End Using
@@ -122,14 +118,14 @@ Public Class InputTests
         RModCommon.isForR = False
         Dim host As New Host.VmsHost(TestDb.NewFolder(), 1, "dh")
         host.addParent(2, "A", DataFile(host.WorkFolder, "a.vdt", "vrpparameter,vrpvalue", "REnvID,1", "RID,1"))
-        Refused(New clsStartVmsDataHandling, host, "Rデータは入力として受け付けられません。")
+        Refused(New HostProbe, host, "Rデータは入力として受け付けられません。")
     End Sub
 
     <Fact>
     Public Sub OtherDataIsRefusedByTheRDialog()
         Dim host As New Host.VmsHost(TestDb.NewFolder(), 1, "r")
         host.addParent(2, "A", DataFile(host.WorkFolder, "a.vdt", "a,b", "1,2"))
-        Refused(New clsStartRDataHandling, host, "Rデータ以外は入力として受け付けられません。")
+        Refused(New RProbe, host, "Rデータ以外は入力として受け付けられません。")
     End Sub
 
     <Fact>
@@ -139,6 +135,6 @@ Public Class InputTests
         host.addDatabaseParent(2, "db", TestDb.Dsn, "", "", "SQLite3")
         host.addParent(3, "settings", DataFile(host.WorkFolder, "s.vdt", "VAPDBImportKey,VAPDBImportValue", "DB種類,ODBC",
                                                "データソース," & TestDb.Dsn, "ユーザ名,", "暗号化パスワード,", "ドライバ名,SQLite3"))
-        Refused(New clsStartVmsDataHandling, host, "入力データアイコンは 1 つ以下にしてください。")
+        Refused(New HostProbe, host, "入力データアイコンは 1 つ以下にしてください。")
     End Sub
 End Class

@@ -7,41 +7,15 @@ Imports Infragistics.Win.UltraWinGrid
 ''' </summary>
 Public Class RExecuteTests
 
-    ''' <summary>The R variant behind the licence check, with its dialog in reach.</summary>
-    Private Class Probe
-        Inherits clsStartRDataHandling
-        Public ReadOnly Property Form As frmDataHandling
-            Get
-                Return m_mainForm
-            End Get
-        End Property
-    End Class
-
-    Private Shared s_template As String
-
     ''' <summary>
     ''' A host whose one parent outputs R data: the data frame sales (4 rows: id, name, price, day)
-    ''' of vrp1 in R environment 1, as the README's "R data" makes it (Rscript once per run, then
-    ''' the saved .RData is copied).
+    ''' of vrp1 in R environment 1, as the README's "R data" makes it.
     ''' </summary>
     Private Shared Function NewRHost() As Host.VmsHost
         Dim host As New Host.VmsHost(TestDb.NewFolder(), 1, "dh")
-        Dim state As String = VRPCore.RUtils.stateFile(host.systemUserRoot, 1)
-        Directory.CreateDirectory(Path.GetDirectoryName(state))
-        If s_template Is Nothing Then
-            Dim psi As New ProcessStartInfo("Rscript", "-e ""vrp1 <- list(sales = data.frame(id = 1:4, " &
-                "name = c('apple', 'orange', 'apple', 'kiwi'), price = c(120.5, 80, 150, 60), " &
-                "day = c('2024-01-15', '2024-02-01', '2024-02-20', '2024-03-05'), stringsAsFactors = FALSE)); " &
-                "save(vrp1, file = commandArgs(TRUE)[1])"" " & state) With {.UseShellExecute = False}
-            Process.Start(psi).WaitForExit()
-            s_template = Path.Combine(Path.GetTempPath(), "vmstest_sales_" & Guid.NewGuid().ToString("N") & ".RData")
-            File.Copy(state, s_template)
-        Else
-            File.Copy(s_template, state)
-        End If
-        Dim pointer As String = Path.Combine(host.WorkFolder, "sales.vdt")
-        File.WriteAllText(pointer, "vrpparameter,vrpvalue" & vbLf & "REnvID,1" & vbLf & "RID,1" & vbLf & "name,sales" & vbLf)
-        host.addParent(2, "sales", pointer)
+        AddRDataInput(host, "sales", "sales", "data.frame(id = 1:4, " &
+            "name = c('apple', 'orange', 'apple', 'kiwi'), price = c(120.5, 80, 150, 60), " &
+            "day = c('2024-01-15', '2024-02-01', '2024-02-20', '2024-03-05'), stringsAsFactors = FALSE)")
         Return host
     End Function
 
@@ -49,9 +23,9 @@ Public Class RExecuteTests
     ''' initSet and loadObject as the host calls them (loadObject alone when reopening); the dialog
     ''' shown modeless.
     ''' </summary>
-    Private Shared Function Open(ByVal host As Host.VmsHost, Optional ByVal addin As Probe = Nothing) As frmDataHandling
+    Private Shared Function Open(ByVal host As Host.VmsHost, Optional ByVal addin As RProbe = Nothing) As frmDataHandling
         If addin Is Nothing Then
-            addin = New Probe
+            addin = New RProbe
             addin.initSet(host)
         End If
         Assert.True(addin.loadObject(host))
@@ -97,14 +71,6 @@ Public Class RExecuteTests
         If notName IsNot Nothing Then f.RowSel_UltraGrid.Rows(r).Cells("NOT結果名").Value = notName
     End Sub
 
-    ''' <summary>Typing into a grid cell: edit, text, commit.</summary>
-    Private Shared Sub Typed(ByVal grid As DataGridView, ByVal col As Integer, ByVal row As Integer, ByVal text As String)
-        grid.CurrentCell = grid(col, row)
-        grid.BeginEdit(True)
-        grid.EditingControl.Text = text
-        grid.EndEdit()
-    End Sub
-
     <Fact>
     Public Sub RowSelectionMakesResultAndNotResult()
         Using f As frmDataHandling = Open(NewRHost())
@@ -139,8 +105,8 @@ Public Class RExecuteTests
     Public Sub ColumnAdditionAddsAColumn()
         Using f As frmDataHandling = Open(NewRHost())
             f.TabControl.SelectedIndex = 2
-            Typed(f.ColAdd_DataGridView, 0, 0, "tax")
-            Typed(f.ColAdd_DataGridView, 1, 0, "input[,""price""] * 0.1")
+            DialogTests.TypeIn(f.ColAdd_DataGridView, 0, 0, "tax")
+            DialogTests.TypeIn(f.ColAdd_DataGridView, 1, 0, "input[,""price""] * 0.1")
             f.ColAdd_ResultTextBox.Text = "taxed"
             Assert.Empty(Execute(f))
             Result(f, "taxed", 4, 5)
@@ -271,7 +237,7 @@ Public Class RExecuteTests
     <Fact>
     Public Sub OpeningOnSavedResultsReplaysTheTopVisibleOne()
         Dim host As Host.VmsHost = NewRHost()
-        Dim addin As New Probe
+        Dim addin As New RProbe
         addin.initSet(host)
         Using f As frmDataHandling = Open(host, addin)
             Assert.Empty(SelectColumns(f, "np", {"name", "price"}))

@@ -9,25 +9,6 @@ Imports vmsDataHandling
 Public Class RSaveTests
     Private Shared ReadOnly SJIS As Encoding = Encoding.GetEncoding(932)
 
-    ''' <summary>The R variant as the host holds it, with its dialog reachable.</summary>
-    Private Class RProbe
-        Inherits clsStartRDataHandling
-        Public ReadOnly Property Form As frmDataHandling
-            Get
-                Return m_mainForm
-            End Get
-        End Property
-    End Class
-
-    Private Class HostProbe
-        Inherits clsStartVmsDataHandling
-        Public ReadOnly Property Form As frmDataHandling
-            Get
-                Return m_mainForm
-            End Get
-        End Property
-    End Class
-
     ''' <summary>
     ''' The host stand-in records scripts and runs none. For the host-script variant to get a result
     ''' through the dialog, this host does the engine's part that the dialog checks: each file a
@@ -53,28 +34,10 @@ Public Class RSaveTests
         End Function
     End Class
 
-    ''' <summary>Runs an R expression in Rscript (arguments in commandArgs(TRUE)); its printed output.</summary>
-    Private Shared Function RRun(ByVal expr As String, ParamArray args() As String) As String
-        Dim psi As New Diagnostics.ProcessStartInfo("Rscript", "--vanilla -e """ & expr & """ " &
-                                                    String.Join(" ", args.Select(Function(a) """" & a & """"))) With {
-            .UseShellExecute = False, .RedirectStandardOutput = True}
-        Using p As Diagnostics.Process = Diagnostics.Process.Start(psi)
-            Dim out As String = p.StandardOutput.ReadToEnd()
-            p.WaitForExit()
-            Return out.Trim()
-        End Using
-    End Function
-
     ''' <summary>The README's R data: vrp1 of R environment 1 holds the data frame sales; its pointer .vdt is the input.</summary>
     Private Shared Function RHost() As Host.VmsHost
         Dim host As New Host.VmsHost(TestDb.NewFolder(), 1, "dh")
-        Dim dir As String = Path.Combine(host.systemUserRoot, "RSession", "1")
-        Directory.CreateDirectory(dir)
-        RRun("vrp1 <- list(sales = data.frame(id = 1:3, name = c('apple', 'orange', 'apple'), price = c(120.5, 80, 150))); " &
-             "save(vrp1, file = commandArgs(TRUE)[1])", Path.Combine(dir, ".RData"))
-        Dim vdt As String = Path.Combine(host.WorkFolder, "sales.vdt")
-        File.WriteAllText(vdt, "vrpparameter,vrpvalue" & vbLf & "REnvID,1" & vbLf & "RID,1" & vbLf & "name,sales" & vbLf)
-        host.addParent(2, "sales", vdt, "sales")
+        AddRDataInput(host, "sales", "sales", "data.frame(id = 1:3, name = c('apple', 'orange', 'apple'), price = c(120.5, 80, 150))", "sales")
         Return host
     End Function
 

@@ -57,14 +57,7 @@ Public Class ViewerTests
     <Fact>
     Public Sub AddedHiddenAndClosedResultsAreSentToTheViewer()
         Dim host As New Host.VmsHost(TestDb.NewFolder(), 1, "dh")
-        Dim state As String = Path.Combine(host.systemUserRoot, "RSession", "1", ".RData")
-        Directory.CreateDirectory(Path.GetDirectoryName(state))
-        Dim psi As New ProcessStartInfo("Rscript", "-e ""vrp1 <- list(sales = data.frame(id = 1:3, price = c(120.5, 80, 150))); " &
-                                        "save(vrp1, file = commandArgs(TRUE)[1])"" " & state) With {.UseShellExecute = False}
-        Process.Start(psi).WaitForExit()
-        Dim pointer As String = Path.Combine(host.WorkFolder, "sales.vdt")
-        File.WriteAllText(pointer, "vrpparameter,vrpvalue" & vbLf & "REnvID,1" & vbLf & "RID,1" & vbLf & "name,sales" & vbLf)
-        host.addParent(2, "sales", pointer)
+        AddRDataInput(host, "sales", "sales", "data.frame(id = 1:3, price = c(120.5, 80, 150))")
         Dim addin As New clsStartRDataHandling
         addin.initSet(host)
         Assert.True(addin.loadObject(host))
