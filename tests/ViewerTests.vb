@@ -47,7 +47,8 @@ Public Class ViewerTests
             m.Run(Sub() addin.show())
             Dim log() As String = ViewerLog(host, "Close")
             Assert.Matches("^\[gv2client\] open sales " & Regex.Escape(sales) & "; stock " & Regex.Escape(stock) & " frame=\d+$", log(0))
-            Assert.StartsWith("[gv2client] Close frame=", log.Last())
+            ' the viewer's command runs are not waited for under Mono, so their lines come in any order
+            Assert.Contains(log, Function(l) l.StartsWith("[gv2client] Close frame="))
         Finally
             CloseViewers(host)
         End Try
@@ -86,7 +87,8 @@ Public Class ViewerTests
             Dim log() As String = ViewerLog(host, "Close")
             Assert.Contains(log, Function(l) l.StartsWith("[gv2client] Add " & resultFile & " ids frame="))
             Assert.Contains(log, Function(l) l.StartsWith("[gv2client] Delete " & resultFile & " frame="))
-            Assert.StartsWith("[gv2client] Close frame=", log.Last())
+            ' the viewer's command runs are not waited for under Mono, so their lines come in any order
+            Assert.Contains(log, Function(l) l.StartsWith("[gv2client] Close frame="))
         Finally
             CloseViewers(host)
         End Try
