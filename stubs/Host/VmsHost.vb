@@ -392,39 +392,12 @@ Namespace Host
             If String.IsNullOrEmpty(fileName) OrElse Not File.Exists(fileName) Then Return False
             Dim lines() As String = File.ReadAllLines(fileName, Encoding.UTF8)
             If lines.Length = 0 Then Return False
-            names = splitCsv(lines(0))
+            names = RServCommon.VDTFile.splitCsv(lines(0))
             rows = New List(Of String())
             For i As Integer = 1 To lines.Length - 1
-                If lines(i) <> "" Then rows.Add(splitCsv(lines(i)))
+                If lines(i) <> "" Then rows.Add(RServCommon.VDTFile.splitCsv(lines(i)))
             Next
             Return True
-        End Function
-
-        ''' <summary>One CSV line; a field may be quoted, with "" for a quote inside it.</summary>
-        Private Function splitCsv(ByVal line As String) As String()
-            Dim fields As New List(Of String)
-            Dim field As New StringBuilder
-            Dim quoted As Boolean = False
-            For i As Integer = 0 To line.Length - 1
-                Dim c As Char = line(i)
-                If quoted Then
-                    If c = """"c AndAlso i + 1 < line.Length AndAlso line(i + 1) = """"c Then
-                        field.Append(c) : i += 1
-                    ElseIf c = """"c Then
-                        quoted = False
-                    Else
-                        field.Append(c)
-                    End If
-                ElseIf c = """"c Then
-                    quoted = True
-                ElseIf c = ","c Then
-                    fields.Add(field.ToString()) : field.Clear()
-                Else
-                    field.Append(c)
-                End If
-            Next
-            fields.Add(field.ToString())
-            Return fields.ToArray()
         End Function
 
         Private Function cell(ByVal row As String(), ByVal j As Integer) As String

@@ -55,7 +55,7 @@ Namespace Infragistics.Win.UltraWinDataSource
     End Class
 
     Public Class UltraDataColumnsCollection
-        Friend ReadOnly List As New List(Of UltraDataColumn)
+        Inherits Infragistics.Win.ItemsCollection(Of UltraDataColumn)
 
         Public Sub AddRange(columns As Object())
             For Each c As UltraDataColumn In columns
@@ -63,19 +63,7 @@ Namespace Infragistics.Win.UltraWinDataSource
             Next
         End Sub
 
-        Public ReadOnly Property Count As Integer
-            Get
-                Return List.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(index As Integer) As UltraDataColumn
-            Get
-                Return List(index)
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(key As String) As UltraDataColumn
+        Default Public Overloads ReadOnly Property Item(key As String) As UltraDataColumn
             Get
                 Return List.Find(Function(c) c.Key = key)
             End Get
@@ -83,7 +71,7 @@ Namespace Infragistics.Win.UltraWinDataSource
     End Class
 
     Public Class UltraDataBandsCollection
-        Friend ReadOnly List As New List(Of UltraDataBand)
+        Inherits Infragistics.Win.ItemsCollection(Of UltraDataBand)
 
         Public Sub AddRange(bands As Object())
             For Each b As UltraDataBand In bands
@@ -91,43 +79,20 @@ Namespace Infragistics.Win.UltraWinDataSource
             Next
         End Sub
 
-        Public ReadOnly Property Count As Integer
-            Get
-                Return List.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(index As Integer) As UltraDataBand
-            Get
-                Return List(index)
-            End Get
-        End Property
     End Class
 
     ''' <summary>The rows of one band under one parent row (or the top rows).</summary>
     Public Class UltraDataRowsCollection
+        Inherits Infragistics.Win.ItemsCollection(Of UltraDataRow)
         Friend ReadOnly Source As UltraDataSource
         Friend ReadOnly Band As UltraDataBand
         Friend ReadOnly ParentRow As UltraDataRow
-        Friend ReadOnly List As New List(Of UltraDataRow)
 
         Friend Sub New(source As UltraDataSource, band As UltraDataBand, parentRow As UltraDataRow)
             Me.Source = source
             Me.Band = band
             Me.ParentRow = parentRow
         End Sub
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return List.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(index As Integer) As UltraDataRow
-            Get
-                Return List(index)
-            End Get
-        End Property
 
         ''' <summary>Adds empty rows at the end or drops rows from the end until there are count rows.</summary>
         Public Sub SetCount(count As Integer)

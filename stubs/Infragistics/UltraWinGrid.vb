@@ -74,8 +74,8 @@ Namespace Infragistics.Win.UltraWinGrid
     End Class
 
     Public Class BandsCollection
+        Inherits Infragistics.Win.ItemsCollection(Of UltraGridBand)
         Private ReadOnly grid As UltraGrid
-        Friend ReadOnly List As New List(Of UltraGridBand)
 
         Friend Sub New(grid As UltraGrid)
             Me.grid = grid
@@ -86,19 +86,7 @@ Namespace Infragistics.Win.UltraWinGrid
             List.Add(band)
         End Sub
 
-        Public ReadOnly Property Count As Integer
-            Get
-                Return List.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(index As Integer) As UltraGridBand
-            Get
-                Return List(index)
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(key As String) As UltraGridBand
+        Default Public Overloads ReadOnly Property Item(key As String) As UltraGridBand
             Get
                 Return List.Find(Function(b) b.Key = key)
             End Get
@@ -123,8 +111,8 @@ Namespace Infragistics.Win.UltraWinGrid
     End Class
 
     Public Class ColumnsCollection
+        Inherits Infragistics.Win.ItemsCollection(Of UltraGridColumn)
         Private ReadOnly band As UltraGridBand
-        Friend ReadOnly List As New List(Of UltraGridColumn)
 
         Friend Sub New(band As UltraGridBand)
             Me.band = band
@@ -141,19 +129,7 @@ Namespace Infragistics.Win.UltraWinGrid
             List.Add(column)
         End Sub
 
-        Public ReadOnly Property Count As Integer
-            Get
-                Return List.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(index As Integer) As UltraGridColumn
-            Get
-                Return List(index)
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(key As String) As UltraGridColumn
+        Default Public Overloads ReadOnly Property Item(key As String) As UltraGridColumn
             Get
                 Dim c As UltraGridColumn = List.Find(Function(x) x.Key = key)
                 If c Is Nothing Then Throw New ArgumentException("No column " & key)

@@ -71,8 +71,25 @@ Namespace Infragistics.Win
         End Function
     End Class
 
+    ''' <summary>The list behind the stand-in's collections: the count and the items by position.</summary>
+    Public MustInherit Class ItemsCollection(Of T)
+        Friend ReadOnly List As New List(Of T)
+
+        Public ReadOnly Property Count As Integer
+            Get
+                Return List.Count
+            End Get
+        End Property
+
+        Default Public ReadOnly Property Item(index As Integer) As T
+            Get
+                Return List(index)
+            End Get
+        End Property
+    End Class
+
     Public Class ValueListItemsCollection
-        Friend ReadOnly List As New List(Of ValueListItem)
+        Inherits Infragistics.Win.ItemsCollection(Of ValueListItem)
 
         Public Function Add(dataValue As Object) As ValueListItem
             Return Add(dataValue, If(dataValue Is Nothing, "", dataValue.ToString()))
@@ -88,17 +105,6 @@ Namespace Infragistics.Win
             List.Clear()
         End Sub
 
-        Public ReadOnly Property Count As Integer
-            Get
-                Return List.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(index As Integer) As ValueListItem
-            Get
-                Return List(index)
-            End Get
-        End Property
     End Class
 
     Public Class ValueListItem
