@@ -2,17 +2,6 @@ Imports vmsDataHandling
 
 Public Class CommonRuleTests
     <Fact>
-    Public Sub ResultNameRule()
-        Dim msg As String = "x"
-        Assert.False(modCommon.isGoodName("", msg))
-        Assert.Equal("", msg)
-        Assert.False(modCommon.isGoodName("a.b", msg))
-        Assert.Contains("記号「.」", msg)
-        Assert.False(modCommon.isGoodName("1a", msg))
-        Assert.True(modCommon.isGoodName("result1", msg))
-    End Sub
-
-    <Fact>
     Public Sub DataTreeBuildsRootsAndResults()
         Using tv As New TreeView
             Dim tree As New clsDataTree

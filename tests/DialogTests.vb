@@ -13,7 +13,6 @@ Public Class DialogTests
 
     ''' <summary>A host whose icon has one input per csv text (captions in1, in2, …); the dialog loaded and shown.</summary>
     Friend Shared Function Open(ByRef host As Host.VmsHost, ParamArray inputs() As String) As frmDataHandling
-        RModCommon.isForR = False
         Dim d As String = TestDb.NewFolder()
         host = New Host.VmsHost(d, 1, "dh")
         For i As Integer = 0 To inputs.Length - 1
@@ -21,12 +20,7 @@ Public Class DialogTests
             File.WriteAllText(f, inputs(i))
             host.addParent(CShort(i + 2), "in" & (i + 1), f)
         Next
-        Dim p As New HostProbe
-        p.initSet(host)
-        Assert.True(p.loadObject(host))
-        p.Form.Show()
-        Application.DoEvents()
-        Return p.Form
+        Return OpenDialog(New HostProbe, host)
     End Function
 
     ''' <summary>Presses Execute, answering every dialog; returns the messages shown.</summary>
@@ -289,25 +283,8 @@ Public Class DialogTests
             form.TabControl.SelectedIndex = 1
             form.ColSel_ResultTextBox.Text = "a+b"
             Assert.Equal({"結果名「a+b」を入力しなおしてください。" & vbCrLf & "記号「+」は名前に使用できません。"}, Execute(form))
+            form.ColSel_ResultTextBox.Text = "1a"
+            Assert.Equal({"結果名「1a」を入力しなおしてください。" & vbCrLf & "数字は名前の初めに使用できません。"}, Execute(form))
         End Using
-    End Sub
-    ''' <summary>The R variant's dialog: R reserved words are refused as result names (R data input).</summary>
-    <Fact>
-    Public Sub ReservedWordAsResultNameIsRefusedForRData()
-        Dim host As New Host.VmsHost(TestDb.NewFolder(), 1, "r")
-        AddRDataInput(host, "r", "s", "data.frame(a = 1:2)")
-        Dim addin As New RProbe
-        addin.initSet(host)
-        Try
-            Assert.True(addin.loadObject(host))
-            Using form As frmDataHandling = addin.Form
-                form.Show()
-                form.TabControl.SelectedIndex = 1
-                form.ColSel_ResultTextBox.Text = "function"
-                Assert.Equal({"結果名「function」は予約語のため使用できません。"}, Execute(form))
-            End Using
-        Finally
-            RModCommon.isForR = False
-        End Try
     End Sub
 End Class

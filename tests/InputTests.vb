@@ -4,18 +4,6 @@ Imports vmsDataHandling
 ''' <summary>Each input kind reaches the data-handling dialog through initSet/loadObject (issue 9).</summary>
 Public Class InputTests
 
-    ''' <summary>initSet and loadObject as the host calls them (addin a HostProbe or RProbe), the modal answering what they open; the dialog, or Nothing when loadObject refuses.</summary>
-    Private Shared Function Load(ByVal addin As clsStartBaseDataHandling, ByVal host As Host.VmsHost, ByVal modal As Modal) As frmDataHandling
-        Dim vmsObj As Object = host
-        Dim ok As Boolean
-        CObj(addin).initSet(host)
-        modal.Run(Sub() ok = CObj(addin).loadObject(vmsObj))
-        Dim form As frmDataHandling = CObj(addin).Form
-        If ok Then Return form
-        form.Dispose()
-        Return Nothing
-    End Function
-
     Private Shared Function DataFile(ByVal folder As String, ByVal name As String, ParamArray lines() As String) As String
         Dim p As String = Path.Combine(folder, name)
         File.WriteAllText(p, String.Join(vbLf, lines) & vbLf)
@@ -26,20 +14,18 @@ Public Class InputTests
         Return form.TargetTableTreeView.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text).ToArray()
     End Function
 
-    ''' <summary>Shows the dialog, selects root i and gives the row and column counts it shows.</summary>
+    ''' <summary>Selects root i and gives the row and column counts the dialog shows.</summary>
     Private Shared Function SelectRoot(ByVal form As frmDataHandling, ByVal i As Integer) As String()
-        form.Show()
         form.TargetTableTreeView.SelectedNode = form.TargetTableTreeView.Nodes(i)
         Return {form.DataInfoRowLabel.Text, form.DataInfoColLabel.Text}
     End Function
 
     <Fact>
     Public Sub DataFilesAreRootsWithTheirCounts()
-        RModCommon.isForR = False
         Dim host As New Host.VmsHost(TestDb.NewFolder(), 1, "dh")
         host.addParent(2, "sales", DataFile(host.WorkFolder, "a.vdt", "id,name,price", "1,apple,120.5", "2,orange,80", "3,apple,150"))
         host.addParent(3, "fruit", DataFile(host.WorkFolder, "b.vdt", "name,kind", "kiwi,green"), "prices")
-        Using form As frmDataHandling = Load(New HostProbe, host, New Modal)
+        Using form As frmDataHandling = OpenDialog(New HostProbe, host)
             Assert.Equal({"sales", "fruit.prices"}, Roots(form))
             Assert.Equal({"1 行", "2 列"}, SelectRoot(form, 1))
         End Using
@@ -47,12 +33,11 @@ Public Class InputTests
 
     <Fact>
     Public Sub BigDataListLoadsAsBigData()
-        RModCommon.isForR = False
         Dim host As New Host.VmsHost(TestDb.NewFolder(), 1, "dh")
         Dim part1 As String = DataFile(host.WorkFolder, "p1.vdt", "id,name", "1,a", "2,b")
         Dim part2 As String = DataFile(host.WorkFolder, "p2.vdt", "id,name", "3,c")
         host.addParent(2, "big", DataFile(host.WorkFolder, "list.vdt", "vdtFiles", part1, part2))
-        Using form As frmDataHandling = Load(New HostProbe, host, New Modal)
+        Using form As frmDataHandling = OpenDialog(New HostProbe, host)
             Assert.Equal({"big"}, Roots(form))
             Assert.Equal(Color.Red, form.TargetTableTreeView.Nodes(0).ForeColor)
             Assert.Equal({"3 行", "2 列"}, SelectRoot(form, 0))
@@ -62,7 +47,6 @@ Public Class InputTests
 
     <Fact>
     Public Sub DatabaseIconListsItsTablesForSelection()
-        RModCommon.isForR = False
         Dim d As String = TestDb.NewFolder()
         Dim db As New TestDb(d, "create table sales(id int)", "create table items(name text)")
         Dim host As New Host.VmsHost(d, 1, "dh")
@@ -82,7 +66,7 @@ Public Class InputTests
                                End Sub)
         ' the chosen tables' rows come through the host's script engine (run_sql_on_db), which the
         ' stand-in does not run: loading stops there
-        Assert.Null(Load(New HostProbe, host, modal))
+        Assert.Null(OpenDialog(New HostProbe, host, modal))
         Assert.Equal("接続データベース名： " & TestDb.Dsn, dbName)
         Assert.Equal({"items", "sales"}, tables)
         Assert.Equal("テーブルを 1 つ以上選択してください。", modal.Messages(1))
@@ -92,14 +76,12 @@ Public Class InputTests
     <Fact>
     Public Sub RDataGivesOneRootPerDataFrame()
         Dim host As New Host.VmsHost(TestDb.NewFolder(), 1, "r")
-        Dim state As String = VRPCore.RUtils.stateFile(host.systemUserRoot, 1)
-        Directory.CreateDirectory(Path.GetDirectoryName(state))
         RRun("vrp1 <- list(x = data.frame(a = 1:3), n = 1, y = data.frame(b = 1.5)); vrp2 <- list(z = data.frame(c = 1:2, d = 3:4)); " &
-             "save(vrp1, vrp2, file = commandArgs(TRUE)[1])", state)
+             "save(vrp1, vrp2, file = commandArgs(TRUE)[1])", REnv1(host))
         ' A names no data frame, so it stands for every data frame of vrp1
-        host.addParent(2, "A", DataFile(host.WorkFolder, "a.vdt", "vrpparameter,vrpvalue", "REnvID,1", "RID,1"))
-        host.addParent(3, "B", DataFile(host.WorkFolder, "b.vdt", "vrpparameter,vrpvalue", "REnvID,1", "RID,2", "name,z"))
-        Using form As frmDataHandling = Load(New RProbe, host, New Modal)
+        AddRDataParent(host, 2, "A", 1, Nothing)
+        AddRDataParent(host, 3, "B", 2, "z")
+        Using form As frmDataHandling = OpenDialog(New RProbe, host)
             Assert.Equal({"A.x", "A.y", "B.z"}, Roots(form))
             Assert.Equal({"2 行", "2 列"}, SelectRoot(form, 2))
         End Using
@@ -108,14 +90,13 @@ Public Class InputTests
 
     Private Shared Sub Refused(ByVal addin As clsStartBaseDataHandling, ByVal host As Host.VmsHost, ByVal message As String)
         Dim modal As New Modal
-        Assert.Null(Load(addin, host, modal))
+        Assert.Null(OpenDialog(addin, host, modal))
         Assert.Equal({message}, modal.Messages)
         RModCommon.isForR = False
     End Sub
 
     <Fact>
     Public Sub RDataIsRefusedByTheHostScriptDialog()
-        RModCommon.isForR = False
         Dim host As New Host.VmsHost(TestDb.NewFolder(), 1, "dh")
         host.addParent(2, "A", DataFile(host.WorkFolder, "a.vdt", "vrpparameter,vrpvalue", "REnvID,1", "RID,1"))
         Refused(New HostProbe, host, "Rデータは入力として受け付けられません。")
@@ -130,7 +111,6 @@ Public Class InputTests
 
     <Fact>
     Public Sub OnlyOneDatabaseInputIsTaken()
-        RModCommon.isForR = False
         Dim host As New Host.VmsHost(TestDb.NewFolder(), 1, "dh")
         host.addDatabaseParent(2, "db", TestDb.Dsn, "", "", "SQLite3")
         host.addParent(3, "settings", DataFile(host.WorkFolder, "s.vdt", "VAPDBImportKey,VAPDBImportValue", "DB種類,ODBC",

@@ -58,14 +58,4 @@ Public Class Modal
         f.DialogResult = DialogResult.OK
         f.Close()
     End Sub
-
-    Public Shared Sub Refuse(ByVal f As Form)
-        Dim box As frmModalMsgBox = TryCast(f, frmModalMsgBox)
-        If box IsNot Nothing AndAlso box.NO_Button.Visible Then
-            box.NO_Button.PerformClick()
-            Return
-        End If
-        f.DialogResult = DialogResult.Cancel
-        f.Close()
-    End Sub
 End Class

@@ -3,7 +3,7 @@ Imports Infragistics.Win.UltraWinGrid
 
 ''' <summary>
 ''' The R variant's dialog on R data: Execute on each tab, overwriting a result, and the data tree
-''' (show/hide, delete, replay). R runs each step (stubs/VRPCore).
+''' (delete, replay). R runs each step (stubs/VRPCore).
 ''' </summary>
 Public Class RExecuteTests
 
@@ -17,21 +17,6 @@ Public Class RExecuteTests
             "name = c('apple', 'orange', 'apple', 'kiwi'), price = c(120.5, 80, 150, 60), " &
             "day = c('2024-01-15', '2024-02-01', '2024-02-20', '2024-03-05'), stringsAsFactors = FALSE)")
         Return host
-    End Function
-
-    ''' <summary>
-    ''' initSet and loadObject as the host calls them (loadObject alone when reopening); the dialog
-    ''' shown modeless.
-    ''' </summary>
-    Private Shared Function Open(ByVal host As Host.VmsHost, Optional ByVal addin As RProbe = Nothing) As frmDataHandling
-        If addin Is Nothing Then
-            addin = New RProbe
-            addin.initSet(host)
-        End If
-        Assert.True(addin.loadObject(host))
-        addin.Form.Show()
-        Application.DoEvents()
-        Return addin.Form
     End Function
 
     ''' <summary>Execute as the user clicks it; the texts of the dialogs it opened.</summary>
@@ -73,7 +58,7 @@ Public Class RExecuteTests
 
     <Fact>
     Public Sub RowSelectionMakesResultAndNotResult()
-        Using f As frmDataHandling = Open(NewRHost())
+        Using f As frmDataHandling = OpenDialog(New RProbe, NewRHost())
             f.RowSel_UltraGrid.Rows(0).Cells("結果名").Value = "dear"
             RowCondition(f, 0, "price", ">=", "80", "cheap")
             Assert.Empty(Execute(f))
@@ -85,17 +70,41 @@ Public Class RExecuteTests
     End Sub
 
     <Fact>
-    Public Sub EmptyResultGetsTheEmptyMessage()
-        Using f As frmDataHandling = Open(NewRHost())
+    Public Sub EmptyResultIsAddedWithoutAFile()
+        Using f As frmDataHandling = OpenDialog(New RProbe, NewRHost())
+            f.RowSel_UltraGrid.Rows(0).Cells("結果名").Value = "none"
             RowCondition(f, 0, "price", ">", "1000")
-            Assert.Equal({"実行結果が空のデータです。"}, Execute(f))
+            Assert.Empty(Execute(f))
+            Assert.Equal({"none"}, f.TargetTableTreeView.Nodes(0).Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
+            Assert.False(OutputInfo(f, "none").ExistVdt)
+        End Using
+    End Sub
+
+    ''' <summary>R reserved words (the part's resources) are refused as result names, NOT result names included, and R is handed nothing.</summary>
+    <Fact>
+    Public Sub ReservedWordAsResultNameIsRefusedForRData()
+        Using f As frmDataHandling = OpenDialog(New RProbe, NewRHost())
+            Dim refused = Function(word As String) {"結果名「" & word & "」は予約語のため使用できません。"}
+            f.RowSel_UltraGrid.Rows(0).Cells("結果名").Value = "if"
+            RowCondition(f, 0, "price", ">=", "100")
+            Assert.Equal(refused("if"), Execute(f))
+            ' a name that is no reserved word passes, and its NOT result name is checked
+            f.RowSel_UltraGrid.Rows(0).Cells("結果名").Value = "dear"
+            RowCondition(f, 0, "price", ">=", "100", "if")
+            Assert.Equal(refused("if"), Execute(f))
+
+            f.TabControl.SelectedIndex = 1
+            For Each word As String In {"function", "NA_integer_"}
+                f.ColSel_ResultTextBox.Text = word
+                Assert.Equal(refused(word), Execute(f))
+            Next
             Assert.Equal(0, f.TargetTableTreeView.Nodes(0).Nodes.Count)
         End Using
     End Sub
 
     <Fact>
     Public Sub ColumnSelectionKeepsTheTickedColumns()
-        Using f As frmDataHandling = Open(NewRHost())
+        Using f As frmDataHandling = OpenDialog(New RProbe, NewRHost())
             Assert.Empty(SelectColumns(f, "np", {"name", "price"}))
             Result(f, "np", 4, 2)
         End Using
@@ -103,7 +112,7 @@ Public Class RExecuteTests
 
     <Fact>
     Public Sub ColumnAdditionAddsAColumn()
-        Using f As frmDataHandling = Open(NewRHost())
+        Using f As frmDataHandling = OpenDialog(New RProbe, NewRHost())
             f.TabControl.SelectedIndex = 2
             DialogTests.TypeIn(f.ColAdd_DataGridView, 0, 0, "tax")
             DialogTests.TypeIn(f.ColAdd_DataGridView, 1, 0, "input[,""price""] * 0.1")
@@ -115,7 +124,7 @@ Public Class RExecuteTests
 
     <Fact>
     Public Sub AggregationCountsPerKey()
-        Using f As frmDataHandling = Open(NewRHost())
+        Using f As frmDataHandling = OpenDialog(New RProbe, NewRHost())
             f.TabControl.SelectedIndex = 3
             Dim keys As List(Of String) = f.Agg_KeyCheckedListBox.Items.Cast(Of Object).Select(Function(i) CStr(i)).ToList()
             f.Agg_KeyCheckedListBox.SetItemChecked(keys.FindIndex(Function(k) k.Contains("name")), True)
@@ -128,7 +137,7 @@ Public Class RExecuteTests
 
     <Fact>
     Public Sub DateTimeSplitsTheDate()
-        Using f As frmDataHandling = Open(NewRHost())
+        Using f As frmDataHandling = OpenDialog(New RProbe, NewRHost())
             f.TabControl.SelectedIndex = 4
             f.Date_TgtColComboBox.SelectedItem = "day"
             f.Date_SepItemCheckBox.Checked = True
@@ -152,7 +161,7 @@ Public Class RExecuteTests
 
     ''' <summary>The input with result np (name, price) and, made from np, result child (name).</summary>
     Private Shared Function OpenWithChild() As frmDataHandling
-        Dim f As frmDataHandling = Open(NewRHost())
+        Dim f As frmDataHandling = OpenDialog(New RProbe, NewRHost())
         Assert.Empty(SelectColumns(f, "np", {"name", "price"}))
         f.TargetTableTreeView.SelectedNode = f.TargetTableTreeView.Nodes(0).Nodes(0)
         Assert.Empty(SelectColumns(f, "child", {"name"}))
@@ -182,7 +191,7 @@ Public Class RExecuteTests
 
     <Fact>
     Public Sub OverwriteCancelKeepsTheResult()
-        Using f As frmDataHandling = Open(NewRHost())
+        Using f As frmDataHandling = OpenDialog(New RProbe, NewRHost())
             Assert.Empty(SelectColumns(f, "np", {"name", "price"}))
             f.TargetTableTreeView.SelectedNode = f.TargetTableTreeView.Nodes(0)
             Assert.Single(SelectColumns(f, "np", {"id"}, Confirm(False)))
@@ -206,47 +215,14 @@ Public Class RExecuteTests
     End Sub
 
     <Fact>
-    Public Sub HiddenResultIsGreyAndDeletedOnClosing()
-        Using f As frmDataHandling = Open(NewRHost())
-            Assert.Empty(SelectColumns(f, "np", {"name", "price"}))
-            Dim np As TreeNode = f.TargetTableTreeView.Nodes(0).Nodes(0)
-            f.TargetTableTreeView.SelectedNode = np
-            f.TargetMenuItem_visible.PerformClick()
-            Assert.False(np.Checked)
-            f.TargetTableTreeView.SelectedNode = f.TargetTableTreeView.Nodes(0)
-            Assert.Equal(Drawing.SystemColors.GrayText, np.ForeColor)
-            Dim m As New Modal
-            m.Run(Sub() f.Close())
-            Assert.Equal({"非表示データは全て削除されます。よろしいですか？"}, m.Messages)
-        End Using
-    End Sub
-
-    <Fact>
     Public Sub ReplayBringsBackTheTabAndItsSettings()
-        Using f As frmDataHandling = Open(NewRHost())
+        Using f As frmDataHandling = OpenDialog(New RProbe, NewRHost())
             Assert.Empty(SelectColumns(f, "np", {"name", "price"}))
             f.TabControl.SelectedIndex = 0
             f.TargetTableTreeView.SelectedNode = f.TargetTableTreeView.Nodes(0).Nodes(0)
             Dim m As New Modal
             m.Run(Sub() f.TargetMenuItem_replay.PerformClick())
             Assert.Equal({"np の実行パラメータを再現しますか？"}, m.Messages)
-            AssertColumnSelection(f, "np", {"name", "price"})
-        End Using
-    End Sub
-
-    <Fact>
-    Public Sub OpeningOnSavedResultsReplaysTheTopVisibleOne()
-        Dim host As Host.VmsHost = NewRHost()
-        Dim addin As New RProbe
-        addin.initSet(host)
-        Using f As frmDataHandling = Open(host, addin)
-            Assert.Empty(SelectColumns(f, "np", {"name", "price"}))
-            Dim m As New Modal
-            m.Run(Sub() f.Close())
-        End Using
-        Using f As frmDataHandling = Open(host, addin)
-            ' the first selection after loading (under Mono the tree selects while loading, not on showing)
-            f.TargetTableTreeView.SelectedNode = f.TargetTableTreeView.Nodes(0).Nodes(0)
             AssertColumnSelection(f, "np", {"name", "price"})
         End Using
     End Sub

@@ -61,22 +61,23 @@ Public Class RSaveTests
     End Sub
 
     ''' <summary>
-    ''' A dialog session of the R variant: result cs (columns id and price of sales) and, when
-    ''' hideSecond, a second result cs2 that the user hides; then Close (the question answered
-    ''' Yes with "don't show again"). The messages of the close.
+    ''' A dialog session of the R variant: result cs (every column but name of the root rootIndex)
+    ''' and, when hideSecond, a second result cs2 that the user hides from the tree's menu; then
+    ''' Close (the question answered Yes with "don't show again"). The messages of the close.
     ''' </summary>
-    Private Shared Function SavedR(ByVal host As Host.VmsHost, ByVal hideSecond As Boolean) As List(Of String)
-        Dim start As New RProbe
-        start.initSet(host)
-        Assert.True(start.loadObject(host))
-        Using f As frmDataHandling = start.Form
-            f.Show()
-            Dim root As TreeNode = f.TargetTableTreeView.Nodes(0)
+    Private Shared Function SavedR(ByVal host As Host.VmsHost, ByVal hideSecond As Boolean, Optional ByVal rootIndex As Integer = 0) As List(Of String)
+        Using f As frmDataHandling = OpenDialog(New RProbe, host)
+            Dim root As TreeNode = f.TargetTableTreeView.Nodes(rootIndex)
+            f.TargetTableTreeView.SelectedNode = root
             SelectColumns(f, "cs")
             If hideSecond Then
                 f.TargetTableTreeView.SelectedNode = root
                 SelectColumns(f, "cs2")
-                root.Nodes(1).Checked = False
+                f.TargetTableTreeView.SelectedNode = root.Nodes(1)
+                f.TargetMenuItem_visible.PerformClick()
+                f.TargetTableTreeView.SelectedNode = root
+                Assert.False(root.Nodes(1).Checked)
+                Assert.Equal(Drawing.SystemColors.GrayText, root.Nodes(1).ForeColor)
             End If
             Dim m As New Modal(AddressOf YesNoAgain)
             m.Run(Sub() f.CloseButton.PerformClick())
@@ -135,29 +136,32 @@ Public Class RSaveTests
         Dim host As Host.VmsHost = RHost()
         SavedR(host, True)
 
-        Dim start As New RProbe
-        start.initSet(host)
-        Assert.True(start.loadObject(host))
-        Using f As frmDataHandling = start.Form
-            f.Show()
+        Using f As frmDataHandling = OpenDialog(New RProbe, host)
             Dim root As TreeNode = f.TargetTableTreeView.Nodes(0)
             Assert.Equal("sales.sales", root.Text)
             Assert.Equal({"cs", "cs2"}, root.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
             Assert.Equal({True, False}, root.Nodes.Cast(Of TreeNode).Select(Function(n) n.Checked))
 
-            ' the saved result is read back from R (the first selection replays the top result)
+            ' the saved result is read back from R, and the first selection after loading replays
+            ' the top visible result: its tab and saved settings (under Mono the tree selects while
+            ' loading, not on showing)
+            Dim replayed = Sub()
+                               Assert.Equal(1, f.TabControl.SelectedIndex)
+                               Assert.Equal("cs", f.ColSel_ResultTextBox.Text)
+                               Assert.Equal({True, False, True}, Enumerable.Range(0, 3).Select(Function(i) CBool(f.ColSel_DataGridView(0, i).Value)))
+                           End Sub
             f.TargetTableTreeView.SelectedNode = Nothing
             f.TargetTableTreeView.SelectedNode = root
+            replayed()
             f.TargetTableTreeView.SelectedNode = root.Nodes(0)
             Assert.Equal("3 行", f.DataInfoRowLabel.Text)
             Assert.Equal("2 列", f.DataInfoColLabel.Text)
-            ' the saved scripts and settings: replaying the result brings its tab back
+            ' replaying from the menu brings the saved scripts and settings back too
+            f.TabControl.SelectedIndex = 0
             Dim m As New Modal
             m.Run(Sub() f.TargetMenuItem_replay.PerformClick())
             Assert.Equal({"cs の実行パラメータを再現しますか？"}, m.Messages)
-            Assert.Equal(1, f.TabControl.SelectedIndex)
-            Assert.Equal("cs", f.ColSel_ResultTextBox.Text)
-            Assert.Equal({True, False, True}, Enumerable.Range(0, 3).Select(Function(i) CBool(f.ColSel_DataGridView(0, i).Value)))
+            replayed()
         End Using
     End Sub
 
@@ -170,8 +174,7 @@ Public Class RSaveTests
         Dim session As String = Path.Combine(host.systemUserRoot, "RSession", "1", ".RData")
 
         Dim start As New RProbe
-        start.initSet(host)
-        Assert.True(start.loadObject(host))
+        Assert.NotNull(OpenDialog(start, host, show:=False))
         start.forgetResult(host)
         Assert.False(File.Exists(output))
         Assert.False(File.Exists(rdata))
@@ -187,21 +190,32 @@ Public Class RSaveTests
                                       "load(commandArgs(TRUE)[3]); cat(a, identical(r, vrp2$cs))",
                                       Path.Combine(dir, "main.R"), rdata, session))
         start.Form.Dispose()
+
+        ' beside it an input of two data frames: the source binds one input per data frame as the
+        ' dialog numbers them (input1 sales, input2 shops, input3 staff); the result is of staff
+        host = New Host.VmsHost(TestDb.NewFolder(), 1, "dh")
+        RRun("vrp1 <- list(sales = data.frame(id = 1:3, name = c('a', 'b', 'c'))); " &
+             "vrp2 <- list(shops = data.frame(id = 1:2, name = c('x', 'y')), staff = data.frame(id = 4:6, name = c('p', 'q', 'r'), age = c(30, 41, 25))); " &
+             "save(vrp1, vrp2, file = commandArgs(TRUE)[1])", REnv1(host))
+        AddRDataParent(host, 2, "sales", 1, "sales")
+        AddRDataParent(host, 3, "multi", 2, Nothing)
+        SavedR(host, False, 2)
+        start = New RProbe
+        Assert.NotNull(OpenDialog(start, host, show:=False))
+        Assert.True(start.RunMenu("Rソースエクスポート"))
+        Assert.Equal("TRUE 3 2", RRun("source(commandArgs(TRUE)[1]); load(commandArgs(TRUE)[2]); cat(identical(cs, output), dim(output))",
+                                      Path.Combine(host.systemUserRoot, "RSource", "vdmNode1", "main.R"), Path.ChangeExtension(host.getOutputVdtFile(0), ".RData")))
+        start.Form.Dispose()
     End Sub
 
     <Fact>
     Public Sub HostScriptVariantHandsTheHostTheMergedScript()
-        RModCommon.isForR = False
         Dim host As New EngineHost(TestDb.NewFolder())
         Dim csv As String = Path.Combine(host.WorkFolder, "sales.csv")
         File.WriteAllText(csv, "id,name,price" & vbLf & "1,apple,120.5" & vbLf & "2,orange,80" & vbLf & "3,apple,150" & vbLf)
         Dim input As String = host.addParent(2, "sales", csv)
 
-        Dim start As New HostProbe
-        start.initSet(host)
-        Assert.True(start.loadObject(host))
-        Using f As frmDataHandling = start.Form
-            f.Show()
+        Using f As frmDataHandling = OpenDialog(New HostProbe, host)
             SelectColumns(f, "cs")
             f.CloseButton.PerformClick()
         End Using
@@ -213,9 +227,8 @@ Public Class RSaveTests
         Assert.Contains("cs = table(""id"",""price"");", main)
         Assert.DoesNotContain(main, Function(l) l.Contains("dump_to_file"))
 
-        start = New HostProbe
-        start.initSet(host)
-        Assert.True(start.loadObject(host))
+        Dim start As New HostProbe
+        Assert.NotNull(OpenDialog(start, host, show:=False))
         Assert.True(Run(start))
         start.Form.Dispose()
         Dim log As String = File.ReadAllText(host.LogFile)

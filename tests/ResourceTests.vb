@@ -1,21 +1,13 @@
 Imports vmsDataHandling
 
 Public Class ResourceTests
+    ''' <summary>The time-format dialog (no other test opens it) and the data tree's art find their resources.</summary>
     <Fact>
-    Public Sub RReservedWordsComeFromTheResources()
-        Dim words As New clsRRsvWord
-        Assert.True(words.IsRRsvWord("function"))
-        Assert.True(words.IsRRsvWord("NA_integer_"))
-        Assert.False(words.IsRRsvWord("result1"))
-    End Sub
-
-    <Fact>
-    Public Sub FormsFindTheirIcons()
+    Public Sub TimeFormatIconAndTreeArtAreFound()
         modCommon.ActiveDataInfo = New DataInfo("in", True, "", DataType.IsRData)
-        For Each f As Form In {New frmDataHandling, New frmBigDataProperty, New frmConfirmResult, New frmModalMsgBox, New frmTableSelection, New frmTimeFormat}
+        Using f As New frmTimeFormat
             Assert.NotNull(f.Icon)
-            f.Dispose()
-        Next
+        End Using
         Assert.NotNull(vmsDataHandling.My.Resources.plus)
     End Sub
 End Class

@@ -33,15 +33,13 @@ Public Class ViewerTests
 
     <Fact>
     Public Sub OpeningTheDialogStartsTheViewerWithEveryInput()
-        RModCommon.isForR = False
         Dim host As New Host.VmsHost(TestDb.NewFolder(), 1, "dh")
         Dim data As String = Path.Combine(host.WorkFolder, "data.csv")
         File.WriteAllText(data, "id,price" & vbLf & "1,120.5" & vbLf)
         Dim sales As String = host.addParent(2, "sales", data)
         Dim stock As String = host.addParent(3, "stock", data)
-        Dim addin As New clsStartVmsDataHandling
-        addin.initSet(host)
-        Assert.True(addin.loadObject(host))
+        Dim addin As New HostProbe
+        Assert.NotNull(OpenDialog(addin, host, show:=False))
         Try
             Dim m As New Modal
             m.Run(Sub() addin.show())
@@ -59,9 +57,8 @@ Public Class ViewerTests
     Public Sub AddedHiddenAndClosedResultsAreSentToTheViewer()
         Dim host As New Host.VmsHost(TestDb.NewFolder(), 1, "dh")
         AddRDataInput(host, "sales", "sales", "data.frame(id = 1:3, price = c(120.5, 80, 150))")
-        Dim addin As New clsStartRDataHandling
-        addin.initSet(host)
-        Assert.True(addin.loadObject(host))
+        Dim addin As New RProbe
+        Assert.NotNull(OpenDialog(addin, host, show:=False))
         Dim resultFile As String = Nothing
         Dim m As New Modal(Sub(f As Form)
                                Dim dlg As frmDataHandling = TryCast(f, frmDataHandling)
@@ -71,9 +68,7 @@ Public Class ViewerTests
                                    dlg.ColSel_DataGridView(0, 0).Value = True
                                    dlg.ColSel_ResultTextBox.Text = "ids"
                                    dlg.NewExeButton.PerformClick()
-                                   Dim results As Specialized.OrderedDictionary = GetType(frmDataHandling).GetField("name2OutputDataInfo",
-                                       Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(dlg)
-                                   Dim result As DataInfo = results("ids")
+                                   Dim result As DataInfo = OutputInfo(dlg, "ids")
                                    resultFile = result.DataPath
                                    ViewerLog(host, "Add")
                                    result.Node.Checked = False

@@ -295,7 +295,7 @@ Public Class clsRowSelection
                 checkResultName = False
                 Exit Function
             ElseIf (modCommon.ActiveDataInfo.Type = DataType.IsRData) AndAlso
-                    (CallRevWord(strResult) Or (Strings.StrComp(strResult, "VRPOriginalInput") = 0)) Then
+                    (CallRRevWord(strResult) Or (Strings.StrComp(strResult, "VRPOriginalInput") = 0)) Then
                 MsgBoxExclaModal("結果名「" + strResult + "」は予約語のため使用できません。")
                 checkResultName = False
                 Exit Function
@@ -341,7 +341,7 @@ Public Class clsRowSelection
                     checkResultName = False
                     Exit Function
                 ElseIf (modCommon.ActiveDataInfo.Type = DataType.IsRData) AndAlso
-                        (CallRevWord(strNot) Or (Strings.StrComp(strNot, "VRPOriginalInput") = 0)) Then
+                        (CallRRevWord(strNot) Or (Strings.StrComp(strNot, "VRPOriginalInput") = 0)) Then
                     MsgBoxExclaModal("結果名「" + strNot + "」は予約語のため使用できません。")
                     checkResultName = False
                     Exit Function

@@ -75,6 +75,8 @@ Partial Public Class frmDataHandling
 
         Dim scriptIn As String = Nothing
         Dim scriptOut As String = Nothing
+        Dim result() As String
+        Dim errMsg As String = String.Empty
         Dim dataInfoType As DataType
 
         runByOne = False
@@ -144,8 +146,43 @@ Partial Public Class frmDataHandling
                     End If
                 End If
             Next
-            If Not removeEmptyResults(dcmd) Then GoTo ExitLabel
+            ' result collects the keys of outputs whose file was not produced. They are removed in
+            ' a second pass so that dcmd is not changed while it is walked by index.
+            ReDim result(dcmd.Count - 1)
             Dim key As String
+            For i = 0 To dcmd.Count - 1
+                key = CType(dcmd.Keys(i), String)
+                If System.IO.File.Exists(CType(dcmd.Item(key), String)) = False Then
+                    If errMsg IsNot String.Empty Then
+                        errMsg &= ","
+                    End If
+                    errMsg &= key
+                    result(i) = key
+                Else
+                    result(i) = Nothing
+                End If
+            Next
+            For i = 0 To result.Count - 1
+                If result(i) IsNot Nothing Then
+                    dcmd.Remove(result(i))
+                End If
+            Next
+            ' A single output gets one message. With several outputs, only the empty ones are
+            ' named, and the run continues unless all are empty.
+            If result.Count = 1 Then
+                'output result file
+                If dcmd.Count = 0 Then
+                    MsgBoxInfoModal("実行結果が空のデータです。")
+                    GoTo ExitLabel
+                End If
+            Else
+                If (dcmd.Count = 0) Then
+                    MsgBoxInfoModal("実行結果が全て空のデータです。")
+                    GoTo ExitLabel
+                ElseIf errMsg IsNot String.Empty Then
+                    MsgBoxInfoModal("実行結果 " & errMsg & " が空のデータです。")
+                End If
+            End If
 
             Dim count As Integer = dcmd.Count - 1
             For i = 0 To dcmd.Count - 1
@@ -257,8 +294,7 @@ ExitLabel:
                     GoTo ExitLabel
                 End If
             Next
-            ' An empty result gets no .vdt; it is left out with the same messages.
-            If Not removeEmptyResults(dcmd, sngList) Then GoTo ExitLabel
+
 
             Dim count As Integer = dcmd.Count - 1
             For i = 0 To dcmd.Count - 1
@@ -437,58 +473,6 @@ ExitLabel:
         searchViewData = True
 ExitLabel:
     End Function
-    ''' <summary>
-    ''' Drops the outputs whose file was not made (an empty result), with the form's messages.
-    ''' Returns False when nothing is left. sngList, when given, runs parallel to dcmd.
-    ''' </summary>
-    Private Function removeEmptyResults(ByVal dcmd As OrderedDictionary, Optional ByVal sngList As ArrayList = Nothing) As Boolean
-        Dim result() As String
-        Dim errMsg As String = String.Empty
-        ' result collects the keys of outputs whose file was not produced. They are removed in
-        ' a second pass so that dcmd is not changed while it is walked by index.
-        ReDim result(dcmd.Count - 1)
-        Dim key As String
-        For i = 0 To dcmd.Count - 1
-            key = CType(dcmd.Keys(i), String)
-            If System.IO.File.Exists(CType(dcmd.Item(key), String)) = False Then
-                If errMsg IsNot String.Empty Then
-                    errMsg &= ","
-                End If
-                errMsg &= key
-                result(i) = key
-            Else
-                result(i) = Nothing
-            End If
-        Next
-        If sngList IsNot Nothing Then
-            For i = result.Count - 1 To 0 Step -1
-                If result(i) IsNot Nothing Then sngList.RemoveAt(i)
-            Next
-        End If
-        For i = 0 To result.Count - 1
-            If result(i) IsNot Nothing Then
-                dcmd.Remove(result(i))
-            End If
-        Next
-        ' A single output gets one message. With several outputs, only the empty ones are
-        ' named, and the run continues unless all are empty.
-        If result.Count = 1 Then
-            'output result file
-            If dcmd.Count = 0 Then
-                MsgBoxInfoModal("実行結果が空のデータです。")
-                Return False
-            End If
-        Else
-            If (dcmd.Count = 0) Then
-                MsgBoxInfoModal("実行結果が全て空のデータです。")
-                Return False
-            ElseIf errMsg IsNot String.Empty Then
-                MsgBoxInfoModal("実行結果 " & errMsg & " が空のデータです。")
-            End If
-        End If
-        Return True
-    End Function
-
     ''' <summary>
     ''' This is true when any input is BigData.
     ''' </summary>

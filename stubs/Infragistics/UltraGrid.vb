@@ -210,14 +210,8 @@ Namespace Infragistics.Win.UltraWinGrid
             Dim cols As UltraGridColumn() = ShownColumns(data.Band)
             If depth > 0 Then lines.Add(New Line With {.Cols = cols, .Depth = depth})
             Dim rows As IEnumerable(Of UltraGridRow) = data.List.Select(Function(d) RowOf(d))
-            Dim sc As UltraGridColumn = band.Columns.List.Find(Function(c) c.SortIndicator = SortIndicator.Ascending Or c.SortIndicator = SortIndicator.Descending)
-            If sc IsNot Nothing AndAlso cols.Contains(sc) Then
-                If sc.SortIndicator = SortIndicator.Ascending Then
-                    rows = rows.OrderBy(Function(r) r.DataRow(sc.Key), New ValueComparer)
-                Else
-                    rows = rows.OrderByDescending(Function(r) r.DataRow(sc.Key), New ValueComparer)
-                End If
-            End If
+            Dim sc As UltraGridColumn = band.Columns.List.Find(Function(c) c.SortIndicator = SortIndicator.Ascending)
+            If sc IsNot Nothing AndAlso cols.Contains(sc) Then rows = rows.OrderBy(Function(r) r.DataRow(sc.Key), New ValueComparer)
             For Each r As UltraGridRow In rows.ToList()
                 lines.Add(New Line With {.Row = r, .Cols = cols, .Depth = depth})
                 If r.Expanded Then

@@ -8,9 +8,7 @@ Namespace Infragistics.Win.UltraWinGrid
 
     Public Enum Activation
         AllowEdit
-        ActivateOnly
         NoEdit
-        Disabled
     End Enum
 
     Public Enum ColumnStyle
@@ -33,7 +31,6 @@ Namespace Infragistics.Win.UltraWinGrid
         [Default]
         None
         Ascending
-        Descending
     End Enum
 
     Public Enum PerformAutoSizeType
@@ -206,13 +203,13 @@ Namespace Infragistics.Win.UltraWinGrid
             End Set
         End Property
 
-        ''' <summary>Ascending or Descending sorts the band's rows by this column; setting it clears the others.</summary>
+        ''' <summary>Ascending sorts the band's rows by this column; setting it clears the others.</summary>
         Public Property SortIndicator As SortIndicator
             Get
                 Return sortInd
             End Get
             Set(value As SortIndicator)
-                If value = SortIndicator.Ascending Or value = SortIndicator.Descending Then
+                If value = SortIndicator.Ascending Then
                     For Each c As UltraGridColumn In Band.Columns.List
                         c.sortInd = SortIndicator.None
                     Next

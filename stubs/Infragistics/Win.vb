@@ -20,7 +20,6 @@ Namespace Infragistics.Win
     Public Enum VAlign
         [Default]
         Top
-        Middle
         Bottom
     End Enum
 
@@ -34,7 +33,6 @@ Namespace Infragistics.Win
     Public Enum Alpha
         [Default]
         Opaque
-        Transparent
     End Enum
 
     ''' <summary>Colours and alignment of a grid part; the grid uses the colours and alignment.</summary>

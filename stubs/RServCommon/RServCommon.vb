@@ -7,14 +7,12 @@ Imports System.Text
 
 Namespace RServCommon
 
-    ''' <summary>Outcome of one R call: success, and R's error message on failure.</summary>
+    ''' <summary>Outcome of one R call: whether it succeeded.</summary>
     Public Class RCallResult
         Public ReadOnly Property Succeeded As Boolean
-        Public ReadOnly Property Message As String
 
-        Public Sub New(ByVal succeeded As Boolean, ByVal message As String)
+        Public Sub New(ByVal succeeded As Boolean)
             Me.Succeeded = succeeded
-            Me.Message = message
         End Sub
     End Class
 

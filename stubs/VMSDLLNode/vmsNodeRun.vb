@@ -1,6 +1,6 @@
 ' Stand-in for the host's native import runner (VMSDLLNode.vmsNodeRun), which runs a function of a
 ' native DLL in a server process. Nothing native runs here: each call is recorded in the host log
-' (the host's printMsgToVMS, or the console without a host) and the run reports that nothing was
+' (the host's printMsgToVMS) and the run reports that nothing was
 ' imported (result 0 with no data set: the result values come back 0).
 Namespace VMSDLLNode
 
@@ -8,16 +8,12 @@ Namespace VMSDLLNode
         Private m_host As Object
         Private m_finished As String
 
-        Public Sub New(Optional ByVal host As Object = Nothing)
+        Public Sub New(ByVal host As Object)
             m_host = host
         End Sub
 
         Private Sub log(ByVal msg As String)
-            If m_host Is Nothing Then
-                Console.WriteLine("[vmsNodeRun] " & msg)
-            Else
-                m_host.printMsgToVMS("[vmsNodeRun] " & msg)
-            End If
+            m_host.printMsgToVMS("[vmsNodeRun] " & msg)
         End Sub
 
         ''' <summary>There is no server window: IntPtr.Zero.</summary>

@@ -63,13 +63,13 @@ Namespace VRPCore
         Public Function runScript(ByVal script As String, ByVal rObjName As String, ByVal silent As Boolean) As RCallResult
             Dim out As String() = Nothing
             Dim msg As String = ""
-            If Not ensureConnected() Then Return New RCallResult(False, "no R session")
+            If Not ensureConnected() Then Return New RCallResult(False)
             Dim ok As Boolean = callR(m_envID, script, "run", out, msg)
             If Not ok Then
                 VRPLog.file.errLn("R error (" & rObjName & "): " & msg)
                 If Not silent Then MessageBox.Show(msg, "R", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             End If
-            Return New RCallResult(ok, msg)
+            Return New RCallResult(ok)
         End Function
 
         ''' <summary>The value of the script's last expression as logicals; {False} on failure.</summary>

@@ -2,6 +2,7 @@
 ' project-flow export, here the R source of one data-handling icon).
 Imports System.Collections.Generic
 Imports System.IO
+Imports System.Linq
 Imports System.Text
 Imports System.Text.RegularExpressions
 
@@ -23,8 +24,8 @@ Namespace VRPCore
 
         ''' <summary>
         ''' Writes main.R and vrp.R into &lt;systemUserRoot&gt;/RSource/vdmNode&lt;key&gt;: main.R loads the
-        ''' inputs' R environment, binds the inputs as the step expects them (input, VRPOriginalInput;
-        ''' numbered from 1 when there are several) and runs the icon's definition (定義).
+        ''' inputs' R environment, binds the inputs as the dialog gives them (input, VRPOriginalInput;
+        ''' one per data frame, numbered from 1 when there are several) and runs the icon's definition (定義).
         ''' </summary>
         Public Function ExportPrjFlowToRScript(ByVal vmsObj As Object, ByRef dirPath As String) As Boolean
             Try
@@ -45,17 +46,14 @@ Namespace VRPCore
                 Dim sb As New StringBuilder()
                 sb.AppendLine("# R source of data-handling icon " & key & ", exported " & DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss"))
                 sb.AppendLine("source(" & RUtils.rString(dir & "/vrp.R") & ")")
-                Dim envLoaded As Long = 0
-                For i As Integer = 0 To addonCode - 1
-                    Dim env As Long, rid As Integer, name As String = ""
-                    If Not RUtils.readRData(inputs(i), env, rid, name) Then Return False
-                    If env <> envLoaded Then
-                        sb.AppendLine("load(" & RUtils.rString(RUtils.stateFile(userRoot, env)) & ")")
-                        envLoaded = env
-                    End If
-                    Dim suffix As String = If(addonCode > 1, (i + 1).ToString(), "")
-                    Dim frame As String = If(name = "", "1", RUtils.rString(name))
-                    sb.AppendLine("input" & suffix & " <- vrp" & rid & "[[" & frame & "]]")
+                ' The inputs as the dialog lists them: one per data frame (realizeRObjByVdt), numbered
+                ' from 1 when there are several in all.
+                Dim env As Long, rids() As Integer = Nothing, frames() As String = Nothing, valid() As Boolean = Nothing
+                If Not New RUtils(vmsObj).realizeRObjByVdt(inputs.Take(addonCode).ToArray(), env, rids, frames, valid) Then Return False
+                sb.AppendLine("load(" & RUtils.rString(RUtils.stateFile(userRoot, env)) & ")")
+                For i As Integer = 0 To frames.Length - 1
+                    Dim suffix As String = If(frames.Length > 1, (i + 1).ToString(), "")
+                    sb.AppendLine("input" & suffix & " <- vrp" & rids(i) & "[[" & RUtils.rString(frames(i)) & "]]")
                     sb.AppendLine("VRPOriginalInput" & suffix & " <- input" & suffix)
                 Next
                 ' The step appends its results to its own list vrp<RID>, which starts empty.
