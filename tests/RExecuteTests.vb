@@ -46,7 +46,7 @@ Public Class RExecuteTests
     End Sub
 
     ''' <summary>Row selection of result row r: column, operator, target; the NOT name when given.</summary>
-    Private Shared Sub RowCondition(ByVal f As frmDataHandling, ByVal r As Integer, ByVal col As String, ByVal op As String,
+    Friend Shared Sub RowCondition(ByVal f As frmDataHandling, ByVal r As Integer, ByVal col As String, ByVal op As String,
                                     ByVal target As String, Optional ByVal notName As String = Nothing)
         Dim cond As UltraGridRow = f.RowSel_UltraGrid.Rows(r).ChildBands(0).Rows(0)
         cond.Cells("列名").Value = col
@@ -70,13 +70,14 @@ Public Class RExecuteTests
     End Sub
 
     <Fact>
-    Public Sub EmptyResultIsAddedWithoutAFile()
+    Public Sub EmptyResultIsAddedWithItsFileAndNoRows()
         Using f As frmDataHandling = OpenDialog(New RProbe, NewRHost())
             f.RowSel_UltraGrid.Rows(0).Cells("結果名").Value = "none"
             RowCondition(f, 0, "price", ">", "1000")
             Assert.Empty(Execute(f))
             Assert.Equal({"none"}, f.TargetTableTreeView.Nodes(0).Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
-            Assert.False(OutputInfo(f, "none").ExistVdt)
+            Assert.True(OutputInfo(f, "none").ExistVdt)
+            Result(f, "none", 0, 4)
         End Using
     End Sub
 

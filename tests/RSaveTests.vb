@@ -62,10 +62,12 @@ Public Class RSaveTests
 
     ''' <summary>
     ''' A dialog session of the R variant: result cs (every column but name of the root rootIndex)
-    ''' and, when hideSecond, a second result cs2 that the user hides from the tree's menu; then
-    ''' Close (the question answered Yes with "don't show again"). The messages of the close.
+    ''' and, when hideSecond, a second result cs2 that the user hides from the tree's menu, and an
+    ''' empty result none (price > 1000, which no row meets) when withEmpty; then Close (the question
+    ''' answered Yes with "don't show again"). The messages of the close.
     ''' </summary>
-    Private Shared Function SavedR(ByVal host As Host.VmsHost, ByVal hideSecond As Boolean, Optional ByVal rootIndex As Integer = 0) As List(Of String)
+    Private Shared Function SavedR(ByVal host As Host.VmsHost, ByVal hideSecond As Boolean, Optional ByVal rootIndex As Integer = 0,
+                                   Optional ByVal withEmpty As Boolean = False) As List(Of String)
         Using f As frmDataHandling = OpenDialog(New RProbe, host)
             Dim root As TreeNode = f.TargetTableTreeView.Nodes(rootIndex)
             f.TargetTableTreeView.SelectedNode = root
@@ -78,6 +80,15 @@ Public Class RSaveTests
                 f.TargetTableTreeView.SelectedNode = root
                 Assert.False(root.Nodes(1).Checked)
                 Assert.Equal(Drawing.SystemColors.GrayText, root.Nodes(1).ForeColor)
+            End If
+            If withEmpty Then
+                f.TargetTableTreeView.SelectedNode = root
+                f.TabControl.SelectedIndex = 0
+                f.RowSel_UltraGrid.Rows(0).Cells("結果名").Value = "none"
+                RExecuteTests.RowCondition(f, 0, "price", ">", "1000")
+                Dim e As New Modal
+                e.Run(Sub() f.NewExeButton.PerformClick())
+                Assert.Empty(e.Messages)
             End If
             Dim m As New Modal(AddressOf YesNoAgain)
             m.Run(Sub() f.CloseButton.PerformClick())
@@ -134,34 +145,34 @@ Public Class RSaveTests
     <Fact>
     Public Sub ReopenBringsTreeResultsAndScriptsBack()
         Dim host As Host.VmsHost = RHost()
-        SavedR(host, True)
+        SavedR(host, True, withEmpty:=True)
 
         Using f As frmDataHandling = OpenDialog(New RProbe, host)
             Dim root As TreeNode = f.TargetTableTreeView.Nodes(0)
             Assert.Equal("sales.sales", root.Text)
-            Assert.Equal({"cs", "cs2"}, root.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
-            Assert.Equal({True, False}, root.Nodes.Cast(Of TreeNode).Select(Function(n) n.Checked))
+            Assert.Equal({"cs", "cs2", "none"}, root.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
+            Assert.Equal({True, False, True}, root.Nodes.Cast(Of TreeNode).Select(Function(n) n.Checked))
 
-            ' the saved result is read back from R, and the first selection after loading replays
-            ' the top visible result: its tab and saved settings (under Mono the tree selects while
-            ' loading, not on showing)
-            Dim replayed = Sub()
-                               Assert.Equal(1, f.TabControl.SelectedIndex)
-                               Assert.Equal("cs", f.ColSel_ResultTextBox.Text)
-                               Assert.Equal({True, False, True}, Enumerable.Range(0, 3).Select(Function(i) CBool(f.ColSel_DataGridView(0, i).Value)))
-                           End Sub
+            ' the first selection after loading replays the top visible result, the last one: the
+            ' empty none, on the row-selection tab (under Mono the tree selects while loading, not on showing)
             f.TargetTableTreeView.SelectedNode = Nothing
             f.TargetTableTreeView.SelectedNode = root
-            replayed()
+            Assert.Equal(0, f.TabControl.SelectedIndex)
+            Assert.Equal("none", f.RowSel_UltraGrid.Rows(0).Cells("結果名").Value)
+            ' the saved results are read back from R: the empty one kept its output and has no rows
+            f.TargetTableTreeView.SelectedNode = root.Nodes(2)
+            Assert.Equal("0 行", f.DataInfoRowLabel.Text)
+            Assert.Equal("3 列", f.DataInfoColLabel.Text)
             f.TargetTableTreeView.SelectedNode = root.Nodes(0)
             Assert.Equal("3 行", f.DataInfoRowLabel.Text)
             Assert.Equal("2 列", f.DataInfoColLabel.Text)
             ' replaying from the menu brings the saved scripts and settings back too
-            f.TabControl.SelectedIndex = 0
             Dim m As New Modal
             m.Run(Sub() f.TargetMenuItem_replay.PerformClick())
             Assert.Equal({"cs の実行パラメータを再現しますか？"}, m.Messages)
-            replayed()
+            Assert.Equal(1, f.TabControl.SelectedIndex)
+            Assert.Equal("cs", f.ColSel_ResultTextBox.Text)
+            Assert.Equal({True, False, True}, Enumerable.Range(0, 3).Select(Function(i) CBool(f.ColSel_DataGridView(0, i).Value)))
         End Using
     End Sub
 

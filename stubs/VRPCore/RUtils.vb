@@ -156,14 +156,12 @@ Namespace VRPCore
         End Function
 
         ''' <summary>
-        ''' Writes the R-data file of data frame name in vrp&lt;rID&gt;; an empty frame gives no file
-        ''' (as the host's dump of an empty result).
+        ''' Writes the R-data file of data frame name in vrp&lt;rID&gt;, a frame with no rows as any other.
         ''' </summary>
         Public Function makeVdtForR(ByVal rEnvID As Long, ByVal rID As Integer, ByVal name As String, ByVal vdtPath As String) As Boolean
             If rEnvID <> 0 Then m_envID = rEnvID
             Dim out As String() = query("if (vrp.exists(" & rID & ", " & rString(name) & ")) nrow(vrp" & rID & "[[" & rString(name) & "]]) else -1")
             If out Is Nothing OrElse out.Length = 0 OrElse out(0) = "-1" Then Return False
-            If out(0) = "0" Then Return True
             File.WriteAllText(vdtPath, "vrpparameter,vrpvalue" & vbLf & "REnvID," & m_envID & vbLf &
                               "RID," & rID & vbLf & "name," & name & vbLf, New UTF8Encoding(False))
             Return True
