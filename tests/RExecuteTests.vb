@@ -20,7 +20,7 @@ Public Class RExecuteTests
     End Function
 
     ''' <summary>Execute as the user clicks it; the texts of the dialogs it opened.</summary>
-    Private Shared Function Execute(ByVal f As frmDataHandling, Optional ByVal m As Modal = Nothing) As List(Of String)
+    Friend Shared Function Execute(ByVal f As frmDataHandling, Optional ByVal m As Modal = Nothing) As List(Of String)
         m = If(m, New Modal)
         m.Run(Sub() f.NewExeButton.PerformClick())
         Return m.Messages

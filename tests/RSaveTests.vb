@@ -48,9 +48,7 @@ Public Class RSaveTests
             f.ColSel_DataGridView(0, i).Value = (f.ColSel_DataGridView(1, i).Value.ToString() <> "name")
         Next
         f.ColSel_ResultTextBox.Text = result
-        Dim m As New Modal
-        m.Run(Sub() f.NewExeButton.PerformClick())
-        Assert.Empty(m.Messages)
+        Assert.Empty(RExecuteTests.Execute(f))
     End Sub
 
     ''' <summary>Ticks "don't show again" and answers Yes.</summary>
@@ -86,9 +84,7 @@ Public Class RSaveTests
                 f.TabControl.SelectedIndex = 0
                 f.RowSel_UltraGrid.Rows(0).Cells("結果名").Value = "none"
                 RExecuteTests.RowCondition(f, 0, "price", ">", "1000")
-                Dim e As New Modal
-                e.Run(Sub() f.NewExeButton.PerformClick())
-                Assert.Empty(e.Messages)
+                Assert.Empty(RExecuteTests.Execute(f))
             End If
             Dim m As New Modal(AddressOf YesNoAgain)
             m.Run(Sub() f.CloseButton.PerformClick())
