@@ -26,4 +26,16 @@ Public Class BigDataPropertyTests
             Assert.Equal(folder, dlg.OutputFolder)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub OkOnTheModalDialogReportsOk()
+        modCommon.m_vmsObj = New Host.VmsHost(TestDb.NewFolder(), 1, "dh")
+        Using dlg As New frmBigDataProperty
+            dlg.loadObject()
+            Dim result As DialogResult
+            Dim modal As New Modal(Sub(f As Form) CType(f, frmBigDataProperty).OKDlgButton.PerformClick())
+            modal.Run(Sub() result = dlg.ShowDialog())
+            Assert.Equal(DialogResult.OK, result)
+        End Using
+    End Sub
 End Class

@@ -74,6 +74,29 @@ Public Class InputTests
     End Sub
 
     <Fact>
+    Public Sub CancelledTableSelectionStartsEmptyAgain()
+        Dim d As String = TestDb.NewFolder()
+        Dim db As New TestDb(d, "create table sales(id int)", "create table items(name text)")
+        modCommon.m_vmsObj = New Host.VmsHost(d, 1, "dh")
+        Dim script As New clsDBScript()
+        script.setInitialize(TestDb.Dsn, "", "", "SQLite3")
+        Dim selected As New List(Of Integer)
+        Dim takeAllAndCancel As Action(Of Form) = Sub(f As Form)
+                                                      Dim sel As frmTableSelection = CType(f, frmTableSelection)
+                                                      selected.Add(sel.TblSel_SelTblListBox.Items.Count)
+                                                      sel.TblSel_SelAllButton.PerformClick()
+                                                      sel.SelTbl_CancelButton.PerformClick()
+                                                  End Sub
+        Using sel As New frmTableSelection
+            ' the user takes every table, then cancels: the next showing starts as this one did
+            For i As Integer = 1 To 2
+                Call New Modal(takeAllAndCancel).Run(Sub() sel.ShowDialog(Nothing, script, Nothing))
+            Next
+        End Using
+        Assert.Equal({0, 0}, selected)
+    End Sub
+
+    <Fact>
     Public Sub RDataGivesOneRootPerDataFrame()
         Dim host As New Host.VmsHost(TestDb.NewFolder(), 1, "r")
         RRun("vrp1 <- list(x = data.frame(a = 1:3), n = 1, y = data.frame(b = 1.5)); vrp2 <- list(z = data.frame(c = 1:2, d = 3:4)); " &

@@ -56,6 +56,15 @@ Public Class StartTests
     End Sub
 
     <Fact>
+    Public Sub SysProcDefKeepsALastLineItCannotCut()
+        Dim ifo As String = Path.Combine(TestDb.NewFolder(), "vdmNode1.noName.ifo")
+        File.WriteAllText(ifo, "出力フォルダ=C:\out", SJIS)
+        Dim header As String = Nothing, detail As String = Nothing
+        Assert.True(New clsStartVmsDataHandling().get_sys_proc_def("detail", "5", "加工", ifo, header, detail))
+        Assert.Equal("##======== Parameter for Process Icon ========" & vbCrLf & "出力フォルダ=C:\out", detail)
+    End Sub
+
+    <Fact>
     Public Sub RSysProcDefKeepsEveryLine()
         Dim header As String = Nothing, detail As String = Nothing
         Assert.True(New clsStartRDataHandling().get_sys_proc_def("detail", "5", "加工", InfoFile(), header, detail))

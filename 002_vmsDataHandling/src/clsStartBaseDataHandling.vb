@@ -44,6 +44,8 @@ Public Class clsStartBaseDataHandling
             If pos >= 0 Then
                 pos = pos + parameter.Length
                 posEnd = msg.IndexOf(ControlChars.CrLf, pos)
+                ' The last line may end without a line break.
+                If posEnd < 0 Then posEnd = msg.Length
                 msg = msg.Substring(pos, posEnd - pos)
             Else
 
@@ -74,6 +76,7 @@ Public Class clsStartBaseDataHandling
 
             If posStart >= 0 Then
                 posEnd = msg.IndexOf(ControlChars.CrLf, posStart)
+                If posEnd < 0 Then Return msg
                 temp = msg.Substring(posStart, posEnd - posStart + ControlChars.CrLf.Length)
                 msg = msg.Replace(temp, "")
             End If

@@ -160,23 +160,22 @@ Public Class clsStartRDataHandling
             If the_type = "detail" Then
 
                 myDetail = "##======== Parameter for Process Icon ========" & vbNewLine
-                ' Replaces every occurrence of the text, including inside longer values such as
-                ' "key=12".
-                myAllInfo = myAllInfo.Replace("key=1", "key=" & myKey)
+                ' Only a whole "key=1" line is replaced, not the text inside longer values such
+                ' as "key=12".
+                myAllInfo = System.Text.RegularExpressions.Regex.Replace(myAllInfo, "^key=1(?=\r?$)", "key=" & myKey, System.Text.RegularExpressions.RegexOptions.Multiline)
                 myAllInfo = replaceLine(myAllInfo, "icon_name", captionName)
                 myAllInfo = replaceLine(myAllInfo, "memo", captionName)
                 myDetail = myDetail & myAllInfo
             End If
 
         Catch ex As Exception
-
+            ' myHeader and myDetail are then empty or partly built.
+            Return False
         Finally
             If Not mySr Is Nothing Then
                 mySr.Close()
             End If
         End Try
-        ' Returns True even when reading fails; myHeader and myDetail are then empty or partly
-        ' built.
         Return True
 
     End Function
@@ -205,10 +204,10 @@ Public Class clsStartRDataHandling
                 If isRData(vmsObj, vdtFiles(0), seq, subSeq) = False Then GoTo DelVdt
 
                 m_RUtils = New VRPCore.RUtils(vmsObj)
-                ' On setup failure this returns before any vdt or RData file is deleted.
+                ' On setup failure the R object stays, but the vdt and RData files are still deleted.
                 If Not m_RUtils.setupRSrvCh() Then
                     VRPCore.VRPLog.file.errLn("setupRSrvCh failed")
-                    Return
+                    GoTo DelVdt
                 End If
 
                 ' Connects only when not already connected. If the connection fails, the vdt files

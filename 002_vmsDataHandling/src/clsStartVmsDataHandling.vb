@@ -131,7 +131,7 @@ Public Class clsStartVmsDataHandling
             If the_type = "detail" Then
 
                 myDetail = "##======== Parameter for Process Icon ========" & vbNewLine
-                myAllInfo = myAllInfo.Replace("key=1", "key=" & myKey)
+                myAllInfo = System.Text.RegularExpressions.Regex.Replace(myAllInfo, "^key=1(?=\r?$)", "key=" & myKey, System.Text.RegularExpressions.RegexOptions.Multiline)
                 myAllInfo = replaceLine(myAllInfo, "icon_name", captionName)
                 myAllInfo = replaceLine(myAllInfo, "memo", captionName)
                 ' These settings lines are dropped from the detail block; only the remaining lines
@@ -148,7 +148,7 @@ Public Class clsStartVmsDataHandling
             End If
 
         Catch ex As Exception
-
+            Return False
         Finally
             If Not mySr Is Nothing Then
                 mySr.Close()

@@ -87,15 +87,14 @@ Public Class frmBigDataProperty
             Exit Sub
         End If
 
-        ' NParallel is updated even if the folder check below keeps the dialog open.
-        NParallel = Convert.ToInt32(NPalNumericUpDown.Value)
-
         If Not BigDataOutputFolder.checkOutputFolder() Then
             Exit Sub
         End If
+        NParallel = Convert.ToInt32(NPalNumericUpDown.Value)
         m_isAuto = BigDataOutputFolder.isAuto
         m_outputFolder = BigDataOutputFolder.outputFolder
 
+        Me.DialogResult = Windows.Forms.DialogResult.OK
         Me.Close()
 
     End Sub

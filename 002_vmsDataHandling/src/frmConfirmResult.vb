@@ -55,7 +55,7 @@ Public Class frmConfirmResult
 
         doExeBtn.Select()
         ' Only the one-argument constructor sets _owner and draws the warning icon. _owner is
-        ' passed on as the owner window.
-        Return ShowDialog(_owner)
+        ' passed on as the owner window; without a window the dialog has no owner.
+        Return ShowDialog(TryCast(_owner, IWin32Window))
     End Function
 End Class

@@ -308,7 +308,7 @@ Partial Public Class frmDataHandling
                 ElseIf key Like "スクリプト*" Then                      '結果スクリプト
 
                     lineNum = CInt(Replace(key, "スクリプト", ""))
-                    scriptStr = Nothing
+                    scriptStr = ""
                     bSptStart = False
 
                     ' Lines before the start marker are skipped and the marker is never stored.
@@ -322,7 +322,10 @@ Partial Public Class frmDataHandling
                             bSptStart = True
                             line = sReader.ReadLine()
 
-                        ElseIf StrComp(line, ifoScriptEd) = 0 Then
+                        End If
+
+                        ' Also right after the start marker, so an empty block stores nothing.
+                        If StrComp(line, ifoScriptEd) = 0 Then
 
                             Exit Do
 
@@ -367,7 +370,7 @@ Partial Public Class frmDataHandling
                 ElseIf key Like "Dスクリプト*" Then                  '削除スクリプト
 
                     lineNum = CInt(Replace(key, "Dスクリプト", ""))
-                    scriptStr = Nothing                                 'クリア
+                    scriptStr = ""                                 'クリア
                     bSptStart = False
 
                     Do While sReader.Peek() >= 0
@@ -379,7 +382,10 @@ Partial Public Class frmDataHandling
                             bSptStart = True
                             line = sReader.ReadLine()
 
-                        ElseIf StrComp(line, ifoScriptEd) = 0 Then
+                        End If
+
+                        ' Also right after the start marker, so an empty block stores nothing.
+                        If StrComp(line, ifoScriptEd) = 0 Then
 
                             Exit Do
 
@@ -620,7 +626,9 @@ Partial Public Class frmDataHandling
                 ' Lines with the big-data header are left out of every block.
                 If line.IndexOf(ifoBigDataHeader) >= 0 Then
                     '削除対象
-                    Continue Do
+                    If sReader.Peek() >= 0 Then Continue Do
+                    ' As the last line it still closes the pending block, adding no text.
+                    line = ""
                 End If
 
                 ' A header line or the last line closes the pending block. The text after the

@@ -74,6 +74,7 @@ Public Class frmModalMsgBox
                     Yes_Button.Visible = True
                     NO_Button.Visible = True
             End Select
+            g.Dispose()
 
             ' TopMost keeps the box above other windows. It centres on Owner when one is set,
             ' otherwise on the screen.

@@ -63,8 +63,8 @@ Public Class frmTableSelection
 
         'Set InitTable
         Dim count As Integer = TblSel_SelTblListBox.Items.Count - 1
-        ' When nothing is selected, count is -1 and this makes a zero-length array. The Next and
-        ' Cancel handlers rely on Length being 0 in that case.
+        ' When nothing is selected, count is -1 and this makes a zero-length array. The Next
+        ' handler relies on Length being 0 in that case.
         ReDim initTableList(count)
         For index = 0 To count
             initTableList(index) = TblSel_SelTblListBox.Items(index)
@@ -166,7 +166,7 @@ Public Class frmTableSelection
 
     Private Sub SelTbl_CancelButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SelTbl_CancelButton.Click
 
-        If (initTableList IsNot Nothing) AndAlso (initTableList.Length > 0) Then
+        If (initTableList IsNot Nothing) Then
             'Removeall invoke Item Move
             TblSel_RmvAllButton_Click(sender, e)
             For Each elements In initTableList

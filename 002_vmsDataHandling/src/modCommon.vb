@@ -196,7 +196,7 @@ Module modCommon
         ' The file is always overwritten and written as Shift-JIS. With ignore0 set, element 0 is
         ' never written.
         Dim st As System.IO.StreamWriter = New System.IO.StreamWriter(textPath, False, System.Text.Encoding.GetEncoding("shift_jis"))
-        If (colName Is Nothing = False Or colName <> "") Then
+        If (colName Is Nothing = False And colName <> "") Then
             st.WriteLine(colName)
         End If
         If (ignore0 = True) Then
@@ -250,7 +250,7 @@ Module modCommon
     Public Function fileCopy(ByVal sourceFile As String, ByRef destFile As String, _
             ByVal append As Boolean) As Boolean
         fileCopy = False
-        Dim s As System.IO.StreamReader, d As System.IO.StreamWriter
+        Dim s As System.IO.StreamReader = Nothing, d As System.IO.StreamWriter = Nothing
         Dim str As String
         Try
             ' Both files are read and written as Shift-JIS. A source in another encoding is read
@@ -271,6 +271,8 @@ Module modCommon
         Catch ex As Exception
             ' Any failure gives False. By then destFile may already have been created or, without
             ' append, emptied.
+            If s IsNot Nothing Then s.Close()
+            If d IsNot Nothing Then d.Close()
             Exit Function
         End Try
         fileCopy = True
@@ -368,8 +370,10 @@ Module modCommon
                     Continue For
                 End If
             End If
-            getIndexKeyOrderedDictionary = orderedDict.Item(key)
-            Exit For
+            If (orderedDict.Keys(i) = key) Then
+                getIndexKeyOrderedDictionary = i
+                Exit For
+            End If
         Next
 
     End Function
@@ -518,6 +522,7 @@ Module modCommon
         ' The forbidden characters include the double quote, the ASCII space and the full-width
         ' space ChrW(12288).
         Dim strSign As String = ".+-*/():^{}&?<>=" & Chr(34) & " ;" & ChrW(12288) & ",\!#%@"
+        ' The line feed and the tab are named \n and \t in the messages.
         Dim strCautionALL As String = "\n"
         Dim strCautionRside As String = "\t"
         Dim strCautionLNumeric As String = "0123456789"
@@ -542,12 +547,12 @@ Module modCommon
                     Exit Function
                 End If
             Next
-            If (InStr(strName, strCautionALL) > 0) Then
+            If (InStr(strName, vbLf) > 0) Then
                 strErr = strCommon & vbCrLf & "記号「" & strCautionALL & "」は名前に使用できません。"
                 isGoodName = False
                 Exit Function
             End If
-            If (InStr(strName, strCautionRside) > 0) Then
+            If (InStr(strName, vbTab) > 0) Then
                 strErr = strCommon & vbCrLf & "記号「" & strCautionRside & "」は名前に使用できません。"
                 isGoodName = False
                 Exit Function
