@@ -19,11 +19,16 @@ Public Class RExecuteTests
         Return host
     End Function
 
+    ''' <summary>A user's action, answering the dialogs it opens; their texts.</summary>
+    Friend Shared Function Answered(ByVal action As Action, Optional ByVal m As Modal = Nothing) As List(Of String)
+        m = If(m, New Modal)
+        m.Run(action)
+        Return m.Messages
+    End Function
+
     ''' <summary>Execute as the user clicks it; the texts of the dialogs it opened.</summary>
     Friend Shared Function Execute(ByVal f As frmDataHandling, Optional ByVal m As Modal = Nothing) As List(Of String)
-        m = If(m, New Modal)
-        m.Run(Sub() f.NewExeButton.PerformClick())
-        Return m.Messages
+        Return Answered(AddressOf f.NewExeButton.PerformClick, m)
     End Function
 
     ''' <summary>
@@ -213,6 +218,58 @@ Public Class RExecuteTests
             ' gone from the R object too
             Assert.False(RModCommon.m_RUtils.RObjExists(1, 2, "np"))
         End Using
+    End Sub
+
+    ''' <summary>Deleting a result by name (as overwriting does) while its parent is selected asks about that result.</summary>
+    <Fact>
+    Public Sub DeleteByNameAsksAboutThatResult()
+        Using f As frmDataHandling = OpenWithChild()
+            Dim messages As List(Of String) = Answered(Sub() GetType(frmDataHandling).GetMethod("deleteData", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {"np", True}))
+            Assert.Single(messages)
+            Assert.Contains("削除対象結果: np,child", messages(0))
+            Assert.Equal(0, f.TargetTableTreeView.Nodes(0).Nodes.Count)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' The R object of the result is gone from the R session (vrp2 removed), so deleting the result
+    ''' fails: it stays, and the host's viewer (shown as the host shows the dialog) gets it back.
+    ''' </summary>
+    <Fact>
+    Public Sub FailedDeleteKeepsTheResultInTheViewer()
+        Dim host As Host.VmsHost = NewRHost()
+        Dim addin As New RProbe
+        Assert.NotNull(OpenDialog(addin, host, show:=False))
+        Dim added = Function(data As String) File.ReadAllLines(host.LogFile).Count(Function(l) l.StartsWith("[gv2client] Add " & data & " np "))
+        Dim viewerAdds As Integer
+        Dim kept As Boolean
+        Dim m As New Modal(Sub(d As Form)
+                               Dim f As frmDataHandling = TryCast(d, frmDataHandling)
+                               If f Is Nothing Then Modal.Accept(d) : Return
+                               Try
+                                   SelectColumns(f, "np", {"name", "price"})
+                                   Dim np As TreeNode = f.TargetTableTreeView.Nodes(0).Nodes(0)
+                                   Dim file As String = OutputInfo(f, "np").DataPath
+                                   RRun("f <- commandArgs(TRUE)[1]; load(f); rm(vrp2); save(list = ls(), file = f)", REnv1(host))
+                                   f.TargetTableTreeView.SelectedNode = np
+                                   f.TargetMenuItem_delete.PerformClick()
+                                   kept = np.TreeView Is f.TargetTableTreeView
+                                   Dim clock As Stopwatch = Stopwatch.StartNew()
+                                   Do
+                                       viewerAdds = added(file)
+                                       Threading.Thread.Sleep(100)
+                                   Loop Until viewerAdds = 2 OrElse clock.Elapsed.TotalSeconds > 30
+                               Finally
+                                   f.CloseButton.PerformClick()
+                               End Try
+                           End Sub)
+        Try
+            m.Run(Sub() addin.show())
+            Assert.True(kept)
+            Assert.Equal(2, viewerAdds)
+        Finally
+            GetType(ViewerTests).GetMethod("CloseViewers", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).Invoke(Nothing, {host})
+        End Try
     End Sub
 
     <Fact>

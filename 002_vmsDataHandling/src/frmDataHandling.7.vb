@@ -154,7 +154,7 @@ Partial Public Class frmDataHandling
             If childrenString IsNot Nothing Then
                 enterMsg = "この結果を削除すると、この結果から作成された結果も削除されます。" & vbNewLine _
                 & vbNewLine _
-                    & "削除対象結果: " & m_dataTree.SelectedNode.Text & "," & childrenString _
+                    & "削除対象結果: " & targetNode.Text & "," & childrenString _
                     & vbNewLine _
                     & vbNewLine
             End If
@@ -232,20 +232,21 @@ Partial Public Class frmDataHandling
             For Each node In target
                 info = getDataInfoFromTreeNode(name2OutputDataInfo, node)
                 Select Case info.Type
+                    ' A failed drop or R removal goes to the handler below, which puts the display
+                    ' rows back; the dictionaries and the tree are not touched before this loop ends.
                     Case DataType.IsTable
-                        m_dbScript.deleteTable(info, Nothing)
+                        If m_dbScript.deleteTable(info, Nothing) = False Then Throw New Exception(info.Name)
 
                     Case DataType.IsView
-                        m_dbScript.deleteView(info, Nothing)
+                        If m_dbScript.deleteView(info, Nothing) = False Then Throw New Exception(info.Name)
 
                     Case DataType.IsBD
                         Directory.Delete(BigDataProperty.OutputFolder & "\" & info.Name, True)
 
                     Case DataType.IsRData
                         Dim rDataPath As String
-                        ' Replace changes every "vdt" in the path, not only the extension, so
-                        ' "a.vdt" becomes "a.RData".
-                        rDataPath = Replace(info.DataPath, "vdt", "RData")
+                        ' Only the extension changes, so "a.vdt" becomes "a.RData".
+                        rDataPath = Path.ChangeExtension(info.DataPath, ".RData")
                         If File.Exists(rDataPath) = True Then
                             File.Delete(rDataPath)
                         End If
@@ -254,8 +255,7 @@ Partial Public Class frmDataHandling
                         Dim rm_vars As String
                         rm_vars = getRemoveVarNameScript(info.RName)
                         If runScript(rm_vars, info.RObjectName, True, False) = False Then
-                            deleteData = False
-                            Exit Function
+                            Throw New Exception(rm_vars)
                         End If
 
                 End Select
@@ -342,8 +342,8 @@ Partial Public Class frmDataHandling
     ''' <returns></returns>
     ''' <remarks></remarks>
     Private Function replayParameter(Optional ByVal confirm As Boolean = True) As Boolean
-        ' Every later path ends in Return True, including a No answer, missing parameters and
-        ' exceptions.
+        ' A No answer and a result without parameters return True; a failed setParameter or an
+        ' exception (no stored entry, an invalid tab number) returns False.
         replayParameter = False
 
         Dim valiableLeft As String
@@ -398,9 +398,10 @@ Partial Public Class frmDataHandling
                 ChangeActiveTab(targetTab - 1)
             End If
 
-            If m_activeTab.setParameter(paramText) = False Then Exit Try
+            If m_activeTab.setParameter(paramText) = False Then Return False
 
         Catch ex As Exception
+            Return False
         Finally
             If paramSR IsNot Nothing Then paramSR.Close()
         End Try
@@ -435,16 +436,10 @@ Partial Public Class frmDataHandling
         Dim deleteTable(0) As String
 
         Try
-            deleteTable(0) = ActiveDataInfo.DataPath
-            ' The view leaves the display and is dropped before its create script is looked up.
-            If deleteDisplayGv2(deleteTable) = False Then Return False
-
-            If m_dbScript.deleteView(ActiveDataInfo, Nothing) = False Then Return False
-
             'sNameを入力する、作成文を取り出す
             For Each sNameR In result2SnG.Keys
-                ' This takes the first key that contains the name, not an exact match.
-                If sNameR.Contains(ActiveDataInfo.Name) = True Then
+                ' Only the key equal to the name is taken, as in deleteData.
+                If StrComp(sNameR, ActiveDataInfo.Name) = 0 Then
                     createTable = result2SnG.Item(sNameR)(0)
                     Exit For
                 End If
@@ -490,12 +485,23 @@ Partial Public Class frmDataHandling
             ' The script file is written with the encoding held in SJISencode.
             My.Computer.FileSystem.WriteAllText(fName, createTable, False, SJISencode)
 
+            deleteTable(0) = ActiveDataInfo.DataPath
+            ' The view leaves the display and is dropped only once its table script is written.
+            If deleteDisplayGv2(deleteTable) = False Then Return False
 
-            If m_vmsObj.runMyScript(fName, myName) = False Then Return False
+            If m_dbScript.deleteView(ActiveDataInfo, Nothing) = False Then Return False
 
             'フォームへ追加
             Dim addedOutputData As New OrderedDictionary
             addedOutputData.Add(ActiveDataInfo.Name, ActiveDataInfo.DataPath)
+
+            If m_vmsObj.runMyScript(fName, myName) = False Then
+                ' The stored script makes the view again, and it goes back to the display.
+                My.Computer.FileSystem.WriteAllText(fName, result2SnG.Item(sNameR)(0), False, SJISencode)
+                m_vmsObj.runMyScript(fName, myName)
+                addDisplayGv2(addedOutputData)
+                Return False
+            End If
 
             addDisplayGv2(addedOutputData)
 

@@ -364,8 +364,8 @@ Partial Public Class frmDataHandling
             While sr.Peek >= 0
                 line = sr.ReadLine
                 ' The position is taken before the "}" line is appended, so adding its length and
-                ' the line break points just past it. index and replaceLine carry over from block
-                ' to block.
+                ' the line break points just past it. index starts again at 0 in each block;
+                ' replaceLine carries over from block to block.
                 If line = "}" Then
                     index = insertScript.Length + line.Length + vbCrLf.Length
                 ElseIf line = "" Then
@@ -381,6 +381,7 @@ Partial Public Class frmDataHandling
                     sqlList.Add(insertScript.Insert(index, replaceLine))
                     addLine = False
                     insertScript = ""
+                    index = 0
                 Else
                     insertScript = insertScript & line & vbCrLf
                 End If
