@@ -287,4 +287,54 @@ Public Class DialogTests
             Assert.Equal({"結果名「1a」を入力しなおしてください。" & vbCrLf & "数字は名前の初めに使用できません。"}, Execute(form))
         End Using
     End Sub
+
+    <Fact>
+    Public Sub ColumnListDoubleClickOnNoColumnChangesNothing()
+        Dim host As Host.VmsHost = Nothing
+        Using form As frmDataHandling = Open(host, Sales)
+            form.TabControl.SelectedIndex = 2
+            TypeIn(form.ColAdd_DataGridView, 1, 0, "1")
+            form.ColAdd_ListBox.SelectedIndex = -1
+            Raise(form.ColAdd_ListBox, "OnMouseDoubleClick", New MouseEventArgs(MouseButtons.Left, 2, 1, 1, 0))
+            Assert.Equal("1", form.ColAdd_DataGridView(1, 0).Value)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ReplayOfAColumnAdditionKeepsItsBlankRow()
+        Dim host As New Host.VmsHost(TestDb.NewFolder(), 1, "dh")
+        AddRDataInput(host, "sales", "sales", "data.frame(price = c(120.5, 80))")
+        Using form As frmDataHandling = OpenDialog(New RProbe, host)
+            form.TabControl.SelectedIndex = 2
+            Dim grid As DataGridView = form.ColAdd_DataGridView
+            grid.Rows.Add(2)
+            TypeIn(grid, 0, 0, "tax")
+            TypeIn(grid, 1, 0, "input[,""price""] * 0.1")
+            TypeIn(grid, 0, 2, "half")
+            TypeIn(grid, 1, 2, "input[,""price""] / 2")
+            Assert.Empty(Execute(form))
+            form.TargetTableTreeView.SelectedNode = form.TargetTableTreeView.Nodes(0).Nodes(0)
+            Dim m As New Modal
+            m.Run(Sub() form.TargetMenuItem_replay.PerformClick())
+            Assert.Equal({"input[,""price""] * 0.1", Nothing, "half", "input[,""price""] / 2"},
+                         {grid(1, 0).Value, grid(1, 1).Value, grid(0, 2).Value, grid(1, 2).Value})
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DateTabIsResetForDataWithoutDateColumns()
+        Dim host As Host.VmsHost = Nothing
+        Using form As frmDataHandling = Open(host, Sales, "a,b" & vbLf & "1,2" & vbLf)
+            form.TabControl.SelectedIndex = 4
+            form.Date_PeriodCalcCheckBox.Checked = True
+            form.Date_OffsetCheckBox.Checked = True
+            ' numbers only: no target column to offer, the settings of the other data are cleared
+            Dim tree As TreeView = form.TargetTableTreeView
+            tree.SelectedNode = tree.Nodes(1)
+            Application.DoEvents()
+            Assert.Equal(0, form.Date_TgtColComboBox.Items.Count)
+            Assert.False(form.Date_PeriodCalcCheckBox.Checked)
+            Assert.False(form.Date_OffsetCheckBox.Checked)
+        End Using
+    End Sub
 End Class

@@ -333,6 +333,7 @@ Public Class clsBase
         Return False
       End If
     Catch ex As Exception
+      Return False
     End Try
 
     resultname = name

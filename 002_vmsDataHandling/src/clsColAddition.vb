@@ -208,13 +208,14 @@ Public Class clsColAddition
                     ' N in 列N is the grid row number plus one, as written by the script
                     ' methods, so row N-1 receives the values.
                     idx = CInt(Replace(leftSide, "列", ""))
-                    ' Each restored column adds one row, so the grid keeps one more row than
-                    ' it has restored columns. The row N-1 written below exists as long as the
-                    ' numbers do not exceed that count.
-                    Dim rowIdx As Integer = colAddGrid.Rows.Add()
-                    For Each cell As DataGridViewCell In colAddGrid.Rows(rowIdx).Cells
-                        cell.Style.Alignment = DataGridViewContentAlignment.MiddleLeft
-                    Next
+                    ' Rows are added up to row N, blank rows included where the numbers have a
+                    ' gap, so the grid keeps one blank row after the last restored column.
+                    Do While colAddGrid.Rows.Count <= idx
+                        Dim rowIdx As Integer = colAddGrid.Rows.Add()
+                        For Each cell As DataGridViewCell In colAddGrid.Rows(rowIdx).Cells
+                            cell.Style.Alignment = DataGridViewContentAlignment.MiddleLeft
+                        Next
+                    Loop
                     colAddGrid.Item(0, idx - 1).Value = sName
                     colAddGrid.Item(1, idx - 1).Value = critStr
                 ElseIf leftSide Like "結果" Then
@@ -521,6 +522,13 @@ setFinish:
             currentTextBox = Nothing
         End If
     End Sub
+    ''' <summary>
+    ''' The kept editing control belongs to the cell it was shown for, so it is let go when another
+    ''' cell becomes current.
+    ''' </summary>
+    Public Sub ColAddGrid_CurrentCellChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ColAdd_DataGrid.CurrentCellChanged
+        currentTextBox = Nothing
+    End Sub
     Public Sub ColAddGrid_PreViewKeyDown(ByVal sender As Object, ByVal e As PreviewKeyDownEventArgs) Handles ColAdd_DataGrid.PreviewKeyDown
         If e.KeyValue = Keys.Enter Then
             Me.CallDoExe()
@@ -560,6 +568,9 @@ setFinish:
             Return
         End If
 
+        If colNameList.SelectedItem Is Nothing Then
+            Return
+        End If
         newStr = colNameList.SelectedItem.ToString
         ' Builds the column reference in the syntax of the active data type. The table(...)
         ' form for file and big-data sources is the form containsColumnFormula checks when
@@ -599,9 +610,8 @@ setFinish:
         End If
 
         If dmyStr IsNot Nothing Then
-            ' Replace substitutes every occurrence of the selected text in the cell, not only
-            ' the selected span.
-            seltx = Replace(seltx, dmyStr, newStr)
+            ' Only the selected span, which starts at the caret, is replaced.
+            seltx = leftStr & newStr & Mid(rightStr, Len(dmyStr) + 1)
         Else
             seltx = leftStr & newStr & rightStr
         End If

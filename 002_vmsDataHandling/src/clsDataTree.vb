@@ -145,6 +145,10 @@ Public Class clsDataTree
 
         Catch exp As Exception
 
+        Finally
+            fg.Dispose()
+            bg.Dispose()
+            backColor.Dispose()
         End Try
     End Sub
 
@@ -243,7 +247,8 @@ Public Class clsDataTree
 
     ''' <summary>
     ''' Root nodes are never touched. Text is changed only for nodes whose text begins with
-    ''' "oldName.", and Replace then swaps every occurrence of oldName in that text.
+    ''' "oldName.", and only that leading name is swapped; a key holding ".oldName." gets it swapped
+    ''' for ".newName.".
     ''' </summary>
     Public Function renameChildNodes(ByVal oldName As String, ByVal newName As String) As Boolean
         Dim allNodes As ArrayList = Me.GetAllNodes(Me.treeView.Nodes)
@@ -259,10 +264,10 @@ Public Class clsDataTree
             ' modify text.
             index = node.Text.IndexOf(oldName + ".")
             If index = 0 Then
-                node.Text = node.Text.Replace(oldName, newName)
+                node.Text = newName + node.Text.Substring(oldName.Length)
             End If
             ' modify name.
-            index = node.Text.IndexOf("." + oldName + ".")
+            index = node.Name.IndexOf("." + oldName + ".")
             If index >= 0 Then
                 node.Name = node.Name.Replace("." + oldName + ".", "." + newName + ".")
             End If

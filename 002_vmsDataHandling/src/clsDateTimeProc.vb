@@ -139,7 +139,7 @@ Public Class clsDateTimeProc : Inherits clsBase
         TgtColLabel.Text = "（日付形式＝" & Trim(dateFormat) & "）"
         TgtColCombobox.Items.Clear()
         TgtColCombobox.Items.AddRange(inList)
-        TgtColCombobox.SelectedIndex = 0
+        TgtColCombobox.SelectedIndex = If(inList.Length = 0, -1, 0)
 
         OrgDataOutputCheckBox.Checked = False
 
@@ -153,7 +153,7 @@ Public Class clsDateTimeProc : Inherits clsBase
         PeriodTgtColLabel.Text = "（日付形式＝" & Trim(periodDateFormat) & "）"
         PeriodTgtColComboBox.Items.Clear()
         PeriodTgtColComboBox.Items.AddRange(inList)
-        PeriodTgtColComboBox.SelectedIndex = 0
+        PeriodTgtColComboBox.SelectedIndex = If(inList.Length = 0, -1, 0)
         PeriodCalcDirComboBox.SelectedIndex = 0
         For id = 0 To PeriodCalcUnitCheckedListBox.Items.Count - 1
             PeriodCalcUnitCheckedListBox.SetItemChecked(id, False)
@@ -163,7 +163,7 @@ Public Class clsDateTimeProc : Inherits clsBase
         OffsetColRadioButton.Checked = True
         OffsetColComboBox.Items.Clear()
         OffsetColComboBox.Items.AddRange(dateList)
-        OffsetColComboBox.SelectedIndex = 0
+        OffsetColComboBox.SelectedIndex = If(dateList.Length = 0, -1, 0)
         OffsetValueTextBox.Clear()
         For id = 0 To OffsetUnitCheckedListBox.Items.Count - 1
             OffsetUnitCheckedListBox.SetItemChecked(id, False)
@@ -899,28 +899,30 @@ Public Class clsDateTimeProc : Inherits clsBase
     End Function
 
     Public Sub TgtColFmtButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Date_TgtColFmtButton.Click
-        Dim frmFmt As New frmTimeFormat()
+        Using frmFmt As New frmTimeFormat()
 
-        frmFmt.TimeFormatComboBox.Text = dateFormat
-        frmFmt.ShowDialog()
-        ' A blank or whitespace-only result from the dialog keeps the current format.
-        If Trim(frmFmt.formatStr) <> "" Then
-            dateFormat = frmFmt.formatStr
-            TgtColLabel.Text = "（日付形式＝" & Trim(dateFormat) & "）"
-        End If
+            frmFmt.TimeFormatComboBox.Text = dateFormat
+            frmFmt.ShowDialog()
+            ' A blank or whitespace-only result from the dialog keeps the current format.
+            If Trim(frmFmt.formatStr) <> "" Then
+                dateFormat = frmFmt.formatStr
+                TgtColLabel.Text = "（日付形式＝" & Trim(dateFormat) & "）"
+            End If
+        End Using
 
     End Sub
 
     Public Sub PeriodTgtColFmtButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Date_PeriodTgtColFmtButton.Click
-        Dim frmFmt As New frmTimeFormat()
+        Using frmFmt As New frmTimeFormat()
 
-        frmFmt.TimeFormatComboBox.Text = periodDateFormat
-        frmFmt.ShowDialog()
-        ' A blank or whitespace-only result keeps the current end-date format.
-        If Trim(frmFmt.formatStr) <> "" Then
-            periodDateFormat = frmFmt.formatStr
-            PeriodTgtColLabel.Text = "（日付形式＝" & Trim(periodDateFormat) & "）"
-        End If
+            frmFmt.TimeFormatComboBox.Text = periodDateFormat
+            frmFmt.ShowDialog()
+            ' A blank or whitespace-only result keeps the current end-date format.
+            If Trim(frmFmt.formatStr) <> "" Then
+                periodDateFormat = frmFmt.formatStr
+                PeriodTgtColLabel.Text = "（日付形式＝" & Trim(periodDateFormat) & "）"
+            End If
+        End Using
 
     End Sub
 

@@ -1423,6 +1423,7 @@ readRangeData:
                             Dim tempScript As String = xmlDoc.Value()
                             My.Computer.FileSystem.WriteAllText(scriptFileName, tempScript, False, System.Text.Encoding.GetEncoding("shift_jis"))
                             If (m_vmsObj.runMyScript(scriptFileName, "データハンドリング") = False) Then
+                                row.Cells("最小").Value = oldValue
                                 Return
                             End If
 
@@ -1433,8 +1434,8 @@ readRangeData:
                             Dim l() As String = Nothing
                             While sr.Peek() >= 0
                                 line = sr.ReadLine()
-                                ' Takes the first result line that contains the column name.
-                                If line.IndexOf(tempStr) >= 0 Then
+                                ' Takes the first result line whose first field is the column name.
+                                If Split(line, ",")(0) = tempStr Then
                                     l = Split(line, ",")
                                     Exit While
                                 End If
@@ -1489,6 +1490,8 @@ readRangeData:
             End If
 
         Catch ex As Exception
+            CallPrintMsgToVMS("ファイル情報の読み込みに失敗しました。")
+            row.Cells("最小").Value = oldValue
         End Try
 
     End Sub
@@ -2467,7 +2470,7 @@ writeData:
             End If
         End If
         displayStrDetailData(tempStr, contextMenuRow, True)
-        reflectBandDetailCheck(editRow)
+        reflectBandDetailCheck(contextMenuRow)
 
     End Sub
 
@@ -2519,7 +2522,7 @@ writeData:
                 End If
                 Me.writeStrData(contextMenuRow, True)
             End If
-            reflectBandDetailCheck(editRow)
+            reflectBandDetailCheck(contextMenuRow)
 
         Catch ex As Exception
 
