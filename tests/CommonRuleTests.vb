@@ -27,6 +27,33 @@ Public Class CommonRuleTests
     End Sub
 
     <Fact>
+    Public Sub RenamingADatabaseRenamesItInTheKeysOfItsTables()
+        Using tv As New TreeView
+            Dim tree As New clsDataTree
+            tree.treeView = tv
+            Dim table As TreeNode = tv.Nodes.Add("in1", "in1").Nodes.Add("main.shop.items", "shop.items")
+            tree.renameChildNodes("shop", "store")
+            Assert.Equal({"store.items", "main.store.items"}, {table.Text, table.Name})
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ResultNameInTheTreeIsRefusedWhenItCannotBeConfirmed()
+        Using tv As New TreeView
+            Dim input As TreeNode = tv.Nodes.Add("in1", "in1")
+            input.Nodes.Add("r1", "r1")
+            ActiveDataInfo = New DataInfo("in1", True, "a.vdt", DataType.IsVAP) With {.Node = input}
+            Dim tab As New clsBase
+            tab.setInitialize(New clsDBScript, Nothing, Sub() AllDataNames = {"in1", "r1"}, Nothing, Nothing)
+            ' the tab has no confirmation form, so the overwrite of r1 cannot be asked
+            Dim name As String = Nothing
+            Dim ok As Boolean = tab.checkResultName("r1", name)
+            AllDataNames = Nothing
+            Assert.False(ok)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub TableListThroughOdbc()
         Dim db As New TestDb(TestDb.NewFolder(), "CREATE TABLE sales(id INTEGER, name TEXT)", "CREATE TABLE shops(id INTEGER)")
         Dim script As New clsDBScript

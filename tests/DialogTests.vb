@@ -201,6 +201,31 @@ Public Class DialogTests
     End Sub
 
     <Fact>
+    Public Sub ReloadOfAConditionsValuesKeepsItsTicks()
+        Dim host As Host.VmsHost = Nothing
+        Using form As frmDataHandling = Open(host, Sales)
+            Dim g As New GridUser(form.RowSel_UltraGrid)
+            Dim conds As RowsCollection = form.RowSel_UltraGrid.Rows(0).ChildBands(0).Rows
+            form.RowSel_AddCondButton.PerformClick()
+            ' apple ticked in the first condition, then a day in the second
+            For Each c As Integer In {0, 1}
+                g.Pick(conds(c).Cells("列名"), {"name", "day"}(c))
+                g.Toggle(conds(c))
+                g.Click(conds(c).ChildBands(0).Rows(0).Cells("選択"))
+            Next
+            ' 更新 from the menu of the first condition's values
+            Dim values As RowsCollection = conds(0).ChildBands(0).Rows
+            g.Click(values(1).Cells("内容"))
+            Dim view As DataGridView = form.RowSel_UltraGrid.Controls.OfType(Of DataGridView)().First()
+            Dim at As Drawing.Rectangle = view.GetCellDisplayRectangle(view.CurrentCell.ColumnIndex, view.CurrentCell.RowIndex, False)
+            Raise(view, "OnMouseDown", New MouseEventArgs(MouseButtons.Right, 1, at.X + 2, at.Y + 2, 0))
+            form.RowSel_UltraGrid.ContextMenuStrip.Items(0).PerformClick()
+            Assert.Equal("apple,", conds(0).Cells("対象").Text)
+            Assert.Equal({True, False}, {values(0).Cells("選択").Value, values(1).Cells("選択").Value})
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ColumnSelectionOfTwoColumnsGivesItsScript()
         Dim host As Host.VmsHost = Nothing
         Using form As frmDataHandling = Open(host, Sales)
