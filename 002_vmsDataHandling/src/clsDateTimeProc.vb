@@ -900,7 +900,6 @@ Public Class clsDateTimeProc : Inherits clsBase
 
     Public Sub TgtColFmtButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Date_TgtColFmtButton.Click
         Using frmFmt As New frmTimeFormat()
-
             frmFmt.TimeFormatComboBox.Text = dateFormat
             frmFmt.ShowDialog()
             ' A blank or whitespace-only result from the dialog keeps the current format.
@@ -914,7 +913,6 @@ Public Class clsDateTimeProc : Inherits clsBase
 
     Public Sub PeriodTgtColFmtButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Date_PeriodTgtColFmtButton.Click
         Using frmFmt As New frmTimeFormat()
-
             frmFmt.TimeFormatComboBox.Text = periodDateFormat
             frmFmt.ShowDialog()
             ' A blank or whitespace-only result keeps the current end-date format.
