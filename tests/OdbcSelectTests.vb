@@ -49,6 +49,15 @@ Public Class OdbcSelectTests
     End Sub
 
     <Fact>
+    Public Sub RunDllReportsAnImportThatDidNotRun()
+        Dim d As String = TestDb.NewFolder()
+        Dim a As ODBCSelectTable.ODBCSelectTable = Addin(d, "VAPDBImportKey,VAPDBImportValue" & vbLf & "DB種類,Access" & vbLf & "データソース," & Db(d).Path & vbLf)
+        Assert.True(a.loadObject(m_host))
+        ' the import server is watched through a Windows call, which Mono does not have
+        Assert.Equal({False}, a.callDotNetDLLMethod({"runDll", "True"}))
+    End Sub
+
+    <Fact>
     Public Sub OtherInputIsRefused()
         Dim a As ODBCSelectTable.ODBCSelectTable = Addin(TestDb.NewFolder(), "id,name" & vbLf & "1,apple" & vbLf)
         Assert.False(a.loadObject(m_host))

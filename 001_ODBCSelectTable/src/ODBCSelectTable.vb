@@ -128,10 +128,11 @@ Public Class ODBCSelectTable
             Exit Function
         End If
 
+        Dim sr As StreamReader = Nothing
         Try
             ' Code page 932 (Shift_JIS) is required so the Japanese key names decode and the
             ' StartsWith matches below can succeed.
-            Dim sr As New StreamReader(tmp_csvName, System.Text.Encoding.GetEncoding(932))
+            sr = New StreamReader(tmp_csvName, System.Text.Encoding.GetEncoding(932))
             Dim firstLine As String = sr.ReadLine
             Dim line As String = sr.ReadLine
             ' Only the settings node's output has this exact header. Any other input makes
@@ -170,9 +171,6 @@ Public Class ODBCSelectTable
                     End If
                     line = sr.ReadLine
                 End While
-
-                sr.Close()
-                If File.Exists(tmp_csvName) Then File.Delete(tmp_csvName)
             Else
                 print("ODBCSettingアイコンの結果を入力としてください")
                 loadObject = False
@@ -180,6 +178,11 @@ Public Class ODBCSelectTable
             End If
         Catch e As Exception
             print(e.Message)
+        Finally
+            ' The temp CSV is closed and deleted on every path, the refused input and a failed
+            ' read included.
+            If sr IsNot Nothing Then sr.Close()
+            If File.Exists(tmp_csvName) Then File.Delete(tmp_csvName)
         End Try
 
         ' Any type other than exactly "ODBC" goes the Access path. That includes an empty type,
@@ -658,7 +661,6 @@ Public Class ODBCSelectTable
             ' leaves runisOK False.
             m_vmsObj.runisOK = False
             If dllRunNode.getResult().Equals(0) Then
-                dllRunNode.ds_write_to_binary_file(args.lngArgs(0), m_vmsObj.getOutputVdtFile(0).ToString)
                 Try
                     dllRunNode.setResultValues(args.intArgs, args.dblArgs, args.lngArgs)
                     ' After setResultValues, a value of 0 in lngArgs(0) is treated as no result,
@@ -688,14 +690,18 @@ Public Class ODBCSelectTable
 
             End If
 
+        Catch e As Exception
+            print(e.Message)
+            Return False
+        Finally
+            ' The monitor files go on every path, the early returns and a throw included.
             If System.IO.File.Exists(stopF) Then System.IO.File.Delete(stopF)
             If System.IO.File.Exists(statusF) Then System.IO.File.Delete(statusF)
             If System.IO.File.Exists(ansF) Then System.IO.File.Delete(ansF)
-        Catch e As Exception
-            print(e.Message)
         End Try
 
-        Return True
+        ' runisOK is True only when the import gave a result and its output file was written.
+        Return m_vmsObj.runisOK
     End Function
 
     ''' <summary>

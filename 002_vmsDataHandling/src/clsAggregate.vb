@@ -954,8 +954,8 @@ ERROR_EXIT:
                 GoTo ERROR_EXIT
             End If
 
-            ' When outputDB is 2, no table is created or dropped. Only a select script is
-            ' produced, and the result keeps its bare name.
+            ' When outputDB is 2, no table is dropped or created: the intermediate table is made as
+            ' for the other types, then the result is only selected and keeps its bare name.
             If outputDB <> 2 Then
 
                 ' For Oracle and HDB connections the result name is upper-cased, and the table is
@@ -985,7 +985,11 @@ ERROR_EXIT:
                     sql = m_dbScript.getDeleteTableScript(allresult, outputDB)
                     script = m_dbScript.getVAPRunScript(sql, "") & vbCrLf
                 End If
+            End If
 
+            ' The intermediate table is made only when a statistic is ticked: only then does res1
+            ' read from it, and only then does the grid have value rows.
+            If rowNames.Count > 0 Then
                 tmpSelect = "select " & aliasTbl & ".*,"
                 If keyNames.Count <= 0 Then
                     ' Without keys, the source rows are joined with a single-row Calc_Tbl holding
@@ -1044,7 +1048,9 @@ ERROR_EXIT:
                 ' The intermediate table is always created in memory; only the result table uses
                 ' the chosen output type.
                 script &= m_dbScript.getCreateTableScript(tmpName, tmpSelect, vmsOutputDbType.Memory, False) & vbCrLf
+            End If
 
+            If outputDB <> 2 Then
                 script &= m_dbScript.getCreateTableScript(allresult, res1, outputDB, False) & vbCrLf
 
                 ' delete tables just after creating them -----
@@ -1059,7 +1065,7 @@ ERROR_EXIT:
             Else
                 resultTableName = allresult
                 resultTableName1 = allresult
-                script = m_dbScript.getSelectTableScript(allresult, res1) & vbCrLf
+                script &= m_dbScript.getSelectTableScript(allresult, res1) & vbCrLf
             End If
 
 
@@ -1351,8 +1357,9 @@ ERROR_EXIT:
         With keyListBox
 
             selectedIndex = .SelectedIndex
-            ' Any selection change moves the range anchor to the new index.
-            m_checkedListBoxPreviousIndex = selectedIndex
+            ' A selection change from the keyboard moves the range anchor to the new index. A
+            ' click's change is left to KeyListBox_Click, which needs the previous click's index.
+            If System.Windows.Forms.Control.MouseButtons = MouseButtons.None Then m_checkedListBoxPreviousIndex = selectedIndex
         End With
     End Sub
 

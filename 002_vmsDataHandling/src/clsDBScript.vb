@@ -528,7 +528,7 @@ Public Class clsDBScript
         End If
         Dim script As String = "select * from " & srcTbl & " where "
         If Not bool Then
-            script = script & "Not "
+            cond = "Not (" & cond & ")"
         End If
         script = script & cond
         Return script
@@ -549,7 +549,7 @@ Public Class clsDBScript
             script = script & " as Tbl"
         End If
         If Not bool Then
-            script = script & "Not "
+            cond = " Not (" & cond & ")"
         End If
         script = script & " where" & cond
         Return script
@@ -573,7 +573,7 @@ Public Class clsDBScript
         If (DBDriver.IndexOf(Oracle) >= 0) Or (DBDriver.IndexOf(Hana) >= 0) Then
             column = quote(column)
         End If
-        Dim script As String = "alter table " & srcTbl & " add " & column
+        Dim script As String = "alter table " & srcTbl & " add " & column & " " & form
         Return script
     End Function
     Public Function getAggFunctions(ByVal functype As Integer, ByVal column As String, ByVal weight As String, ByVal weightMethod As String) As String
@@ -1161,7 +1161,7 @@ Public Class clsDBScript
             '①処理対象のテーブル/ビューを削除
             messyscirpt = getDeleteTblScript(tblname)
             executeSqlNoResultOnVAP(messyscirpt)
-            If script Is Nothing OrElse script.Contains(dbName) Then Return True
+            If script Is Nothing OrElse script.Contains(datainfo) Then Return True
             scriptstr = getDefScript() & "//" & vbCrLf
             If (DBDriver.IndexOf("Oracle") >= 0) Then
                 confirmscript = getConfirmTableScriptForOracle(tblname)
@@ -1194,7 +1194,7 @@ Public Class clsDBScript
             '①処理対象のテーブル/ビューを削除
             messyscirpt = getDeleteViewScript(tblname)
             executeSqlNoResultOnVAP(messyscirpt)
-            If script Is Nothing OrElse script.Contains(dbName) Then Return True
+            If script Is Nothing OrElse script.Contains(datainfo) Then Return True
             scriptstr = getDefScript() & "//" & vbCrLf
             If (DBDriver.IndexOf("Oracle") >= 0) Then
                 confirmscript = getConfirmTableScriptForOracle(tblname)

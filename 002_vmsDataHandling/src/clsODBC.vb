@@ -265,19 +265,22 @@ Public Class clsODBC
     'トランザクション開始
     Public Sub BeginTransaction()
         Try
-            ' Needs an open connection; a failure is swallowed and _trn keeps its previous value.
+            ' Needs an open connection and no pending transaction; a failure is passed to the
+            ' caller, and _trn keeps its previous value.
             _trn = _con.BeginTransaction()
         Catch ex As Exception
+            Throw
         End Try
     End Sub
     'トランザクション終了
     Public Sub CommitTransaction()
         Try
             If _trn IsNot Nothing Then _trn.Commit()
-        Catch ex As Exception
-        Finally
-            ' Cleared even when Commit throws, so later statements run without a transaction.
             _trn = Nothing
+        Catch ex As Exception
+            ' A failed Commit is passed to the caller, and _trn is kept so that it can be rolled
+            ' back.
+            Throw
         End Try
 
     End Sub
