@@ -45,5 +45,7 @@ Public Class DbScriptTests
         m_odbc.BeginTransaction()
         Assert.NotNull(m_odbc.ExecuteSql("INSERT INTO stock VALUES(9)"))
         Assert.ThrowsAny(Of Exception)(Sub() m_odbc.CommitTransaction())
+        m_odbc.RollbackTransaction()
+        m_odbc.Disconnect()
     End Sub
 End Class
