@@ -12,10 +12,12 @@ Public Class RSaveTests
     ''' <summary>
     ''' The host stand-in records scripts and runs none. For the host-script variant to get a result
     ''' through the dialog, this host does the engine's part that the dialog checks: each file a
-    ''' dump_to_file names gets a copy of the data the script read, and write_to_text_file writes its value.
+    ''' dump_to_file names gets a copy of the data the script read (none for a result named in Empty,
+    ''' as for a selection of no rows), and write_to_text_file writes its value.
     ''' </summary>
-    Private Class EngineHost
+    Friend Class EngineHost
         Inherits Host.VmsHost
+        Public Empty As String() = {}
         Public Sub New(ByVal folder As String)
             MyBase.New(folder, 1, "dh")
         End Sub
@@ -24,8 +26,8 @@ Public Class RSaveTests
             If Not MyBase.runMyScript(scriptFile, caption) Then Return False
             Dim script As String = File.ReadAllText(scriptFile, SJIS)
             Dim input As String = Regex.Match(script, "read_file\(\s*""([^""]*)""").Groups(1).Value
-            For Each m As Match In Regex.Matches(script, "dump_to_file\([^,]*,\s*""([^""]*)""")
-                File.Copy(input, m.Groups(1).Value, True)
+            For Each m As Match In Regex.Matches(script, "dump_to_file\(([^,]*),\s*""([^""]*)""")
+                If Not Empty.Contains(m.Groups(1).Value.Trim()) Then File.Copy(input, m.Groups(2).Value, True)
             Next
             For Each m As Match In Regex.Matches(script, "write_to_text_file\(([^,]*),\s*""([^""]*)""")
                 File.WriteAllText(m.Groups(2).Value, m.Groups(1).Value)
@@ -34,15 +36,24 @@ Public Class RSaveTests
         End Function
     End Class
 
+    ''' <summary>An EngineHost whose parent 2 outputs the README's sample data (id, name, price; 3 rows); input is its file.</summary>
+    Friend Shared Function SalesEngine(ByRef input As String) As EngineHost
+        Dim host As New EngineHost(TestDb.NewFolder())
+        Dim csv As String = Path.Combine(host.WorkFolder, "sales.csv")
+        File.WriteAllText(csv, "id,name,price" & vbLf & "1,apple,120.5" & vbLf & "2,orange,80" & vbLf & "3,apple,150" & vbLf)
+        input = host.addParent(2, "sales", csv)
+        Return host
+    End Function
+
     ''' <summary>The README's R data: vrp1 of R environment 1 holds the data frame sales; its pointer .vdt is the input.</summary>
-    Private Shared Function RHost() As Host.VmsHost
+    Friend Shared Function RHost() As Host.VmsHost
         Dim host As New Host.VmsHost(TestDb.NewFolder(), 1, "dh")
         AddRDataInput(host, "sales", "sales", "data.frame(id = 1:3, name = c('apple', 'orange', 'apple'), price = c(120.5, 80, 150))", "sales")
         Return host
     End Function
 
     ''' <summary>Column selection of id and price under the selected data, executed.</summary>
-    Private Shared Sub SelectColumns(ByVal f As frmDataHandling, ByVal result As String)
+    Friend Shared Sub SelectColumns(ByVal f As frmDataHandling, ByVal result As String)
         f.TabControl.SelectedIndex = 1
         For i As Integer = 0 To f.ColSel_DataGridView.RowCount - 1
             f.ColSel_DataGridView(0, i).Value = (f.ColSel_DataGridView(1, i).Value.ToString() <> "name")
@@ -101,7 +112,7 @@ Public Class RSaveTests
         Return ok
     End Function
 
-    Private Shared Function Lines(ByVal file As String) As String()
+    Friend Shared Function Lines(ByVal file As String) As String()
         Return IO.File.ReadAllLines(file, SJIS)
     End Function
 
@@ -217,10 +228,8 @@ Public Class RSaveTests
 
     <Fact>
     Public Sub HostScriptVariantHandsTheHostTheMergedScript()
-        Dim host As New EngineHost(TestDb.NewFolder())
-        Dim csv As String = Path.Combine(host.WorkFolder, "sales.csv")
-        File.WriteAllText(csv, "id,name,price" & vbLf & "1,apple,120.5" & vbLf & "2,orange,80" & vbLf & "3,apple,150" & vbLf)
-        Dim input As String = host.addParent(2, "sales", csv)
+        Dim input As String = Nothing
+        Dim host As EngineHost = SalesEngine(input)
 
         Using f As frmDataHandling = OpenDialog(New HostProbe, host)
             SelectColumns(f, "cs")

@@ -254,7 +254,7 @@ Partial Public Class frmDataHandling
 
     errorEnd:
         resetParam(False)
-        m_success = True
+        m_success = False
         Return RunSuccess
     End Function
 
@@ -322,7 +322,7 @@ Partial Public Class frmDataHandling
 
     errorEnd:
         resetParam(False)
-        m_success = True
+        m_success = False
     End Function
 
     ''' <summary>
@@ -462,7 +462,7 @@ Partial Public Class frmDataHandling
                             Case DataType.IsRData
 
                                 ' The R data file sits beside the vdt, so "x.vdt" gives "x.RData".
-                                Dim deleteRdata = Replace(DataInfo.DataPath, "vdt", "RData")
+                                Dim deleteRdata = Path.ChangeExtension(DataInfo.DataPath, ".RData")
                                 If File.Exists(deleteRdata) Then
                                     File.Delete(deleteRdata)
                                 End If
@@ -604,7 +604,7 @@ Partial Public Class frmDataHandling
                         Exit For
                     End If
                 Next
-                If setTopDinfo IsNot Nothing Then
+                If setTopDinfo IsNot Nothing AndAlso setTopDinfo.Visible Then
                     selectDataInfo = ActiveDataInfo
 
                     ActiveDataInfo = getDataInfoFromTreeNode(name2OutputDataInfo, setTopDinfo.Node)

@@ -186,8 +186,9 @@ Partial Public Class frmDataHandling
                     End If
                 End If
 
-                ' iIndex advances only for outputs that reach the copy step, and it picks the vdt
-                ' slot from getOutputVdtFile.
+                ' iIndex advances for each output counted in outputs above (visible, with a vdt),
+                ' also when its file is not there to copy, and it picks the vdt slot from
+                ' getOutputVdtFile.
                 iIndex = 0
                 For curIdx As Integer = 0 To name2OutputDataInfo.Count - 1
 
@@ -216,6 +217,7 @@ Partial Public Class frmDataHandling
                     End If
 
                     If Not File.Exists(info.DataPath) Then
+                        iIndex += 1
                         Continue For
                     End If
 
@@ -233,8 +235,8 @@ Partial Public Class frmDataHandling
 
                     If info.Type = DataType.IsRData Then
                         Dim destNewFile As String
-                        ' Every "vdt" in the path is replaced, not only the extension.
-                        destNewFile = Replace(myInfoFile, "vdt", "RData")
+                        ' The R data file sits beside the vdt, so "x.vdt" gives "x.RData".
+                        destNewFile = Path.ChangeExtension(myInfoFile, ".RData")
                         If makeRDataFile(info, destNewFile) = False Then
                             Exit Function
                         End If
@@ -754,7 +756,9 @@ ERR1:
                     Exit Do
                 End If
                 'コメント行を除く
-                If (0 < InStrRev(lin, "#")) Then
+                ' A comment line starts with "#"; a line that ends with "#" is a result's store into
+                ' the R object, which the run adds itself. A "#" elsewhere in a line is kept.
+                If lin.TrimStart().StartsWith("#") Or lin.TrimEnd().EndsWith("#") Then
                     Continue Do
                 End If
 

@@ -34,9 +34,8 @@ Partial Public Class frmDataHandling
             srPlace = New StringReader(script)
             Do
                 lineStr = srPlace.ReadLine
-                ' VB compares an empty string as equal to Nothing, so reading stops at the first
-                ' blank line as well as at the end of the script, and later lines are not merged.
-                If lineStr = Nothing Then Exit Do
+                ' Reading stops at the end of the script only; a blank line is merged as it is.
+                If lineStr Is Nothing Then Exit Do
 
                 ' Lines that contain read_file are never copied into the merged script. They only
                 ' set nameR and stringSpace, which the lines after them use to rename input
@@ -244,6 +243,8 @@ Partial Public Class frmDataHandling
             ' Any failure, including one after the marker row was read, returns False. Arguments
             ' filled before the failure keep their new values.
             IsDBImportData = False
+        Finally
+            If sr IsNot Nothing Then sr.Close()
         End Try
     End Function
 

@@ -138,16 +138,17 @@ Partial Public Class frmDataHandling
                 If dcmd.Item(i) = "DB" Then
                     dcmd.Item(i) = m_vmsObj.getOneTempFile & ".vdt"
                     If makeResultVDT(dcmd.Keys(i), DBTxtFile, DBScriptFile, CType(dcmd.Item(i), String), "DB") = False Then
-                        Exit Function
+                        GoTo ExitLabel
                     End If
                 ElseIf (dbTable <> 2) And System.IO.File.Exists(CType(dcmd.Item(i), String)) = False Then
                     If makeResultVDT(dcmd.Keys(i), DBTxtFile, DBScriptFile, CType(dcmd.Item(i), String), "DB") = False Then
-                        Exit Function
+                        GoTo ExitLabel
                     End If
                 End If
             Next
             ' result collects the keys of outputs whose file was not produced. They are removed in
-            ' a second pass so that dcmd is not changed while it is walked by index.
+            ' a second pass so that dcmd is not changed while it is walked by index, each with its
+            ' script line in dsrc, so that dcmd and dsrc keep the same order.
             ReDim result(dcmd.Count - 1)
             Dim key As String
             For i = 0 To dcmd.Count - 1
@@ -162,9 +163,10 @@ Partial Public Class frmDataHandling
                     result(i) = Nothing
                 End If
             Next
-            For i = 0 To result.Count - 1
+            For i = result.Count - 1 To 0 Step -1
                 If result(i) IsNot Nothing Then
                     dcmd.Remove(result(i))
+                    dsrc.RemoveAt(i)
                 End If
             Next
             ' A single output gets one message. With several outputs, only the empty ones are
@@ -356,17 +358,18 @@ ExitLabel:
     ''' <summary>
     ''' This rebuilds the script that recreates a result. Ancestors without a data path are rebuilt
     ''' first through recursion on the parent node. Because script is passed by reference, their
-    ''' steps come before this node's step. It returns Nothing when the node has no parent data.
+    ''' steps come before this node's step. It returns Nothing when the node has no parent data
+    ''' or no stored script.
     ''' </summary>
     Private Function createAncData(ByVal node As TreeNode, ByRef script As String, ByRef dataInfoList As ArrayList) As DataInfo
         Dim output As DataInfo = Nothing
         Dim resultfile As String
-        Dim script2 As String = ""
+        Dim script2 As String = Nothing
         Dim key As String
         Dim info As DataInfo = Nothing
 
         output = getDataInfoFromTreeNode(name2OutputDataInfo, node)
-        info = output.ParentDataInfo
+        If output IsNot Nothing Then info = output.ParentDataInfo
         If output Is Nothing Or info Is Nothing Then
             createAncData = Nothing
             Exit Function
@@ -376,7 +379,7 @@ ExitLabel:
         End If
         output.Visible = Not output.Visible
         For Each key In result2SnG.Keys
-            If key.Contains(output.Name) Then
+            If key = output.Name Then
                 script2 = result2SnG.Item(key)(0) & vbCrLf
                 Exit For
             End If
