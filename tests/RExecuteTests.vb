@@ -207,6 +207,26 @@ Public Class RExecuteTests
     End Sub
 
     <Fact>
+    Public Sub CloseCancelledForAHiddenResultStillAsksBeforeOverwriting()
+        Using f As frmDataHandling = OpenDialog(New RProbe, NewRHost())
+            Assert.Empty(SelectColumns(f, "np", {"name", "price"}))
+            f.TargetTableTreeView.SelectedNode = f.TargetTableTreeView.Nodes(0)
+            Assert.Empty(SelectColumns(f, "hidden", {"id"}))
+            f.TargetTableTreeView.SelectedNode = f.TargetTableTreeView.Nodes(0).Nodes(1)
+            f.TargetMenuItem_visible.PerformClick()
+            ' No to deleting the hidden result cancels the close
+            Dim no As New Modal(Sub(d As Form) DirectCast(d, frmModalMsgBox).NO_Button.PerformClick())
+            no.Run(AddressOf f.CloseButton.PerformClick)
+            Assert.Single(no.Messages)
+            Assert.False(f.IsDisposed)
+            f.TargetTableTreeView.SelectedNode = f.TargetTableTreeView.Nodes(0)
+            Dim messages As List(Of String) = SelectColumns(f, "np", {"id"}, Confirm(False))
+            Assert.Single(messages)
+            Assert.Contains("np", messages(0))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub DeleteRemovesTheResultAndWhatWasMadeFromIt()
         Using f As frmDataHandling = OpenWithChild()
             f.TargetTableTreeView.SelectedNode = f.TargetTableTreeView.Nodes(0).Nodes(0)

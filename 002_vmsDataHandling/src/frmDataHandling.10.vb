@@ -366,8 +366,6 @@ Partial Public Class frmDataHandling
 
     End Sub
     Private Sub CloseButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CloseButton.Click
-        frmTableSelection.Dispose()
-        frmConfirmResult.Dispose()
         Me.Close()
     End Sub
 
@@ -509,8 +507,11 @@ Partial Public Class frmDataHandling
 
         End Try
     step1:
-        ' Reached after success, after failures and after exceptions, so the display is closed and
-        ' runIsOK set on every path except a cancelled close.
+        ' Reached after success, after failures and after exceptions, so the display is closed, the
+        ' table selection and overwrite dialogs released and runIsOK set on every path except a
+        ' cancelled close, after which the dialog is still in use.
+        frmTableSelection.Dispose()
+        frmConfirmResult.Dispose()
         closeDisplayGv2()
         m_vmsObj.runIsOK = True
 
