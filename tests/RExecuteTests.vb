@@ -288,7 +288,7 @@ Public Class RExecuteTests
             Assert.True(kept)
             Assert.Equal(2, viewerAdds)
         Finally
-            GetType(ViewerTests).GetMethod("CloseViewers", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).Invoke(Nothing, {host})
+            ViewerTests.CloseViewers(host)
         End Try
     End Sub
 

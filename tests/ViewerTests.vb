@@ -20,7 +20,7 @@ Public Class ViewerTests
     End Function
 
     ''' <summary>Closes the viewer windows the dialog opened: the frame id in each lock file is the viewer's process id.</summary>
-    Private Shared Sub CloseViewers(ByVal host As Host.VmsHost)
+    Friend Shared Sub CloseViewers(ByVal host As Host.VmsHost)
         For Each lockFile As String In Directory.GetFiles(Path.Combine(host.WorkFolder, "tmp"), "*.lock.txt")
             Dim id As Integer
             If Not Integer.TryParse(File.ReadAllText(lockFile), id) Then Continue For
