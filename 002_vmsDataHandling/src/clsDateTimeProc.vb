@@ -899,28 +899,30 @@ Public Class clsDateTimeProc : Inherits clsBase
     End Function
 
     Public Sub TgtColFmtButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Date_TgtColFmtButton.Click
-        Using frmFmt As New frmTimeFormat()
-            frmFmt.TimeFormatComboBox.Text = dateFormat
-            frmFmt.ShowDialog()
-            ' A blank or whitespace-only result from the dialog keeps the current format.
-            If Trim(frmFmt.formatStr) <> "" Then
-                dateFormat = frmFmt.formatStr
-                TgtColLabel.Text = "（日付形式＝" & Trim(dateFormat) & "）"
-            End If
-        End Using
+        Dim frmFmt As New frmTimeFormat()
+
+        frmFmt.TimeFormatComboBox.Text = dateFormat
+        frmFmt.ShowDialog()
+        ' A blank or whitespace-only result from the dialog keeps the current format.
+        If Trim(frmFmt.formatStr) <> "" Then
+            dateFormat = frmFmt.formatStr
+            TgtColLabel.Text = "（日付形式＝" & Trim(dateFormat) & "）"
+        End If
+        frmFmt.Dispose()
 
     End Sub
 
     Public Sub PeriodTgtColFmtButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Date_PeriodTgtColFmtButton.Click
-        Using frmFmt As New frmTimeFormat()
-            frmFmt.TimeFormatComboBox.Text = periodDateFormat
-            frmFmt.ShowDialog()
-            ' A blank or whitespace-only result keeps the current end-date format.
-            If Trim(frmFmt.formatStr) <> "" Then
-                periodDateFormat = frmFmt.formatStr
-                PeriodTgtColLabel.Text = "（日付形式＝" & Trim(periodDateFormat) & "）"
-            End If
-        End Using
+        Dim frmFmt As New frmTimeFormat()
+
+        frmFmt.TimeFormatComboBox.Text = periodDateFormat
+        frmFmt.ShowDialog()
+        ' A blank or whitespace-only result keeps the current end-date format.
+        If Trim(frmFmt.formatStr) <> "" Then
+            periodDateFormat = frmFmt.formatStr
+            PeriodTgtColLabel.Text = "（日付形式＝" & Trim(periodDateFormat) & "）"
+        End If
+        frmFmt.Dispose()
 
     End Sub
 
