@@ -1,5 +1,3 @@
-Imports vmsDataHandling
-
 ''' <summary>The database side of the data handling: generated SQL and transactions, run on an SQLite database through its DSN.</summary>
 Public Class DbScriptTests
     Private ReadOnly m_odbc As New clsODBC

@@ -1,7 +1,3 @@
-Imports System.Collections.Specialized
-Imports System.Reflection
-Imports vmsDataHandling
-
 ''' <summary>
 ''' Results changed from the data tree's menu (a view made into a table) and the merged script's
 ''' output-folder line, on the host-script variant. A database result needs the host's engine to

@@ -1,5 +1,3 @@
-Imports vmsDataHandling
-
 ''' <summary>
 ''' Results made, saved and run again: which script and which output file each result keeps, and what
 ''' the host is told of a failed run.

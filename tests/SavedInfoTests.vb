@@ -1,6 +1,3 @@
-Imports System.Text
-Imports vmsDataHandling
-
 ''' <summary>Info files of an earlier session read back when the dialog opens again, and helpers of the part's dialogs.</summary>
 Public Class SavedInfoTests
     Private Shared ReadOnly SJIS As Encoding = Encoding.GetEncoding(932)
