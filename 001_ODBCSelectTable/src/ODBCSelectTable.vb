@@ -51,9 +51,7 @@ Public Class ODBCSelectTable
     Dim statusF As String
     Dim stopF As String
     Dim ansF As String
-    Dim resultFile As String
 
-    Dim myInfoPath As String
     Dim dllRunNode As VMSDLLNode.vmsNodeRun
     Dim m_dbInfo As vmsDataHandling.clsDBInfo
 
@@ -154,13 +152,11 @@ Public Class ODBCSelectTable
                         End If
                         If line.StartsWith("暗号化パスワード,") Then
                             Dim enc As New Encryption.Encryption
-                            m_Password = line.Replace("暗号化パスワード,", "")
                             ' The stored value is encrypted. It is decrypted here because the
                             ' connection string and both info getters take the password as given.
                             m_Password = enc.Decrypt(line.Replace("暗号化パスワード,", ""))
                         End If
                         If line.StartsWith("ドライバ名,") Then
-                            Dim enc As New Encryption.Encryption
                             m_DriverName = line.Replace("ドライバ名,", "")
 
                         End If
@@ -357,8 +353,8 @@ Public Class ODBCSelectTable
     ''' <remarks></remarks>
     Public Function callDotNetDLLMethod(ByRef args() As Object) As Object()
         ' A single element holding 0 is what the caller gets on failure or for an unknown command.
-        Dim isSucceeded(0) As Object
-        isSucceeded(0) = 0
+        Dim answer(0) As Object
+        answer(0) = 0
 
         If args(0).Equals("getTableNameList") Then
             If m_DBType.Equals("ODBC") Then
@@ -371,20 +367,20 @@ Public Class ODBCSelectTable
                 Catch e As Exception
                     print(e.Message)
                     print("テーブル一覧が取得できませんでした")
-                    Return isSucceeded
+                    Return answer
                 End Try
             Else
                 Try
                     m_tableList = m_dbInfoGetter.getTableNameList(m_connectionStr)
                 Catch e As Exception
                     print("テーブル一覧が取得できませんでした")
-                    Return isSucceeded
+                    Return answer
                 End Try
             End If
 
-            isSucceeded(0) = m_tableList
+            answer(0) = m_tableList
 
-            Return isSucceeded
+            Return answer
         ElseIf args(0).Equals("getColInfo") Then
             ' Only the Access path of getColInfo adds to this cache. ODBC tables are queried on
             ' every call.
@@ -398,19 +394,19 @@ Public Class ODBCSelectTable
 
         ElseIf args(0).Equals("getTableRowCount") Then
 
-            isSucceeded(0) = _
+            answer(0) = _
                 m_dbInfoGetter.getTableRowCount(m_connectionStr, args(1).ToString)
 
-            Return isSucceeded
+            Return answer
         ElseIf args(0).Equals("runDll") Then
             ' args(1) must be text that CBool accepts, such as "True" or "False", or an exception
             ' is raised. This branch then falls through to the final Return.
-            isSucceeded(0) = runDBImport(CBool(args(1).ToString()))
+            answer(0) = runDBImport(CBool(args(1).ToString()))
         Else
-            Return isSucceeded
+            Return answer
         End If
 
-        Return isSucceeded
+        Return answer
     End Function
 
     Public Function getColInfo(ByVal tableName As String) As Object()
@@ -473,15 +469,12 @@ Public Class ODBCSelectTable
                 Dim type As String = ""
                 ' When info.Count is 0, New String(-1) {} gives zero-length arrays, so an empty
                 ' table yields empty name and type lists.
-                Dim result2() As String = _
+                Dim typeLabels() As String = _
                                         New String(info.Count - 1) {}
-                Dim result3() As String = _
+                Dim columnNames() As String = _
                                         New String(info.Count - 1) {}
 
                 If info.Count > 0 Then
-
-                    columnName = info.Item(0)(0).ToString()
-                    type = info.Item(0)(1).ToString()
 
                     Dim i As Integer
                     For i = 0 To info.Count - 1
@@ -497,7 +490,7 @@ Public Class ODBCSelectTable
                             type.StartsWith("BIGINT") Or
                             type.StartsWith("Byte") Then
 
-                            result2(i) = "整数"
+                            typeLabels(i) = "整数"
 
                         ElseIf type.StartsWith("Num") Or
                             type.StartsWith("num") Or
@@ -508,22 +501,22 @@ Public Class ODBCSelectTable
                             type.StartsWith("REAL") Or
                             type.StartsWith("SMALLMONEY") Then
 
-                            result2(i) = "実数"
+                            typeLabels(i) = "実数"
 
                         Else
 
-                            result2(i) = "文字列"
+                            typeLabels(i) = "文字列"
 
                         End If
 
-                        result3(i) = columnName
+                        columnNames(i) = columnName
 
                     Next
 
                 End If
 
-                result(0) = result3
-                result(1) = result2
+                result(0) = columnNames
+                result(1) = typeLabels
                 result(2) = m_dbInfoGetter.getTableRowCount(m_connectionStr, tableName)
 
                 m_colDict.Add(tableName, result)
@@ -622,13 +615,13 @@ Public Class ODBCSelectTable
             End If
 
             Dim hwnd As System.IntPtr
-            Dim nsvpID As Integer
+            Dim serverProcessId As Integer
             Dim DllProc As Process
             ' The server window handle is mapped to its process so the wait loop can stop if that
             ' process exits.
             hwnd = dllRunNode.getServerHwnd()
-            GetWindowThreadProcessId(hwnd, nsvpID)
-            DllProc = Process.GetProcessById(nsvpID)
+            GetWindowThreadProcessId(hwnd, serverProcessId)
+            DllProc = Process.GetProcessById(serverProcessId)
 
             Dim DllHasExited As Boolean = True
             Try
