@@ -250,7 +250,6 @@ Public Class clsAggregate
     ''' <returns>設定結果</returns>
     Public Overrides Function setParameter(ByVal param As String) As Boolean
         Dim buf_column As String()
-        Dim tb2 As TextBox
         Dim bl As Boolean() = Nothing
         Dim k As Integer
         Dim toFirst As Boolean = True
@@ -260,7 +259,6 @@ Public Class clsAggregate
 
             Dim colsr As New System.IO.StringReader(param)
             Dim st As String
-            Dim text As String
             Dim rowIdx As Integer
             Dim clmIdx As Integer
             Dim lefthand As String
@@ -362,10 +360,7 @@ Public Class clsAggregate
                     End If
                 ElseIf lefthand Like "結果" Then
 
-                    tb2 = resultNameText
-                    text = righthand
-
-                    tb2.Text = text
+                    resultNameText.Text = righthand
 
                 ElseIf lefthand Like "並列実行数" Then
                     ' A value that does not convert throws and ends in ERROR_EXIT through the
