@@ -252,7 +252,7 @@ Public Class clsAggregate
         Dim buf_column As String()
         Dim bl As Boolean() = Nothing
         Dim k As Integer
-        Dim toFirst As Boolean = True
+        Dim noneTicked As Boolean = True
 
         Try
 
@@ -296,7 +296,7 @@ Public Class clsAggregate
                         ' The flags are "0"/"1" text, which CBool accepts.
                         aggGrid(k, rowIdx).Value = CBool(buf_column(k))
                         If CBool(buf_column(k)) Then
-                            toFirst = False
+                            noneTicked = False
                         End If
                     Next
                     aggGrid.EndEdit()
@@ -377,7 +377,7 @@ Public Class clsAggregate
             ' This must run after all lines are read. Unchecking the count box is reverted by its
             ' handler while no statistic is ticked, and checking it clears the grid, so it has to
             ' follow the grid restore.
-            If Not toFirst Then countCheckBox.Checked = False
+            If Not noneTicked Then countCheckBox.Checked = False
 
         Catch ex As Exception
             GoTo ERROR_EXIT
