@@ -441,7 +441,7 @@ ERROR_EXIT:
             colNum = 0
 
             For Each row In keyListBox.CheckedItems
-                keyNames.Add(trimBrackets(CType(row, String)))
+                keyNames.Add(trimBrackets(row))
             Next
 
             If keyNames.Count > 0 Then
@@ -617,7 +617,7 @@ ERROR_EXIT:
             colNum = 0
 
             For Each row In keyListBox.CheckedItems
-                keyNames.Add(trimBrackets(CType(row, String)))
+                keyNames.Add(trimBrackets(row))
             Next
             If keyNames.Count > 0 Then
 
@@ -1150,7 +1150,7 @@ ERROR_EXIT:
             colNum = 0
 
             For Each row In keyListBox.CheckedItems
-                keyNames.Add(trimBrackets(CType(row, String)))
+                keyNames.Add(trimBrackets(row))
             Next
             If keyNames.Count > 0 Then
 
