@@ -663,9 +663,9 @@ ERROR_EXIT:
             Next
             SumCountNames = New List(Of String)(keyNames)
             For Each row In rowNames
-                For Each m_char In suffixes1
+                For Each suffix In suffixes1
 
-                    SumCountNames.Add(row & "." & m_char)
+                    SumCountNames.Add(row & "." & suffix)
 
                 Next
             Next
@@ -1193,9 +1193,9 @@ ERROR_EXIT:
             Next
             SumCountNames = New List(Of String)(keyNames)
             For Each row In rowNames
-                For Each m_char In suffixes1
+                For Each suffix In suffixes1
 
-                    SumCountNames.Add(row & "." & m_char)
+                    SumCountNames.Add(row & "." & suffix)
 
                 Next
             Next
