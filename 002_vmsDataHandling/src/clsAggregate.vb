@@ -421,7 +421,7 @@ ERROR_EXIT:
         keys = ""
 
 
-        Dim tmpBuf As String = ""
+        Dim weightMethodText As String = ""
         Dim script As String
         Dim tmpMethod As String = ""
 
@@ -461,10 +461,10 @@ ERROR_EXIT:
             End If
             If weightRecordRadio.Checked Then
                 tmpMethod = quote("record")
-                tmpBuf = "レコード値を変換"
+                weightMethodText = "レコード値を変換"
             Else
                 tmpMethod = quote("statistics")
-                tmpBuf = "統計的重み付け"
+                weightMethodText = "統計的重み付け"
             End If
 
 
@@ -538,7 +538,7 @@ ERROR_EXIT:
 
             gui &= keyStr & "=" & keysInScript & vbCrLf
             gui &= weightStr & "=" & colStr & vbCrLf
-            gui &= weightMethodStr & "=" & tmpBuf & vbCrLf
+            gui &= weightMethodStr & "=" & weightMethodText & vbCrLf
             gui &= countKeyStr & "=" & vbCrLf
             ' The header is prepended last so that it precedes the 結果 line written first.
             gui = "## " & resultName & vbCrLf & "操作=4" & vbCrLf & gui
@@ -589,7 +589,7 @@ ERROR_EXIT:
         ' variance are derived from them.
         Dim suffixes1() As String = {"件数", "合計", "二乗和", "最小", "最大", "積"}
 
-        Dim tmpBuf As String = ""
+        Dim weightMethodText As String = ""
         Dim renamePath As String
         Dim script As String
         Dim res2 As String
@@ -636,10 +636,10 @@ ERROR_EXIT:
             If weightRecordRadio.Checked Then
                 ' The record method is passed as an empty string, the statistical one as "重み付".
                 tmpMethod = quote("")
-                tmpBuf = "レコード値を変換"
+                weightMethodText = "レコード値を変換"
             Else
                 tmpMethod = quote("重み付")
-                tmpBuf = "統計的重み付け"
+                weightMethodText = "統計的重み付け"
             End If
 
             resultNames = New List(Of String)(keyNames)
@@ -702,7 +702,7 @@ ERROR_EXIT:
 
             gui &= keyStr & "=" & keysInScript & vbCrLf
             gui &= weightStr & "=" & colStr & vbCrLf
-            gui &= weightMethodStr & "=" & tmpBuf & vbCrLf
+            gui &= weightMethodStr & "=" & weightMethodText & vbCrLf
             gui &= countKeyStr & "=" & vbCrLf
             ' Only this generator saves the parallel count; setParameter restores it into
             ' NParallel.
@@ -769,7 +769,7 @@ ERROR_EXIT:
         Dim tmpScript As String
         Dim script As String = Nothing
         Dim result As Boolean = False
-        Dim tmpBuf As String = ""
+        Dim weightMethodText As String = ""
         Dim parenStr As String
         Dim resultName As String
         Dim tmpMethod As String
@@ -837,10 +837,10 @@ ERROR_EXIT:
 
             If weightRecordRadio.Checked Then
                 tmpMethod = quote("")
-                tmpBuf = "レコード値を変換"
+                weightMethodText = "レコード値を変換"
             Else
                 tmpMethod = quote("重み付")
-                tmpBuf = "統計的重み付け"
+                weightMethodText = "統計的重み付け"
             End If
 
 
@@ -1075,7 +1075,7 @@ ERROR_EXIT:
 
             gui &= keyStr & "=" & keysInScript & vbCrLf
             gui &= weightStr & "=" & colStr & vbCrLf
-            gui &= weightMethodStr & "=" & tmpBuf & vbCrLf
+            gui &= weightMethodStr & "=" & weightMethodText & vbCrLf
             gui &= countKeyStr & "=" & vbCrLf
             ' Saved as 0 or 1. setParameter feeds this line to OutputVdtCheck and the 出力形式 line to
             ' DBTypeCombo.SelectedIndex.
@@ -1126,7 +1126,7 @@ ERROR_EXIT:
 
         Dim suffixes1() As String = {"件数", "合計", "二乗和", "最小", "最大", "積"}
 
-        Dim tmpBuf As String = ""
+        Dim weightMethodText As String = ""
         Dim script As String
         Dim res2 As String
         Dim tmpMethod As String = ""
@@ -1168,10 +1168,10 @@ ERROR_EXIT:
             res2 = quote(colStr)
             If weightRecordRadio.Checked Then
                 tmpMethod = quote("")
-                tmpBuf = "レコード値を変換"
+                weightMethodText = "レコード値を変換"
             Else
                 tmpMethod = quote("重み付")
-                tmpBuf = "統計的重み付け"
+                weightMethodText = "統計的重み付け"
             End If
 
             resultNames = New List(Of String)(keyNames)
@@ -1228,7 +1228,7 @@ ERROR_EXIT:
 
             gui &= keyStr & "=" & keysInScript & vbCrLf
             gui &= weightStr & "=" & colStr & vbCrLf
-            gui &= weightMethodStr & "=" & tmpBuf & vbCrLf
+            gui &= weightMethodStr & "=" & weightMethodText & vbCrLf
             gui &= countKeyStr & "=" & vbCrLf
 
             gui = "## " & resultName & vbCrLf & "操作=4" & vbCrLf & gui
