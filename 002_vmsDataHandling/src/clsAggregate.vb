@@ -592,7 +592,7 @@ ERROR_EXIT:
         Dim weightMethodText As String = ""
         Dim renamePath As String
         Dim script As String
-        Dim res2 As String
+        Dim quotedWeightCol As String
         Dim tmpMethod As String = ""
 
         gui = ""
@@ -632,7 +632,7 @@ ERROR_EXIT:
 
                 colStr = trimBrackets(weightComboBox.SelectedItem.ToString)
             End If
-            res2 = quote(colStr)
+            quotedWeightCol = quote(colStr)
             If weightRecordRadio.Checked Then
                 ' The record method is passed as an empty string, the statistical one as "重み付".
                 tmpMethod = quote("")
@@ -671,7 +671,7 @@ ERROR_EXIT:
             Next
             makeScriptAsTable("targetColNames", rowNames, script)
             makeScriptAsTable("keyColNames", keyNames, script)
-            script &= "weightColName = " + res2 + ";" & vbCrLf
+            script &= "weightColName = " + quotedWeightCol + ";" & vbCrLf
             script &= "weightMethod = " + tmpMethod + ";" & vbCrLf
             makeScriptAsTable("resultColNames", resultNames, script)
             makeScriptAsTable("aggregateColNames", SumCountNames, script)
@@ -758,7 +758,7 @@ ERROR_EXIT:
         ' Index j matches grid column j; index 0 belongs to the name column.
         Dim suffixes() As String = {"", "cnt", "sum", "avg", "var", "min", "max", "sumsq"}
         Dim tmpName As String
-        Dim res2 As String
+        Dim weightCol As String
         Dim tmpSelect As String = ""
         Dim aliasTbl As String = "asTbl"
         Dim tableDeleteScript As String
@@ -833,7 +833,7 @@ ERROR_EXIT:
 
                 colStr = trimBrackets(weightComboBox.SelectedItem.ToString)
             End If
-            res2 = colStr
+            weightCol = colStr
 
             If weightRecordRadio.Checked Then
                 tmpMethod = quote("")
@@ -878,7 +878,7 @@ ERROR_EXIT:
                         Else
                             resultArray.Add(oldTbl & "_" & suffixes(j))
                         End If
-                        keyList.Add(m_dbScript.getAggFunctions(j, oldTbl, res2, tmpMethod))
+                        keyList.Add(m_dbScript.getAggFunctions(j, oldTbl, weightCol, tmpMethod))
                     End If
 
                     gui &= currentCol
@@ -891,12 +891,12 @@ ERROR_EXIT:
                 ' there are no keys. It is a sum of the weight column when a weight is chosen with
                 ' the statistical method, otherwise a count of the first value row's column.
                 If keyNames.Count = 0 And tmpSql.Count = 0 Then
-                    If res2 <> "" And tmpMethod = quote("重み付") Then
+                    If weightCol <> "" And tmpMethod = quote("重み付") Then
 
                         If conName.IndexOf("Oracle") >= 0 Or conName.IndexOf("PostgreSQL") >= 0 Or conName.IndexOf("HDB") >= 0 Then
-                            tmpSql.Add("sum(" & quote(res2) & ") as CNT__")
+                            tmpSql.Add("sum(" & quote(weightCol) & ") as CNT__")
                         Else
-                            tmpSql.Add("sum(" & res2 & ") as CNT__")
+                            tmpSql.Add("sum(" & weightCol & ") as CNT__")
                         End If
                     Else
                         If conName.IndexOf("Oracle") >= 0 Or conName.IndexOf("PostgreSQL") >= 0 Or conName.IndexOf("HDB") >= 0 Then
@@ -911,7 +911,7 @@ ERROR_EXIT:
                 If conName.IndexOf("HDB") >= 0 Then
                     tmpColName = quote(tmpColName)
                 End If
-                tmpSql.Add(m_dbScript.getAggTmpScripts(oldCurrentColEtra, aliasTbl, tmpColName, oldTbl, keyNames, res2, tmpMethod))
+                tmpSql.Add(m_dbScript.getAggTmpScripts(oldCurrentColEtra, aliasTbl, tmpColName, oldTbl, keyNames, weightCol, tmpMethod))
 
             Next
 
@@ -1128,7 +1128,7 @@ ERROR_EXIT:
 
         Dim weightMethodText As String = ""
         Dim script As String
-        Dim res2 As String
+        Dim quotedWeightCol As String
         Dim tmpMethod As String = ""
 
         gui = ""
@@ -1165,7 +1165,7 @@ ERROR_EXIT:
 
                 colStr = trimBrackets(weightComboBox.SelectedItem.ToString)
             End If
-            res2 = quote(colStr)
+            quotedWeightCol = quote(colStr)
             If weightRecordRadio.Checked Then
                 tmpMethod = quote("")
                 weightMethodText = "レコード値を変換"
@@ -1206,7 +1206,7 @@ ERROR_EXIT:
             script &= "dump_to_file(table, filePath);" & vbCrLf
             makeScriptAsTable("targetColNames", rowNames, script)
             makeScriptAsTable("keyColNames", keyNames, script)
-            script &= "weightColName = " + res2 + ";" & vbCrLf
+            script &= "weightColName = " + quotedWeightCol + ";" & vbCrLf
             script &= "weightMethod = " + tmpMethod + ";" & vbCrLf
             makeScriptAsTable("resultColNames", resultNames, script)
             makeScriptAsTable("aggregateColNames", SumCountNames, script)
