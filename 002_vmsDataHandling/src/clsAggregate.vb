@@ -737,23 +737,23 @@ ERROR_EXIT:
         Dim j As Integer
         Dim dbSource As String = ""
         Dim dbSchema As String = ""
-        Dim dbOption As String = ""
-        Dim conName As String = ""
-        Dim oldTbl As String
+        Dim dbPassword As String = ""
+        Dim driverName As String = ""
+        Dim targetCol As String
         Dim tmpColName As String
         Dim sumColName As String
         Dim currentCol As String
 
         Dim colNum As Integer
         Dim key As String
-        Dim keyList As List(Of String)
+        Dim selectExprs As List(Of String)
         Dim rowNames As New List(Of String)
         Dim keyNames As New List(Of String)
         Dim keysInScript As String = ""
         Dim keyListStr As String = Nothing
         Dim selectCols As String = Nothing
         Dim colStr As String
-        Dim res1 As String
+        Dim resultSql As String
         Dim sql As String
         ' Index j matches grid column j; index 0 belongs to the name column.
         Dim suffixes() As String = {"", "cnt", "sum", "avg", "var", "min", "max", "sumsq"}
@@ -779,26 +779,26 @@ ERROR_EXIT:
             gui = ""
             keysInScript = ""
             colStr = ""
-            m_dbScript.getDBInfo(dbSource, dbSchema, dbOption, conName)
+            m_dbScript.getDBInfo(dbSource, dbSchema, dbPassword, driverName)
             ' The connection's definition script heads the final script, ahead of the drop and
             ' create steps.
             tmpScript = m_dbScript.getDefScript(False) & "//" & vbCrLf
-            Dim oldCurrentCol = getDBName(ActiveDataInfo.Name)
-            Dim oldCurrentColEtra = getResultName(ActiveDataInfo.Name)
-            Dim oldCurrentColName = getDBName(oldCurrentColEtra)
-            If oldCurrentColName <> "" Then
-                oldCurrentColName = dbSchema
-                oldCurrentColName = oldCurrentColName.ToUpper
+            Dim srcDbName = getDBName(ActiveDataInfo.Name)
+            Dim srcTbl = getResultName(ActiveDataInfo.Name)
+            Dim schemaName = getDBName(srcTbl)
+            If schemaName <> "" Then
+                schemaName = dbSchema
+                schemaName = schemaName.ToUpper
             End If
 
             resultName = resultNameText.Text.Trim
             gui &= "結果" & "=" & resultName & vbCrLf
 
             Dim allresult As String = resultName
-            Dim resultTableName As String = oldCurrentCol & "." & allresult
+            Dim resultTableName As String = srcDbName & "." & allresult
             ' Dots become underscores to form a script variable name, e.g. "S.AGG" becomes
             ' "S_AGG".
-            Dim resultTableName1 As String = resultTableName.Replace(".", "_")
+            Dim resultVarName As String = resultTableName.Replace(".", "_")
 
             colNum = 0
             For i = 1 To aggGrid.RowCount - 1
@@ -810,10 +810,10 @@ ERROR_EXIT:
             colNum = 0
 
             For Each key In keyListBox.CheckedItems
-                ' Key identifiers are wrapped by quote when the connection name contains Oracle,
+                ' Key identifiers are wrapped by quote when the driver name contains Oracle,
                 ' PostgreSQL or HDB, and left bare otherwise. The same test recurs for each
                 ' identifier built below.
-                If conName.IndexOf("Oracle") >= 0 Or conName.IndexOf("PostgreSQL") >= 0 Or conName.IndexOf("HDB") >= 0 Then
+                If driverName.IndexOf("Oracle") >= 0 Or driverName.IndexOf("PostgreSQL") >= 0 Or driverName.IndexOf("HDB") >= 0 Then
                     keyNames.Add(quote(trimBrackets(key)))
                 Else
                     keyNames.Add(trimBrackets(key))
@@ -847,38 +847,38 @@ ERROR_EXIT:
             ' The intermediate table name is generated from the result name with a "__TMP_" mark.
             tmpName = getAutoName(resultName & "__TMP_", clsNameIdx, False)
 
-            ' resultArray holds the aliases and keyList the matching expressions. Both start with
+            ' resultArray holds the aliases and selectExprs the matching expressions. Both start with
             ' the key names and are appended together, so index i pairs an expression with its
             ' alias in the select below.
             resultArray = New List(Of String)(keyNames)
-            keyList = New List(Of String)(keyNames)
+            selectExprs = New List(Of String)(keyNames)
             tmpSql = New List(Of String)
             For i = 1 To aggGrid.RowCount - 1
-                oldTbl = trimBrackets(aggGrid(0, i).Value.ToString)
-                tmpColName = "SUM__" & oldTbl
-                If conName.IndexOf("HDB") >= 0 Then
+                targetCol = trimBrackets(aggGrid(0, i).Value.ToString)
+                tmpColName = "SUM__" & targetCol
+                If driverName.IndexOf("HDB") >= 0 Then
                     tmpColName = quote(tmpColName)
                 End If
                 ' Collects every value row, ticked or not, e.g. "CNT__,SUM__a,SUM__b" for rows a
                 ' and b. This list is appended to the group by clause.
                 sumCntName &= "," & tmpColName
 
-                gui &= "列" & i.ToString & "=" & oldTbl & ","
+                gui &= "列" & i.ToString & "=" & targetCol & ","
 
                 For j = 1 To aggGrid.ColumnCount - 1
                     currentCol = "0" & ifoJoinDelm
 
                     If CBool(aggGrid(j, i).Value) Then
                         currentCol = "1" & ifoJoinDelm
-                        If conName.IndexOf("HDB") >= 0 Then
+                        If driverName.IndexOf("HDB") >= 0 Then
                             ' Aliases take the form column_suffix, e.g. "price_avg" for the avg
                             ' statistic of column price. The suffix index equals the grid column
                             ' index.
-                            resultArray.Add(quote(oldTbl & "_" & suffixes(j)))
+                            resultArray.Add(quote(targetCol & "_" & suffixes(j)))
                         Else
-                            resultArray.Add(oldTbl & "_" & suffixes(j))
+                            resultArray.Add(targetCol & "_" & suffixes(j))
                         End If
-                        keyList.Add(m_dbScript.getAggFunctions(j, oldTbl, weightCol, tmpMethod))
+                        selectExprs.Add(m_dbScript.getAggFunctions(j, targetCol, weightCol, tmpMethod))
                     End If
 
                     gui &= currentCol
@@ -893,57 +893,57 @@ ERROR_EXIT:
                 If keyNames.Count = 0 And tmpSql.Count = 0 Then
                     If weightCol <> "" And tmpMethod = quote("重み付") Then
 
-                        If conName.IndexOf("Oracle") >= 0 Or conName.IndexOf("PostgreSQL") >= 0 Or conName.IndexOf("HDB") >= 0 Then
+                        If driverName.IndexOf("Oracle") >= 0 Or driverName.IndexOf("PostgreSQL") >= 0 Or driverName.IndexOf("HDB") >= 0 Then
                             tmpSql.Add("sum(" & quote(weightCol) & ") as CNT__")
                         Else
                             tmpSql.Add("sum(" & weightCol & ") as CNT__")
                         End If
                     Else
-                        If conName.IndexOf("Oracle") >= 0 Or conName.IndexOf("PostgreSQL") >= 0 Or conName.IndexOf("HDB") >= 0 Then
-                            tmpSql.Add("count(" & quote(oldTbl) & ") as CNT__")
+                        If driverName.IndexOf("Oracle") >= 0 Or driverName.IndexOf("PostgreSQL") >= 0 Or driverName.IndexOf("HDB") >= 0 Then
+                            tmpSql.Add("count(" & quote(targetCol) & ") as CNT__")
                         Else
-                            tmpSql.Add("count(" & oldTbl & ") as CNT__")
+                            tmpSql.Add("count(" & targetCol & ") as CNT__")
                         End If
                     End If
                 End If
 
-                tmpColName = "Calc_" & oldTbl
-                If conName.IndexOf("HDB") >= 0 Then
+                tmpColName = "Calc_" & targetCol
+                If driverName.IndexOf("HDB") >= 0 Then
                     tmpColName = quote(tmpColName)
                 End If
-                tmpSql.Add(m_dbScript.getAggTmpScripts(oldCurrentColEtra, aliasTbl, tmpColName, oldTbl, keyNames, weightCol, tmpMethod))
+                tmpSql.Add(m_dbScript.getAggTmpScripts(srcTbl, aliasTbl, tmpColName, targetCol, keyNames, weightCol, tmpMethod))
 
             Next
 
-            res1 = "select "
+            resultSql = "select "
             If rowNames.Count > 0 Then
                 For i = 0 To resultArray.Count - 1
 
-                    selectCols = selectCols & keyList(i) & " as " & resultArray(i) & ","
+                    selectCols = selectCols & selectExprs(i) & " as " & resultArray(i) & ","
                 Next
 
                 selectCols = deleteEndDelm(selectCols, ifoJoinDelm)
-                res1 &= selectCols & " from " & tmpName
+                resultSql &= selectCols & " from " & tmpName
                 If keyNames.Count = 0 Then
-                    res1 &= " group by " & sumCntName
+                    resultSql &= " group by " & sumCntName
                 Else
                     For Each key In keyNames
                         keyListStr = keyListStr & key & ","
                     Next
-                    res1 &= " group by " & keyListStr & sumCntName
+                    resultSql &= " group by " & keyListStr & sumCntName
                 End If
             ElseIf keyNames.Count > 0 Then
                 For Each key In keyNames
                     keyListStr = keyListStr & key & ","
                 Next
 
-                If conName.IndexOf("HDB") >= 0 Then
-                    res1 &= keyListStr & "count(*) as " & quote("sum")
+                If driverName.IndexOf("HDB") >= 0 Then
+                    resultSql &= keyListStr & "count(*) as " & quote("sum")
                 Else
-                    res1 &= keyListStr & "count(*) as sum"
+                    resultSql &= keyListStr & "count(*) as sum"
                 End If
                 keyListStr = deleteEndDelm(keyListStr, ifoJoinDelm)
-                res1 &= " from " & oldCurrentColEtra & " group by " & keyListStr
+                resultSql &= " from " & srcTbl & " group by " & keyListStr
             Else
                 ' With neither statistics nor keys, no script is produced and False is returned.
                 GoTo ERROR_EXIT
@@ -956,20 +956,20 @@ ERROR_EXIT:
                 ' For Oracle and HDB connections the result name is upper-cased, and the table is
                 ' dropped only when the existence check returns exactly one row. Other connections
                 ' drop without checking.
-                If conName.IndexOf("Oracle") >= 0 Then
+                If driverName.IndexOf("Oracle") >= 0 Then
                     allresult = allresult.ToUpper
-                    resultTableName = oldCurrentCol & "." & allresult
-                    resultTableName1 = resultTableName.Replace(".", "_")
+                    resultTableName = srcDbName & "." & allresult
+                    resultVarName = resultTableName.Replace(".", "_")
                     sql = m_dbScript.getConfirmTableScriptForOracle(allresult)
                     script = m_dbScript.getVAPRunScript(sql, "result") & vbCrLf
 
                     sql = m_dbScript.getDeleteTableScript(allresult, outputDB)
                     script &= "if(nrow(result)==1){" & m_dbScript.getVAPRunScript(sql, "") & "}" & vbCrLf
 
-                ElseIf conName.IndexOf("HDB") >= 0 Then
+                ElseIf driverName.IndexOf("HDB") >= 0 Then
                     allresult = allresult.ToUpper
-                    resultTableName = oldCurrentCol & "." & allresult
-                    resultTableName1 = resultTableName.Replace(".", "_")
+                    resultTableName = srcDbName & "." & allresult
+                    resultVarName = resultTableName.Replace(".", "_")
                     sql = m_dbScript.getConfirmTableScriptForHana(allresult)
                     script = m_dbScript.getVAPRunScript(sql, "result") & vbCrLf
 
@@ -982,14 +982,14 @@ ERROR_EXIT:
                 End If
             End If
 
-            ' The intermediate table is made only when a statistic is ticked: only then does res1
+            ' The intermediate table is made only when a statistic is ticked: only then does resultSql
             ' read from it, and only then does the grid have value rows.
             If rowNames.Count > 0 Then
                 tmpSelect = "select " & aliasTbl & ".*,"
                 If keyNames.Count <= 0 Then
                     ' Without keys, the source rows are joined with a single-row Calc_Tbl holding
                     ' all tmpSql expressions.
-                    tmpSelect &= " Calc_Tbl.* from " & oldCurrentColEtra & " " & aliasTbl & ",(select "
+                    tmpSelect &= " Calc_Tbl.* from " & srcTbl & " " & aliasTbl & ",(select "
 
                     For i = 0 To tmpSql.Count - 1
                         tmpSelect &= tmpSql(i) & ","
@@ -998,27 +998,27 @@ ERROR_EXIT:
 
                     ' Oracle does not accept "as" before a derived-table alias, so it is left out
                     ' there.
-                    If conName.IndexOf("Oracle") >= 0 Then
-                        tmpSelect &= " from " & oldCurrentColEtra & ") Calc_Tbl"
+                    If driverName.IndexOf("Oracle") >= 0 Then
+                        tmpSelect &= " from " & srcTbl & ") Calc_Tbl"
                     Else
-                        tmpSelect &= " from " & oldCurrentColEtra & ") as Calc_Tbl"
+                        tmpSelect &= " from " & srcTbl & ") as Calc_Tbl"
                     End If
                 Else
 
                     ' CNT__ is taken from the first value row's Calc_ subquery only. Every row
                     ' then contributes its SUM__ under a row-specific alias.
-                    oldTbl = trimBrackets(aggGrid(0, 1).Value.ToString)
-                    tmpColName = "Calc_" & oldTbl
-                    If conName.IndexOf("HDB") >= 0 Then
+                    targetCol = trimBrackets(aggGrid(0, 1).Value.ToString)
+                    tmpColName = "Calc_" & targetCol
+                    If driverName.IndexOf("HDB") >= 0 Then
                         tmpColName = quote(tmpColName)
                     End If
                     tmpSelect &= " " & tmpColName & ".CNT__ as CNT__,"
 
                     For i = 1 To aggGrid.RowCount - 1
-                        oldTbl = trimBrackets(aggGrid(0, i).Value.ToString)
-                        tmpColName = "Calc_" & oldTbl
-                        sumColName = "SUM__" & oldTbl
-                        If conName.IndexOf("HDB") >= 0 Then
+                        targetCol = trimBrackets(aggGrid(0, i).Value.ToString)
+                        tmpColName = "Calc_" & targetCol
+                        sumColName = "SUM__" & targetCol
+                        If driverName.IndexOf("HDB") >= 0 Then
                             tmpColName = quote(tmpColName)
                             sumColName = quote(sumColName)
                         End If
@@ -1032,7 +1032,7 @@ ERROR_EXIT:
                     ' and the parentheses balance. Example: 3 value rows give "(((" and three ")".
                     parenStr = New String("("c, aggGrid.RowCount - 1)
                     tmpSelect &= parenStr
-                    tmpSelect &= " " & oldCurrentColEtra & " " & aliasTbl & " "
+                    tmpSelect &= " " & srcTbl & " " & aliasTbl & " "
 
                     For i = 0 To tmpSql.Count - 1
                         tmpSelect &= tmpSql(i) & ")"
@@ -1046,7 +1046,7 @@ ERROR_EXIT:
             End If
 
             If outputDB <> 2 Then
-                script &= m_dbScript.getCreateTableScript(allresult, res1, outputDB, False) & vbCrLf
+                script &= m_dbScript.getCreateTableScript(allresult, resultSql, outputDB, False) & vbCrLf
 
                 ' delete tables just after creating them -----
                 tableDeleteScript = m_dbScript.getDeleteTableScript(tmpName, vmsOutputDbType.Memory)
@@ -1055,19 +1055,19 @@ ERROR_EXIT:
                 script &= m_dbScript.getVAPRunScript(tableDeleteScript, "") & vbCrLf
 
                 If outputVdt Then
-                    script &= m_dbScript.getResultVAPRunScript(allresult, resultTableName1) & vbCrLf
+                    script &= m_dbScript.getResultVAPRunScript(allresult, resultVarName) & vbCrLf
                 End If
             Else
                 resultTableName = allresult
-                resultTableName1 = allresult
-                script &= m_dbScript.getSelectTableScript(allresult, res1) & vbCrLf
+                resultVarName = allresult
+                script &= m_dbScript.getSelectTableScript(allresult, resultSql) & vbCrLf
             End If
 
 
             If outputVdt Then
                 renamePath = m_vmsObj.getOneTempFile & ".vdt"
                 ' The dump is skipped when the result variable is null.
-                script &= "if(not is.null(" & resultTableName1 & ")){dump_to_file(" & resultTableName1 & ", " & quote(renamePath) & ");} //" & vbCrLf
+                script &= "if(not is.null(" & resultVarName & ")){dump_to_file(" & resultVarName & ", " & quote(renamePath) & ");} //" & vbCrLf
                 outputTable.Add(resultTableName, renamePath)
             Else
                 outputTable.Add(resultTableName, "DB")
