@@ -951,7 +951,7 @@ ERROR_EXIT:
 
             ' When outputDB is 2, no table is dropped or created: the intermediate table is made as
             ' for the other types, then the result is only selected and keeps its bare name.
-            If outputDB <> 2 Then
+            If outputDB <> vmsOutputDbType.Memory Then
 
                 ' For Oracle and HDB connections the result name is upper-cased, and the table is
                 ' dropped only when the existence check returns exactly one row. Other connections
@@ -1045,7 +1045,7 @@ ERROR_EXIT:
                 script &= m_dbScript.getCreateTableScript(tmpName, tmpSelect, vmsOutputDbType.Memory, False) & vbCrLf
             End If
 
-            If outputDB <> 2 Then
+            If outputDB <> vmsOutputDbType.Memory Then
                 script &= m_dbScript.getCreateTableScript(allresult, resultSql, outputDB, False) & vbCrLf
 
                 ' delete tables just after creating them -----

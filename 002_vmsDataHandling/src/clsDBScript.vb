@@ -815,7 +815,7 @@ Public Class clsDBScript
         Dim script As String = ""
         If outputDB = 0 Then
             script = getDeleteTblScript(dstTbl)
-        ElseIf outputDB = 1 Then
+        ElseIf outputDB = DbType.View Then
             script = getDeleteViewScript(dstTbl)
         End If
         Return script
@@ -854,28 +854,28 @@ Public Class clsDBScript
         End If
         script = "createSQL=#begin" + vbCrLf
         If sqlOnly Then script = ""
-        If outputDB = 2 Then
+        If outputDB = vmsOutputDbType.Memory Then
             script = script & filteringScript
         Else
             Select Case True
                 Case (DBDriver.IndexOf(Access) >= 0), (DBDriver.IndexOf(SQLServer) >= 0)
                     If (outputDB = 0) Then
                         script = script & "select * into " & dstTbl & " from (" & filteringScript & ") as Tbl"
-                    ElseIf outputDB = 1 Then
+                    ElseIf outputDB = DbType.View Then
                         script = script & "create view " & dstTbl & " as " & filteringScript
                     End If
                 Case (DBDriver.IndexOf(MySQL) >= 0), (DBDriver.IndexOf(Oracle) >= 0), (DBDriver.IndexOf(DB2) >= 0),
                      (DBDriver.IndexOf(PostgreSQL) >= 0), (DBDriver.IndexOf(Redshift) >= 0), (DBDriver.IndexOf(SQLite) >= 0) 'MySQL, Oracle, DB2, PostgreSQL, Redshift, SQLite
                     If outputDB = 0 Then
                         script = script & "create table "
-                    ElseIf outputDB = 1 Then
+                    ElseIf outputDB = DbType.View Then
                         script = script & "create view "
                     End If
                     script = script & dstTbl & " as " & filteringScript
                 Case (DBDriver.IndexOf(Hana) >= 0)
                     If outputDB = 0 Then
                         script = script & "create table "
-                    ElseIf outputDB = 1 Then
+                    ElseIf outputDB = DbType.View Then
                         script = script & "create view "
                     End If
                     script = script & dstTbl & " as (" & filteringScript & ")"
@@ -883,7 +883,7 @@ Public Class clsDBScript
                 Case Else
                     If (outputDB = 0) Then
                         script = script & "select * into " & dstTbl & " from (" & filteringScript & ") as Tbl"
-                    ElseIf outputDB = 1 Then
+                    ElseIf outputDB = DbType.View Then
                         script = script & "create view " & dstTbl & " as " & filteringScript
                     End If
             End Select
@@ -891,7 +891,7 @@ Public Class clsDBScript
         If sqlOnly Then Return script
         script = script & vbCrLf
         script = script & "#end;" & vbCrLf
-        If outputDB = 2 Then
+        If outputDB = vmsOutputDbType.Memory Then
             script = script + getVAPRunDefScript("createSQL", dstTbl)
         Else
             script = script + getVAPRunDefScript("createSQL")
