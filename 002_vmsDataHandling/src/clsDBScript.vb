@@ -1153,27 +1153,27 @@ Public Class clsDBScript
     Public Function deleteTable(ByVal datainfo As DataInfo, Optional ByRef script As OrderedDictionary = Nothing) As Boolean
         Dim scriptstr As String
         Dim confirmscript As String
-        Dim messyscirpt As String = ""
+        Dim dropSql As String = ""
         Dim dbName As String = datainfo.Name
         Dim tblname As String = getResultName(getResultName(dbName))
         deleteTable = False
         Try
             '①処理対象のテーブル/ビューを削除
-            messyscirpt = getDeleteTblScript(tblname)
-            executeSqlNoResultOnVAP(messyscirpt)
+            dropSql = getDeleteTblScript(tblname)
+            executeSqlNoResultOnVAP(dropSql)
             If script Is Nothing OrElse script.Contains(datainfo) Then Return True
             scriptstr = getDefScript() & "//" & vbCrLf
             If (DBDriver.IndexOf("Oracle") >= 0) Then
                 confirmscript = getConfirmTableScriptForOracle(tblname)
                 scriptstr = getVAPRunScript(confirmscript, "result") & vbCrLf
-                scriptstr = scriptstr & "if(nrow(result)==1){" & getVAPRunScript(messyscirpt) & "}" & vbCrLf
+                scriptstr = scriptstr & "if(nrow(result)==1){" & getVAPRunScript(dropSql) & "}" & vbCrLf
             ElseIf (DBDriver.IndexOf("HDB") >= 0) Then
                 tblname = tblname.ToUpper
                 confirmscript = getConfirmTableScriptForHana(tblname)
                 scriptstr = getVAPRunScript(confirmscript, "result") & vbCrLf
-                scriptstr = scriptstr & "if(nrow(result)==1){" & getVAPRunScript(messyscirpt) & "}" & vbCrLf
+                scriptstr = scriptstr & "if(nrow(result)==1){" & getVAPRunScript(dropSql) & "}" & vbCrLf
             Else
-                scriptstr = scriptstr & getVAPRunScript(messyscirpt) & vbCrLf
+                scriptstr = scriptstr & getVAPRunScript(dropSql) & vbCrLf
             End If
             script.Add(datainfo, scriptstr)
         Catch ex As Exception
@@ -1185,28 +1185,28 @@ Public Class clsDBScript
     Public Function deleteView(ByVal datainfo As DataInfo, Optional ByRef script As OrderedDictionary = Nothing) As Boolean
         Dim scriptstr As String
         Dim confirmscript As String
-        Dim messyscirpt As String = ""
+        Dim dropSql As String = ""
         Dim dbName As String = datainfo.Name
         Dim tblname As String = getResultName(getResultName(dbName))
 
         deleteView = False
         Try
             '①処理対象のテーブル/ビューを削除
-            messyscirpt = getDeleteViewScript(tblname)
-            executeSqlNoResultOnVAP(messyscirpt)
+            dropSql = getDeleteViewScript(tblname)
+            executeSqlNoResultOnVAP(dropSql)
             If script Is Nothing OrElse script.Contains(datainfo) Then Return True
             scriptstr = getDefScript() & "//" & vbCrLf
             If (DBDriver.IndexOf("Oracle") >= 0) Then
                 confirmscript = getConfirmTableScriptForOracle(tblname)
                 scriptstr = getVAPRunScript(confirmscript, "result") & vbCrLf
-                scriptstr = scriptstr & "if(nrow(result)==1){" & getVAPRunScript(messyscirpt) & "}" & vbCrLf
+                scriptstr = scriptstr & "if(nrow(result)==1){" & getVAPRunScript(dropSql) & "}" & vbCrLf
             ElseIf (DBDriver.IndexOf("HDB") >= 0) Then
                 tblname = tblname.ToUpper
                 confirmscript = getConfirmTableScriptForHana(tblname)
                 scriptstr = getVAPRunScript(confirmscript, "result") & vbCrLf
-                scriptstr = scriptstr & "if(nrow(result)==1){" & getVAPRunScript(messyscirpt) & "}" & vbCrLf
+                scriptstr = scriptstr & "if(nrow(result)==1){" & getVAPRunScript(dropSql) & "}" & vbCrLf
             Else
-                scriptstr = scriptstr & getVAPRunScript(messyscirpt) & vbCrLf
+                scriptstr = scriptstr & getVAPRunScript(dropSql) & vbCrLf
             End If
             script.Add(datainfo, scriptstr)
         Catch ex As Exception
