@@ -1060,13 +1060,13 @@ Public Class clsDBScript
         ' 引数Nameのオブジェクトの行数を取得する関数です。
         ' 従来の「DataLink_Dll.dll」のGet_NROW関数に該当します。
     End Function
-    Public Function getColStrInfo(ByVal name As String, ByVal colname As String, ByVal maxStrLow As Long, ByRef colStrInfo As String()) As Boolean
+    Public Function getColStrInfo(ByVal name As String, ByVal colname As String, ByVal maxStrRow As Long, ByRef colStrInfo As String()) As Boolean
         Dim script As String = ""
         Dim dt As System.Data.DataTable = Nothing
         Dim j As Integer
         getColStrInfo = False
         Try
-            script = getColStrInfo(name, colname, maxStrLow)
+            script = getColStrInfo(name, colname, maxStrRow)
             dt = executeSqlOnVAP(script)
             If dt Is Nothing Then
                 Exit Function
@@ -1089,7 +1089,7 @@ Public Class clsDBScript
         ' 従来の「DataLink_Dll.dll」のGet_Str_Info関数に該当します。
     End Function
 
-    Public Function getDsColStringsAndCount(ByVal name As String, ByVal colname As String, ByVal maxStrLow As Long, ByRef strElem() As String, ByRef colElemCount() As Integer) As Boolean
+    Public Function getDsColStringsAndCount(ByVal name As String, ByVal colname As String, ByVal maxStrRow As Long, ByRef strElem() As String, ByRef colElemCount() As Integer) As Boolean
         ' 引数Nameのオブジェクトの引数colnameを指定することによって、その列の要素の種類、そして要素ごとの数を配列として返す関数です。
         Dim script As String = ""
         Dim dt As System.Data.DataTable = Nothing
@@ -1097,7 +1097,7 @@ Public Class clsDBScript
         Dim iCount As Integer
         getDsColStringsAndCount = False
         Try
-            script = getDsColStringsAndCount(name, colname, maxStrLow)
+            script = getDsColStringsAndCount(name, colname, maxStrRow)
             dt = executeSqlOnVAP(script)
             If dt Is Nothing Then
                 Exit Function
