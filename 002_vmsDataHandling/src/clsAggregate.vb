@@ -250,17 +250,15 @@ Public Class clsAggregate
     ''' <returns>設定結果</returns>
     Public Overrides Function setParameter(ByVal param As String) As Boolean
         Dim buf_column As String()
-        Dim tb2 As TextBox
         Dim bl As Boolean() = Nothing
         Dim k As Integer
-        Dim toFirst As Boolean = True
+        Dim noneTicked As Boolean = True
 
         Try
 
 
             Dim colsr As New System.IO.StringReader(param)
             Dim st As String
-            Dim text As String
             Dim rowIdx As Integer
             Dim clmIdx As Integer
             Dim lefthand As String
@@ -298,7 +296,7 @@ Public Class clsAggregate
                         ' The flags are "0"/"1" text, which CBool accepts.
                         aggGrid(k, rowIdx).Value = CBool(buf_column(k))
                         If CBool(buf_column(k)) Then
-                            toFirst = False
+                            noneTicked = False
                         End If
                     Next
                     aggGrid.EndEdit()
@@ -362,10 +360,7 @@ Public Class clsAggregate
                     End If
                 ElseIf lefthand Like "結果" Then
 
-                    tb2 = resultNameText
-                    text = righthand
-
-                    tb2.Text = text
+                    resultNameText.Text = righthand
 
                 ElseIf lefthand Like "並列実行数" Then
                     ' A value that does not convert throws and ends in ERROR_EXIT through the
@@ -382,7 +377,7 @@ Public Class clsAggregate
             ' This must run after all lines are read. Unchecking the count box is reverted by its
             ' handler while no statistic is ticked, and checking it clears the grid, so it has to
             ' follow the grid restore.
-            If Not toFirst Then countCheckBox.Checked = False
+            If Not noneTicked Then countCheckBox.Checked = False
 
         Catch ex As Exception
             GoTo ERROR_EXIT
@@ -426,7 +421,7 @@ ERROR_EXIT:
         keys = ""
 
 
-        Dim tmpBuf As String = ""
+        Dim weightMethodText As String = ""
         Dim script As String
         Dim tmpMethod As String = ""
 
@@ -446,7 +441,7 @@ ERROR_EXIT:
             colNum = 0
 
             For Each row In keyListBox.CheckedItems
-                keyNames.Add(trimBrackets(CType(row, String)))
+                keyNames.Add(trimBrackets(row))
             Next
 
             If keyNames.Count > 0 Then
@@ -466,10 +461,10 @@ ERROR_EXIT:
             End If
             If weightRecordRadio.Checked Then
                 tmpMethod = quote("record")
-                tmpBuf = "レコード値を変換"
+                weightMethodText = "レコード値を変換"
             Else
                 tmpMethod = quote("statistics")
-                tmpBuf = "統計的重み付け"
+                weightMethodText = "統計的重み付け"
             End If
 
 
@@ -543,7 +538,7 @@ ERROR_EXIT:
 
             gui &= keyStr & "=" & keysInScript & vbCrLf
             gui &= weightStr & "=" & colStr & vbCrLf
-            gui &= weightMethodStr & "=" & tmpBuf & vbCrLf
+            gui &= weightMethodStr & "=" & weightMethodText & vbCrLf
             gui &= countKeyStr & "=" & vbCrLf
             ' The header is prepended last so that it precedes the 結果 line written first.
             gui = "## " & resultName & vbCrLf & "操作=4" & vbCrLf & gui
@@ -594,10 +589,10 @@ ERROR_EXIT:
         ' variance are derived from them.
         Dim suffixes1() As String = {"件数", "合計", "二乗和", "最小", "最大", "積"}
 
-        Dim tmpBuf As String = ""
+        Dim weightMethodText As String = ""
         Dim renamePath As String
         Dim script As String
-        Dim res2 As String
+        Dim quotedWeightCol As String
         Dim tmpMethod As String = ""
 
         gui = ""
@@ -622,7 +617,7 @@ ERROR_EXIT:
             colNum = 0
 
             For Each row In keyListBox.CheckedItems
-                keyNames.Add(trimBrackets(CType(row, String)))
+                keyNames.Add(trimBrackets(row))
             Next
             If keyNames.Count > 0 Then
 
@@ -637,14 +632,14 @@ ERROR_EXIT:
 
                 colStr = trimBrackets(weightComboBox.SelectedItem.ToString)
             End If
-            res2 = quote(colStr)
+            quotedWeightCol = quote(colStr)
             If weightRecordRadio.Checked Then
                 ' The record method is passed as an empty string, the statistical one as "重み付".
                 tmpMethod = quote("")
-                tmpBuf = "レコード値を変換"
+                weightMethodText = "レコード値を変換"
             Else
                 tmpMethod = quote("重み付")
-                tmpBuf = "統計的重み付け"
+                weightMethodText = "統計的重み付け"
             End If
 
             resultNames = New List(Of String)(keyNames)
@@ -668,15 +663,15 @@ ERROR_EXIT:
             Next
             SumCountNames = New List(Of String)(keyNames)
             For Each row In rowNames
-                For Each m_char In suffixes1
+                For Each suffix In suffixes1
 
-                    SumCountNames.Add(row & "." & m_char)
+                    SumCountNames.Add(row & "." & suffix)
 
                 Next
             Next
             makeScriptAsTable("targetColNames", rowNames, script)
             makeScriptAsTable("keyColNames", keyNames, script)
-            script &= "weightColName = " + res2 + ";" & vbCrLf
+            script &= "weightColName = " + quotedWeightCol + ";" & vbCrLf
             script &= "weightMethod = " + tmpMethod + ";" & vbCrLf
             makeScriptAsTable("resultColNames", resultNames, script)
             makeScriptAsTable("aggregateColNames", SumCountNames, script)
@@ -707,7 +702,7 @@ ERROR_EXIT:
 
             gui &= keyStr & "=" & keysInScript & vbCrLf
             gui &= weightStr & "=" & colStr & vbCrLf
-            gui &= weightMethodStr & "=" & tmpBuf & vbCrLf
+            gui &= weightMethodStr & "=" & weightMethodText & vbCrLf
             gui &= countKeyStr & "=" & vbCrLf
             ' Only this generator saves the parallel count; setParameter restores it into
             ' NParallel.
@@ -742,28 +737,28 @@ ERROR_EXIT:
         Dim j As Integer
         Dim dbSource As String = ""
         Dim dbSchema As String = ""
-        Dim dbOption As String = ""
-        Dim conName As String = ""
-        Dim oldTbl As String
+        Dim dbPassword As String = ""
+        Dim driverName As String = ""
+        Dim targetCol As String
         Dim tmpColName As String
         Dim sumColName As String
         Dim currentCol As String
 
         Dim colNum As Integer
         Dim key As String
-        Dim keyList As List(Of String)
+        Dim selectExprs As List(Of String)
         Dim rowNames As New List(Of String)
         Dim keyNames As New List(Of String)
         Dim keysInScript As String = ""
         Dim keyListStr As String = Nothing
         Dim selectCols As String = Nothing
         Dim colStr As String
-        Dim res1 As String
+        Dim resultSql As String
         Dim sql As String
         ' Index j matches grid column j; index 0 belongs to the name column.
         Dim suffixes() As String = {"", "cnt", "sum", "avg", "var", "min", "max", "sumsq"}
         Dim tmpName As String
-        Dim res2 As String
+        Dim weightCol As String
         Dim tmpSelect As String = ""
         Dim aliasTbl As String = "asTbl"
         Dim tableDeleteScript As String
@@ -774,7 +769,7 @@ ERROR_EXIT:
         Dim tmpScript As String
         Dim script As String = Nothing
         Dim result As Boolean = False
-        Dim tmpBuf As String = ""
+        Dim weightMethodText As String = ""
         Dim parenStr As String
         Dim resultName As String
         Dim tmpMethod As String
@@ -784,26 +779,26 @@ ERROR_EXIT:
             gui = ""
             keysInScript = ""
             colStr = ""
-            m_dbScript.getDBInfo(dbSource, dbSchema, dbOption, conName)
+            m_dbScript.getDBInfo(dbSource, dbSchema, dbPassword, driverName)
             ' The connection's definition script heads the final script, ahead of the drop and
             ' create steps.
             tmpScript = m_dbScript.getDefScript(False) & "//" & vbCrLf
-            Dim oldCurrentCol = getDBName(ActiveDataInfo.Name)
-            Dim oldCurrentColEtra = getResultName(ActiveDataInfo.Name)
-            Dim oldCurrentColName = getDBName(oldCurrentColEtra)
-            If oldCurrentColName <> "" Then
-                oldCurrentColName = dbSchema
-                oldCurrentColName = oldCurrentColName.ToUpper
+            Dim srcDbName = getDBName(ActiveDataInfo.Name)
+            Dim srcTbl = getResultName(ActiveDataInfo.Name)
+            Dim schemaName = getDBName(srcTbl)
+            If schemaName <> "" Then
+                schemaName = dbSchema
+                schemaName = schemaName.ToUpper
             End If
 
             resultName = resultNameText.Text.Trim
             gui &= "結果" & "=" & resultName & vbCrLf
 
             Dim allresult As String = resultName
-            Dim resultTableName As String = oldCurrentCol & "." & allresult
+            Dim resultTableName As String = srcDbName & "." & allresult
             ' Dots become underscores to form a script variable name, e.g. "S.AGG" becomes
             ' "S_AGG".
-            Dim resultTableName1 As String = resultTableName.Replace(".", "_")
+            Dim resultVarName As String = resultTableName.Replace(".", "_")
 
             colNum = 0
             For i = 1 To aggGrid.RowCount - 1
@@ -815,10 +810,10 @@ ERROR_EXIT:
             colNum = 0
 
             For Each key In keyListBox.CheckedItems
-                ' Key identifiers are wrapped by quote when the connection name contains Oracle,
+                ' Key identifiers are wrapped by quote when the driver name contains Oracle,
                 ' PostgreSQL or HDB, and left bare otherwise. The same test recurs for each
                 ' identifier built below.
-                If conName.IndexOf("Oracle") >= 0 Or conName.IndexOf("PostgreSQL") >= 0 Or conName.IndexOf("HDB") >= 0 Then
+                If driverName.IndexOf("Oracle") >= 0 Or driverName.IndexOf("PostgreSQL") >= 0 Or driverName.IndexOf("HDB") >= 0 Then
                     keyNames.Add(quote(trimBrackets(key)))
                 Else
                     keyNames.Add(trimBrackets(key))
@@ -838,52 +833,52 @@ ERROR_EXIT:
 
                 colStr = trimBrackets(weightComboBox.SelectedItem.ToString)
             End If
-            res2 = colStr
+            weightCol = colStr
 
             If weightRecordRadio.Checked Then
                 tmpMethod = quote("")
-                tmpBuf = "レコード値を変換"
+                weightMethodText = "レコード値を変換"
             Else
                 tmpMethod = quote("重み付")
-                tmpBuf = "統計的重み付け"
+                weightMethodText = "統計的重み付け"
             End If
 
 
             ' The intermediate table name is generated from the result name with a "__TMP_" mark.
             tmpName = getAutoName(resultName & "__TMP_", clsNameIdx, False)
 
-            ' resultArray holds the aliases and keyList the matching expressions. Both start with
+            ' resultArray holds the aliases and selectExprs the matching expressions. Both start with
             ' the key names and are appended together, so index i pairs an expression with its
             ' alias in the select below.
             resultArray = New List(Of String)(keyNames)
-            keyList = New List(Of String)(keyNames)
+            selectExprs = New List(Of String)(keyNames)
             tmpSql = New List(Of String)
             For i = 1 To aggGrid.RowCount - 1
-                oldTbl = trimBrackets(aggGrid(0, i).Value.ToString)
-                tmpColName = "SUM__" & oldTbl
-                If conName.IndexOf("HDB") >= 0 Then
+                targetCol = trimBrackets(aggGrid(0, i).Value.ToString)
+                tmpColName = "SUM__" & targetCol
+                If driverName.IndexOf("HDB") >= 0 Then
                     tmpColName = quote(tmpColName)
                 End If
                 ' Collects every value row, ticked or not, e.g. "CNT__,SUM__a,SUM__b" for rows a
                 ' and b. This list is appended to the group by clause.
                 sumCntName &= "," & tmpColName
 
-                gui &= "列" & i.ToString & "=" & oldTbl & ","
+                gui &= "列" & i.ToString & "=" & targetCol & ","
 
                 For j = 1 To aggGrid.ColumnCount - 1
                     currentCol = "0" & ifoJoinDelm
 
                     If CBool(aggGrid(j, i).Value) Then
                         currentCol = "1" & ifoJoinDelm
-                        If conName.IndexOf("HDB") >= 0 Then
+                        If driverName.IndexOf("HDB") >= 0 Then
                             ' Aliases take the form column_suffix, e.g. "price_avg" for the avg
                             ' statistic of column price. The suffix index equals the grid column
                             ' index.
-                            resultArray.Add(quote(oldTbl & "_" & suffixes(j)))
+                            resultArray.Add(quote(targetCol & "_" & suffixes(j)))
                         Else
-                            resultArray.Add(oldTbl & "_" & suffixes(j))
+                            resultArray.Add(targetCol & "_" & suffixes(j))
                         End If
-                        keyList.Add(m_dbScript.getAggFunctions(j, oldTbl, res2, tmpMethod))
+                        selectExprs.Add(m_dbScript.getAggFunctions(j, targetCol, weightCol, tmpMethod))
                     End If
 
                     gui &= currentCol
@@ -896,59 +891,59 @@ ERROR_EXIT:
                 ' there are no keys. It is a sum of the weight column when a weight is chosen with
                 ' the statistical method, otherwise a count of the first value row's column.
                 If keyNames.Count = 0 And tmpSql.Count = 0 Then
-                    If res2 <> "" And tmpMethod = quote("重み付") Then
+                    If weightCol <> "" And tmpMethod = quote("重み付") Then
 
-                        If conName.IndexOf("Oracle") >= 0 Or conName.IndexOf("PostgreSQL") >= 0 Or conName.IndexOf("HDB") >= 0 Then
-                            tmpSql.Add("sum(" & quote(res2) & ") as CNT__")
+                        If driverName.IndexOf("Oracle") >= 0 Or driverName.IndexOf("PostgreSQL") >= 0 Or driverName.IndexOf("HDB") >= 0 Then
+                            tmpSql.Add("sum(" & quote(weightCol) & ") as CNT__")
                         Else
-                            tmpSql.Add("sum(" & res2 & ") as CNT__")
+                            tmpSql.Add("sum(" & weightCol & ") as CNT__")
                         End If
                     Else
-                        If conName.IndexOf("Oracle") >= 0 Or conName.IndexOf("PostgreSQL") >= 0 Or conName.IndexOf("HDB") >= 0 Then
-                            tmpSql.Add("count(" & quote(oldTbl) & ") as CNT__")
+                        If driverName.IndexOf("Oracle") >= 0 Or driverName.IndexOf("PostgreSQL") >= 0 Or driverName.IndexOf("HDB") >= 0 Then
+                            tmpSql.Add("count(" & quote(targetCol) & ") as CNT__")
                         Else
-                            tmpSql.Add("count(" & oldTbl & ") as CNT__")
+                            tmpSql.Add("count(" & targetCol & ") as CNT__")
                         End If
                     End If
                 End If
 
-                tmpColName = "Calc_" & oldTbl
-                If conName.IndexOf("HDB") >= 0 Then
+                tmpColName = "Calc_" & targetCol
+                If driverName.IndexOf("HDB") >= 0 Then
                     tmpColName = quote(tmpColName)
                 End If
-                tmpSql.Add(m_dbScript.getAggTmpScripts(oldCurrentColEtra, aliasTbl, tmpColName, oldTbl, keyNames, res2, tmpMethod))
+                tmpSql.Add(m_dbScript.getAggTmpScripts(srcTbl, aliasTbl, tmpColName, targetCol, keyNames, weightCol, tmpMethod))
 
             Next
 
-            res1 = "select "
+            resultSql = "select "
             If rowNames.Count > 0 Then
                 For i = 0 To resultArray.Count - 1
 
-                    selectCols = selectCols & keyList(i) & " as " & resultArray(i) & ","
+                    selectCols = selectCols & selectExprs(i) & " as " & resultArray(i) & ","
                 Next
 
                 selectCols = deleteEndDelm(selectCols, ifoJoinDelm)
-                res1 &= selectCols & " from " & tmpName
+                resultSql &= selectCols & " from " & tmpName
                 If keyNames.Count = 0 Then
-                    res1 &= " group by " & sumCntName
+                    resultSql &= " group by " & sumCntName
                 Else
                     For Each key In keyNames
                         keyListStr = keyListStr & key & ","
                     Next
-                    res1 &= " group by " & keyListStr & sumCntName
+                    resultSql &= " group by " & keyListStr & sumCntName
                 End If
             ElseIf keyNames.Count > 0 Then
                 For Each key In keyNames
                     keyListStr = keyListStr & key & ","
                 Next
 
-                If conName.IndexOf("HDB") >= 0 Then
-                    res1 &= keyListStr & "count(*) as " & quote("sum")
+                If driverName.IndexOf("HDB") >= 0 Then
+                    resultSql &= keyListStr & "count(*) as " & quote("sum")
                 Else
-                    res1 &= keyListStr & "count(*) as sum"
+                    resultSql &= keyListStr & "count(*) as sum"
                 End If
                 keyListStr = deleteEndDelm(keyListStr, ifoJoinDelm)
-                res1 &= " from " & oldCurrentColEtra & " group by " & keyListStr
+                resultSql &= " from " & srcTbl & " group by " & keyListStr
             Else
                 ' With neither statistics nor keys, no script is produced and False is returned.
                 GoTo ERROR_EXIT
@@ -956,25 +951,25 @@ ERROR_EXIT:
 
             ' When outputDB is 2, no table is dropped or created: the intermediate table is made as
             ' for the other types, then the result is only selected and keeps its bare name.
-            If outputDB <> 2 Then
+            If outputDB <> vmsOutputDbType.Memory Then
 
                 ' For Oracle and HDB connections the result name is upper-cased, and the table is
                 ' dropped only when the existence check returns exactly one row. Other connections
                 ' drop without checking.
-                If conName.IndexOf("Oracle") >= 0 Then
+                If driverName.IndexOf("Oracle") >= 0 Then
                     allresult = allresult.ToUpper
-                    resultTableName = oldCurrentCol & "." & allresult
-                    resultTableName1 = resultTableName.Replace(".", "_")
+                    resultTableName = srcDbName & "." & allresult
+                    resultVarName = resultTableName.Replace(".", "_")
                     sql = m_dbScript.getConfirmTableScriptForOracle(allresult)
                     script = m_dbScript.getVAPRunScript(sql, "result") & vbCrLf
 
                     sql = m_dbScript.getDeleteTableScript(allresult, outputDB)
                     script &= "if(nrow(result)==1){" & m_dbScript.getVAPRunScript(sql, "") & "}" & vbCrLf
 
-                ElseIf conName.IndexOf("HDB") >= 0 Then
+                ElseIf driverName.IndexOf("HDB") >= 0 Then
                     allresult = allresult.ToUpper
-                    resultTableName = oldCurrentCol & "." & allresult
-                    resultTableName1 = resultTableName.Replace(".", "_")
+                    resultTableName = srcDbName & "." & allresult
+                    resultVarName = resultTableName.Replace(".", "_")
                     sql = m_dbScript.getConfirmTableScriptForHana(allresult)
                     script = m_dbScript.getVAPRunScript(sql, "result") & vbCrLf
 
@@ -987,14 +982,14 @@ ERROR_EXIT:
                 End If
             End If
 
-            ' The intermediate table is made only when a statistic is ticked: only then does res1
+            ' The intermediate table is made only when a statistic is ticked: only then does resultSql
             ' read from it, and only then does the grid have value rows.
             If rowNames.Count > 0 Then
                 tmpSelect = "select " & aliasTbl & ".*,"
                 If keyNames.Count <= 0 Then
                     ' Without keys, the source rows are joined with a single-row Calc_Tbl holding
                     ' all tmpSql expressions.
-                    tmpSelect &= " Calc_Tbl.* from " & oldCurrentColEtra & " " & aliasTbl & ",(select "
+                    tmpSelect &= " Calc_Tbl.* from " & srcTbl & " " & aliasTbl & ",(select "
 
                     For i = 0 To tmpSql.Count - 1
                         tmpSelect &= tmpSql(i) & ","
@@ -1003,27 +998,27 @@ ERROR_EXIT:
 
                     ' Oracle does not accept "as" before a derived-table alias, so it is left out
                     ' there.
-                    If conName.IndexOf("Oracle") >= 0 Then
-                        tmpSelect &= " from " & oldCurrentColEtra & ") Calc_Tbl"
+                    If driverName.IndexOf("Oracle") >= 0 Then
+                        tmpSelect &= " from " & srcTbl & ") Calc_Tbl"
                     Else
-                        tmpSelect &= " from " & oldCurrentColEtra & ") as Calc_Tbl"
+                        tmpSelect &= " from " & srcTbl & ") as Calc_Tbl"
                     End If
                 Else
 
                     ' CNT__ is taken from the first value row's Calc_ subquery only. Every row
                     ' then contributes its SUM__ under a row-specific alias.
-                    oldTbl = trimBrackets(aggGrid(0, 1).Value.ToString)
-                    tmpColName = "Calc_" & oldTbl
-                    If conName.IndexOf("HDB") >= 0 Then
+                    targetCol = trimBrackets(aggGrid(0, 1).Value.ToString)
+                    tmpColName = "Calc_" & targetCol
+                    If driverName.IndexOf("HDB") >= 0 Then
                         tmpColName = quote(tmpColName)
                     End If
                     tmpSelect &= " " & tmpColName & ".CNT__ as CNT__,"
 
                     For i = 1 To aggGrid.RowCount - 1
-                        oldTbl = trimBrackets(aggGrid(0, i).Value.ToString)
-                        tmpColName = "Calc_" & oldTbl
-                        sumColName = "SUM__" & oldTbl
-                        If conName.IndexOf("HDB") >= 0 Then
+                        targetCol = trimBrackets(aggGrid(0, i).Value.ToString)
+                        tmpColName = "Calc_" & targetCol
+                        sumColName = "SUM__" & targetCol
+                        If driverName.IndexOf("HDB") >= 0 Then
                             tmpColName = quote(tmpColName)
                             sumColName = quote(sumColName)
                         End If
@@ -1037,7 +1032,7 @@ ERROR_EXIT:
                     ' and the parentheses balance. Example: 3 value rows give "(((" and three ")".
                     parenStr = New String("("c, aggGrid.RowCount - 1)
                     tmpSelect &= parenStr
-                    tmpSelect &= " " & oldCurrentColEtra & " " & aliasTbl & " "
+                    tmpSelect &= " " & srcTbl & " " & aliasTbl & " "
 
                     For i = 0 To tmpSql.Count - 1
                         tmpSelect &= tmpSql(i) & ")"
@@ -1050,8 +1045,8 @@ ERROR_EXIT:
                 script &= m_dbScript.getCreateTableScript(tmpName, tmpSelect, vmsOutputDbType.Memory, False) & vbCrLf
             End If
 
-            If outputDB <> 2 Then
-                script &= m_dbScript.getCreateTableScript(allresult, res1, outputDB, False) & vbCrLf
+            If outputDB <> vmsOutputDbType.Memory Then
+                script &= m_dbScript.getCreateTableScript(allresult, resultSql, outputDB, False) & vbCrLf
 
                 ' delete tables just after creating them -----
                 tableDeleteScript = m_dbScript.getDeleteTableScript(tmpName, vmsOutputDbType.Memory)
@@ -1060,19 +1055,19 @@ ERROR_EXIT:
                 script &= m_dbScript.getVAPRunScript(tableDeleteScript, "") & vbCrLf
 
                 If outputVdt Then
-                    script &= m_dbScript.getResultVAPRunScript(allresult, resultTableName1) & vbCrLf
+                    script &= m_dbScript.getResultVAPRunScript(allresult, resultVarName) & vbCrLf
                 End If
             Else
                 resultTableName = allresult
-                resultTableName1 = allresult
-                script &= m_dbScript.getSelectTableScript(allresult, res1) & vbCrLf
+                resultVarName = allresult
+                script &= m_dbScript.getSelectTableScript(allresult, resultSql) & vbCrLf
             End If
 
 
             If outputVdt Then
                 renamePath = m_vmsObj.getOneTempFile & ".vdt"
                 ' The dump is skipped when the result variable is null.
-                script &= "if(not is.null(" & resultTableName1 & ")){dump_to_file(" & resultTableName1 & ", " & quote(renamePath) & ");} //" & vbCrLf
+                script &= "if(not is.null(" & resultVarName & ")){dump_to_file(" & resultVarName & ", " & quote(renamePath) & ");} //" & vbCrLf
                 outputTable.Add(resultTableName, renamePath)
             Else
                 outputTable.Add(resultTableName, "DB")
@@ -1080,7 +1075,7 @@ ERROR_EXIT:
 
             gui &= keyStr & "=" & keysInScript & vbCrLf
             gui &= weightStr & "=" & colStr & vbCrLf
-            gui &= weightMethodStr & "=" & tmpBuf & vbCrLf
+            gui &= weightMethodStr & "=" & weightMethodText & vbCrLf
             gui &= countKeyStr & "=" & vbCrLf
             ' Saved as 0 or 1. setParameter feeds this line to OutputVdtCheck and the 出力形式 line to
             ' DBTypeCombo.SelectedIndex.
@@ -1131,9 +1126,9 @@ ERROR_EXIT:
 
         Dim suffixes1() As String = {"件数", "合計", "二乗和", "最小", "最大", "積"}
 
-        Dim tmpBuf As String = ""
+        Dim weightMethodText As String = ""
         Dim script As String
-        Dim res2 As String
+        Dim quotedWeightCol As String
         Dim tmpMethod As String = ""
 
         gui = ""
@@ -1155,7 +1150,7 @@ ERROR_EXIT:
             colNum = 0
 
             For Each row In keyListBox.CheckedItems
-                keyNames.Add(trimBrackets(CType(row, String)))
+                keyNames.Add(trimBrackets(row))
             Next
             If keyNames.Count > 0 Then
 
@@ -1170,13 +1165,13 @@ ERROR_EXIT:
 
                 colStr = trimBrackets(weightComboBox.SelectedItem.ToString)
             End If
-            res2 = quote(colStr)
+            quotedWeightCol = quote(colStr)
             If weightRecordRadio.Checked Then
                 tmpMethod = quote("")
-                tmpBuf = "レコード値を変換"
+                weightMethodText = "レコード値を変換"
             Else
                 tmpMethod = quote("重み付")
-                tmpBuf = "統計的重み付け"
+                weightMethodText = "統計的重み付け"
             End If
 
             resultNames = New List(Of String)(keyNames)
@@ -1198,9 +1193,9 @@ ERROR_EXIT:
             Next
             SumCountNames = New List(Of String)(keyNames)
             For Each row In rowNames
-                For Each m_char In suffixes1
+                For Each suffix In suffixes1
 
-                    SumCountNames.Add(row & "." & m_char)
+                    SumCountNames.Add(row & "." & suffix)
 
                 Next
             Next
@@ -1211,7 +1206,7 @@ ERROR_EXIT:
             script &= "dump_to_file(table, filePath);" & vbCrLf
             makeScriptAsTable("targetColNames", rowNames, script)
             makeScriptAsTable("keyColNames", keyNames, script)
-            script &= "weightColName = " + res2 + ";" & vbCrLf
+            script &= "weightColName = " + quotedWeightCol + ";" & vbCrLf
             script &= "weightMethod = " + tmpMethod + ";" & vbCrLf
             makeScriptAsTable("resultColNames", resultNames, script)
             makeScriptAsTable("aggregateColNames", SumCountNames, script)
@@ -1233,7 +1228,7 @@ ERROR_EXIT:
 
             gui &= keyStr & "=" & keysInScript & vbCrLf
             gui &= weightStr & "=" & colStr & vbCrLf
-            gui &= weightMethodStr & "=" & tmpBuf & vbCrLf
+            gui &= weightMethodStr & "=" & weightMethodText & vbCrLf
             gui &= countKeyStr & "=" & vbCrLf
 
             gui = "## " & resultName & vbCrLf & "操作=4" & vbCrLf & gui

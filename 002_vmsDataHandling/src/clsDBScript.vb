@@ -815,7 +815,7 @@ Public Class clsDBScript
         Dim script As String = ""
         If outputDB = 0 Then
             script = getDeleteTblScript(dstTbl)
-        ElseIf outputDB = 1 Then
+        ElseIf outputDB = DbType.View Then
             script = getDeleteViewScript(dstTbl)
         End If
         Return script
@@ -854,28 +854,28 @@ Public Class clsDBScript
         End If
         script = "createSQL=#begin" + vbCrLf
         If sqlOnly Then script = ""
-        If outputDB = 2 Then
+        If outputDB = vmsOutputDbType.Memory Then
             script = script & filteringScript
         Else
             Select Case True
                 Case (DBDriver.IndexOf(Access) >= 0), (DBDriver.IndexOf(SQLServer) >= 0)
                     If (outputDB = 0) Then
                         script = script & "select * into " & dstTbl & " from (" & filteringScript & ") as Tbl"
-                    ElseIf outputDB = 1 Then
+                    ElseIf outputDB = DbType.View Then
                         script = script & "create view " & dstTbl & " as " & filteringScript
                     End If
                 Case (DBDriver.IndexOf(MySQL) >= 0), (DBDriver.IndexOf(Oracle) >= 0), (DBDriver.IndexOf(DB2) >= 0),
                      (DBDriver.IndexOf(PostgreSQL) >= 0), (DBDriver.IndexOf(Redshift) >= 0), (DBDriver.IndexOf(SQLite) >= 0) 'MySQL, Oracle, DB2, PostgreSQL, Redshift, SQLite
                     If outputDB = 0 Then
                         script = script & "create table "
-                    ElseIf outputDB = 1 Then
+                    ElseIf outputDB = DbType.View Then
                         script = script & "create view "
                     End If
                     script = script & dstTbl & " as " & filteringScript
                 Case (DBDriver.IndexOf(Hana) >= 0)
                     If outputDB = 0 Then
                         script = script & "create table "
-                    ElseIf outputDB = 1 Then
+                    ElseIf outputDB = DbType.View Then
                         script = script & "create view "
                     End If
                     script = script & dstTbl & " as (" & filteringScript & ")"
@@ -883,7 +883,7 @@ Public Class clsDBScript
                 Case Else
                     If (outputDB = 0) Then
                         script = script & "select * into " & dstTbl & " from (" & filteringScript & ") as Tbl"
-                    ElseIf outputDB = 1 Then
+                    ElseIf outputDB = DbType.View Then
                         script = script & "create view " & dstTbl & " as " & filteringScript
                     End If
             End Select
@@ -891,7 +891,7 @@ Public Class clsDBScript
         If sqlOnly Then Return script
         script = script & vbCrLf
         script = script & "#end;" & vbCrLf
-        If outputDB = 2 Then
+        If outputDB = vmsOutputDbType.Memory Then
             script = script + getVAPRunDefScript("createSQL", dstTbl)
         Else
             script = script + getVAPRunDefScript("createSQL")
@@ -1060,13 +1060,13 @@ Public Class clsDBScript
         ' 引数Nameのオブジェクトの行数を取得する関数です。
         ' 従来の「DataLink_Dll.dll」のGet_NROW関数に該当します。
     End Function
-    Public Function getColStrInfo(ByVal name As String, ByVal colname As String, ByVal maxStrLow As Long, ByRef colStrInfo As String()) As Boolean
+    Public Function getColStrInfo(ByVal name As String, ByVal colname As String, ByVal maxStrRow As Long, ByRef colStrInfo As String()) As Boolean
         Dim script As String = ""
         Dim dt As System.Data.DataTable = Nothing
         Dim j As Integer
         getColStrInfo = False
         Try
-            script = getColStrInfo(name, colname, maxStrLow)
+            script = getColStrInfo(name, colname, maxStrRow)
             dt = executeSqlOnVAP(script)
             If dt Is Nothing Then
                 Exit Function
@@ -1089,7 +1089,7 @@ Public Class clsDBScript
         ' 従来の「DataLink_Dll.dll」のGet_Str_Info関数に該当します。
     End Function
 
-    Public Function getDsColStringsAndCount(ByVal name As String, ByVal colname As String, ByVal maxStrLow As Long, ByRef strElem() As String, ByRef colElemCount() As Integer) As Boolean
+    Public Function getDsColStringsAndCount(ByVal name As String, ByVal colname As String, ByVal maxStrRow As Long, ByRef strElem() As String, ByRef colElemCount() As Integer) As Boolean
         ' 引数Nameのオブジェクトの引数colnameを指定することによって、その列の要素の種類、そして要素ごとの数を配列として返す関数です。
         Dim script As String = ""
         Dim dt As System.Data.DataTable = Nothing
@@ -1097,7 +1097,7 @@ Public Class clsDBScript
         Dim iCount As Integer
         getDsColStringsAndCount = False
         Try
-            script = getDsColStringsAndCount(name, colname, maxStrLow)
+            script = getDsColStringsAndCount(name, colname, maxStrRow)
             dt = executeSqlOnVAP(script)
             If dt Is Nothing Then
                 Exit Function
@@ -1153,27 +1153,27 @@ Public Class clsDBScript
     Public Function deleteTable(ByVal datainfo As DataInfo, Optional ByRef script As OrderedDictionary = Nothing) As Boolean
         Dim scriptstr As String
         Dim confirmscript As String
-        Dim messyscirpt As String = ""
+        Dim dropSql As String = ""
         Dim dbName As String = datainfo.Name
         Dim tblname As String = getResultName(getResultName(dbName))
         deleteTable = False
         Try
             '①処理対象のテーブル/ビューを削除
-            messyscirpt = getDeleteTblScript(tblname)
-            executeSqlNoResultOnVAP(messyscirpt)
+            dropSql = getDeleteTblScript(tblname)
+            executeSqlNoResultOnVAP(dropSql)
             If script Is Nothing OrElse script.Contains(datainfo) Then Return True
             scriptstr = getDefScript() & "//" & vbCrLf
             If (DBDriver.IndexOf("Oracle") >= 0) Then
                 confirmscript = getConfirmTableScriptForOracle(tblname)
                 scriptstr = getVAPRunScript(confirmscript, "result") & vbCrLf
-                scriptstr = scriptstr & "if(nrow(result)==1){" & getVAPRunScript(messyscirpt) & "}" & vbCrLf
+                scriptstr = scriptstr & "if(nrow(result)==1){" & getVAPRunScript(dropSql) & "}" & vbCrLf
             ElseIf (DBDriver.IndexOf("HDB") >= 0) Then
                 tblname = tblname.ToUpper
                 confirmscript = getConfirmTableScriptForHana(tblname)
                 scriptstr = getVAPRunScript(confirmscript, "result") & vbCrLf
-                scriptstr = scriptstr & "if(nrow(result)==1){" & getVAPRunScript(messyscirpt) & "}" & vbCrLf
+                scriptstr = scriptstr & "if(nrow(result)==1){" & getVAPRunScript(dropSql) & "}" & vbCrLf
             Else
-                scriptstr = scriptstr & getVAPRunScript(messyscirpt) & vbCrLf
+                scriptstr = scriptstr & getVAPRunScript(dropSql) & vbCrLf
             End If
             script.Add(datainfo, scriptstr)
         Catch ex As Exception
@@ -1185,28 +1185,28 @@ Public Class clsDBScript
     Public Function deleteView(ByVal datainfo As DataInfo, Optional ByRef script As OrderedDictionary = Nothing) As Boolean
         Dim scriptstr As String
         Dim confirmscript As String
-        Dim messyscirpt As String = ""
+        Dim dropSql As String = ""
         Dim dbName As String = datainfo.Name
         Dim tblname As String = getResultName(getResultName(dbName))
 
         deleteView = False
         Try
             '①処理対象のテーブル/ビューを削除
-            messyscirpt = getDeleteViewScript(tblname)
-            executeSqlNoResultOnVAP(messyscirpt)
+            dropSql = getDeleteViewScript(tblname)
+            executeSqlNoResultOnVAP(dropSql)
             If script Is Nothing OrElse script.Contains(datainfo) Then Return True
             scriptstr = getDefScript() & "//" & vbCrLf
             If (DBDriver.IndexOf("Oracle") >= 0) Then
                 confirmscript = getConfirmTableScriptForOracle(tblname)
                 scriptstr = getVAPRunScript(confirmscript, "result") & vbCrLf
-                scriptstr = scriptstr & "if(nrow(result)==1){" & getVAPRunScript(messyscirpt) & "}" & vbCrLf
+                scriptstr = scriptstr & "if(nrow(result)==1){" & getVAPRunScript(dropSql) & "}" & vbCrLf
             ElseIf (DBDriver.IndexOf("HDB") >= 0) Then
                 tblname = tblname.ToUpper
                 confirmscript = getConfirmTableScriptForHana(tblname)
                 scriptstr = getVAPRunScript(confirmscript, "result") & vbCrLf
-                scriptstr = scriptstr & "if(nrow(result)==1){" & getVAPRunScript(messyscirpt) & "}" & vbCrLf
+                scriptstr = scriptstr & "if(nrow(result)==1){" & getVAPRunScript(dropSql) & "}" & vbCrLf
             Else
-                scriptstr = scriptstr & getVAPRunScript(messyscirpt) & vbCrLf
+                scriptstr = scriptstr & getVAPRunScript(dropSql) & vbCrLf
             End If
             script.Add(datainfo, scriptstr)
         Catch ex As Exception
