@@ -273,7 +273,7 @@ Partial Public Class frmDataHandling
             'ファイルをCreate後、明示的にCloseを呼ぶ
             lockFile = CStr(m_vmsObj.getOneTempFile() & ".lock.txt")
             ' The empty lock file goes to the viewer with -l. Its text, read back after startup,
-            ' becomes gv2FramdId.
+            ' becomes gv2FrameId.
             File.Create(lockFile).Close()
 
             ' For example, icon key 5 gives "vdmNode5.table_graph_view.$$$.ifo" in ifoFile's
@@ -311,7 +311,7 @@ Partial Public Class frmDataHandling
             ' False.
             gv2.WaitForInputIdle()
 
-            gv2FramdId = My.Computer.FileSystem.ReadAllText(lockFile, UTF8encode).Trim
+            gv2FrameId = My.Computer.FileSystem.ReadAllText(lockFile, UTF8encode).Trim
 
         Catch ex As Exception
             displayGv2 = False
@@ -435,7 +435,7 @@ Partial Public Class frmDataHandling
     Private Sub makeCommandXML(ByVal writer As XmlWriter, ByVal ope As String, Optional ByVal filePath As String = Nothing)
         writer.WriteStartElement(ope)
         writer.WriteStartAttribute(xmlFrameId)
-        writer.WriteString(gv2FramdId)
+        writer.WriteString(gv2FrameId)
         writer.WriteEndAttribute()
         ' In VB an empty string equals Nothing, so an empty path also writes no path element.
         If filePath <> Nothing Then

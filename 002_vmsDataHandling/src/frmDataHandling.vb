@@ -102,7 +102,7 @@ Partial Public Class frmDataHandling
     'グラフ描画ツールのプロセス・ハンドラー情報格納（GraphView2用）
     ' いずれも返却需要に備え一応残しておく
     Private gv2 As System.Diagnostics.Process
-    Private gv2FramdId As String
+    Private gv2FrameId As String
     Private gv2Sync As Boolean '同期モード
     Private gv2PrefFile As String
 
