@@ -245,7 +245,7 @@ EndProc:
         Return ret
     End Function
 
-    Private Function makeInfoWindowRaram(ByRef script As String) As Boolean
+    Private Function makeInfoWindowParam(ByRef script As String) As Boolean
         Dim ret As Boolean
         Dim data(3) As String
 
@@ -292,9 +292,9 @@ EndProc:
         Try
             Dim tmpFile As String = m_vmsObj.getOneTempFile
 
-            ' makeInfoWindowRaram assigns its ByRef argument, so dataName starts out as the window
+            ' makeInfoWindowParam assigns its ByRef argument, so dataName starts out as the window
             ' section; its return value is not checked.
-            makeInfoWindowRaram(dataName)
+            makeInfoWindowParam(dataName)
 
             ' With no output data only the window section is written; the input and result lists
             ' are left out.
