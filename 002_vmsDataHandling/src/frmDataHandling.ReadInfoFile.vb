@@ -1,14 +1,10 @@
-#Region "Option Defines"
 Option Strict On
-#End Region
 
-#Region "Imports Statements"
 Imports System.IO
 Imports CallOdbcInfoExe.CallOdbcInfoExe
 Imports Infragistics.Win
 Imports Infragistics.Win.UltraWinGrid
 Imports BDMCommon.GeneralUtilities
-#End Region
 
 Partial Public Class frmDataHandling
     Inherits System.Windows.Forms.Form
