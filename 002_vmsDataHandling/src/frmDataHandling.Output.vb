@@ -13,11 +13,8 @@ Imports RServCommon
 Partial Public Class frmDataHandling
     Inherits System.Windows.Forms.Form
 
-#Region "Data member"
-
     '##20100623 Sta not R
     '##20100623 End
-#End Region
 
 #Region "前回終了通知の出力先ファイル"
     ''' <summary>
