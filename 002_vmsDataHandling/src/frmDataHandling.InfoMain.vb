@@ -100,8 +100,6 @@ Partial Public Class frmDataHandling
         Dim scriptConv As String
         Dim i As Integer
         Dim outKey As String
-        Dim temp1 As String
-        Dim temp2 As String
         Dim temp As String
         Dim info As DataInfo = Nothing
         Dim existBDInput As Boolean = False
@@ -343,7 +341,6 @@ Partial Public Class frmDataHandling
         Dim fp() As String
         Dim infos() As DataInfo
         Dim i As Integer
-        Dim dataKey As String
         Dim inputNode As TreeNode
         Dim inputDataInfo As DataInfo
         Dim parentNode As TreeNode

@@ -68,7 +68,6 @@ if(not is.null(result)){dump_to_file(result, "<%= tmpFile %>" );}
 
         Catch ex As Exception
             ' Any exception ends with False; ret is set to True only after every step passed.
-            Dim o = ex
             GoTo EndProc
         End Try
         ret = True
@@ -232,7 +231,6 @@ EndProc:
             setInfoTabs()
 
         Catch ex As Exception
-            Dim o = ex
             GoTo EndProc
         End Try
         ' The previous cursor is restored on both the success path and the failure path.
@@ -272,11 +270,8 @@ EndProc:
         Dim dataName As String = Nothing
         Dim inputData As DataInfo = Nothing
         Dim outputData As DataInfo = Nothing
-        Dim outputPath As String
-        Dim outputi As Integer
 
         Dim Ids() As String
-        Dim resultIds() As String
         Dim dbName As String
 
         Dim i As Integer
@@ -286,7 +281,6 @@ EndProc:
         Dim j As Integer
         Dim str2 As String
         Dim node As TreeNode
-        Dim script As String
         Dim ret = False
 
         Try
@@ -409,7 +403,6 @@ OutFunc1:
             My.Computer.FileSystem.WriteAllText(tmpFile, dataName, False, SJISencode)
             My.Computer.FileSystem.CopyFile(tmpFile, ifoDataFile, True)
         Catch ex As Exception
-            Dim o = ex
             GoTo EndProc
         End Try
         ret = True
@@ -487,7 +480,6 @@ EndProc:
             My.Computer.FileSystem.CopyFile(tmpFile, ifoSptFile, True)
 
         Catch ex As Exception
-            Dim o = ex
             GoTo EndProc
         End Try
         ret = True
