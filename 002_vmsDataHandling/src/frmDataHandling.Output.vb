@@ -163,7 +163,7 @@ Partial Public Class frmDataHandling
             ' Database-only result: makeResultOK builds vdt 0 and no output is copied.
             If tmpStr Is Nothing And Me.makeVdtForDB Then
                 Dim resultFile As String
-                resultFile = CStr(m_vmsObj.getOutputVdtFile(0))
+                resultFile = m_vmsObj.getOutputVdtFile(0)
                 If makeResultOK(resultFile) = False Then
                     Exit Function
                 End If
@@ -268,7 +268,7 @@ Partial Public Class frmDataHandling
             pr = m_vmsObj.systemCmd & "\dataViewer\" & "gv2client.exe"
 
             'ファイルをCreate後、明示的にCloseを呼ぶ
-            lockFile = CStr(m_vmsObj.getOneTempFile() & ".lock.txt")
+            lockFile = m_vmsObj.getOneTempFile() & ".lock.txt"
             ' The empty lock file goes to the viewer with -l. Its text, read back after startup,
             ' becomes gv2FrameId.
             File.Create(lockFile).Close()

@@ -350,7 +350,7 @@ EndProc:
                 ' equal a node's FullPath.
                 tempIds = CType(Ids.Clone, String())
 
-                dbName = getDBName(CStr(Ids(0)))
+                dbName = getDBName(Ids(0))
                 For j = 1 To Ids.Length - 1
                     ' This is the path down to level j, e.g. Ids = {A, B, C} and j = 1 gives A and
                     ' B joined with ifoTreeDelm, matched against every output node's FullPath.
