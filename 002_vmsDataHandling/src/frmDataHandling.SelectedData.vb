@@ -267,7 +267,7 @@ EndProc:
     End Function
 
     Private Function makeInfoData() As Boolean
-        Dim dataName As String = Nothing
+        Dim dataText As String = Nothing
         Dim inputData As DataInfo = Nothing
         Dim outputData As DataInfo = Nothing
 
@@ -286,9 +286,9 @@ EndProc:
         Try
             Dim tmpFile As String = m_vmsObj.getOneTempFile
 
-            ' makeInfoWindowParam assigns its ByRef argument, so dataName starts out as the window
+            ' makeInfoWindowParam assigns its ByRef argument, so dataText starts out as the window
             ' section; its return value is not checked.
-            makeInfoWindowParam(dataName)
+            makeInfoWindowParam(dataText)
 
             ' With no output data only the window section is written; the input and result lists
             ' are left out.
@@ -296,8 +296,8 @@ EndProc:
                 GoTo OutFunc1
             End If
 
-            dataName = dataName & ifoHeader & "Data(名前,表示の有無,データタイプ,VAP形式出力の有無)" & vbCrLf
-            dataName = dataName & "入力数=" & name2InputDataInfo.Count.ToString & vbCrLf
+            dataText = dataText & ifoHeader & "Data(名前,表示の有無,データタイプ,VAP形式出力の有無)" & vbCrLf
+            dataText = dataText & "入力数=" & name2InputDataInfo.Count.ToString & vbCrLf
             ' A single input is written as "入力1" with ifoInputName unnumbered; with several inputs
             ' the name carries the same 1-based number as the key.
             If name2InputDataInfo.Count = 1 Then
@@ -312,7 +312,7 @@ EndProc:
                 If inputData.Type = DataType.IsTable Or inputData.Type = DataType.IsView Then existVdt = False
                 st = st & ifoJoinDelm & Convert.ToInt32(existVdt)
 
-                dataName = dataName & "入力1=" & st & vbCrLf
+                dataText = dataText & "入力1=" & st & vbCrLf
             Else
                 i = 0
                 For Each inputDataName As String In name2InputDataInfo.Keys
@@ -327,12 +327,12 @@ EndProc:
                     If inputData.Type = DataType.IsTable Or inputData.Type = DataType.IsView Then existVdt = False
                     st = st & ifoJoinDelm & Convert.ToInt32(existVdt)
 
-                    dataName = dataName & "入力" & (i + 1).ToString & "=" & st & vbCrLf
+                    dataText = dataText & "入力" & (i + 1).ToString & "=" & st & vbCrLf
                     i = i + 1
                 Next
             End If
 
-            dataName = dataName & "結果数=" & name2OutputDataInfo.Count.ToString & vbCrLf
+            dataText = dataText & "結果数=" & name2OutputDataInfo.Count.ToString & vbCrLf
             i = 0
 
             For Each outputDataName As String In name2OutputDataInfo.Keys
@@ -393,14 +393,14 @@ EndProc:
                 st = st & ifoJoinDelm & str2
                 st = st & ifoJoinDelm & Convert.ToInt32(existVdt)
 
-                dataName = dataName & "結果" & (i + 1).ToString & "=" & st & vbCrLf
+                dataText = dataText & "結果" & (i + 1).ToString & "=" & st & vbCrLf
                 i = i + 1
             Next
 
 OutFunc1:
             ' The text goes to a temp file first and is then copied over ifoDataFile, so an
             ' exception while building or writing leaves the previous settings file as it was.
-            My.Computer.FileSystem.WriteAllText(tmpFile, dataName, False, SJISencode)
+            My.Computer.FileSystem.WriteAllText(tmpFile, dataText, False, SJISencode)
             My.Computer.FileSystem.CopyFile(tmpFile, ifoDataFile, True)
         Catch ex As Exception
             GoTo EndProc
@@ -418,7 +418,7 @@ EndProc:
         Dim scriptBody As String
         Dim data As DataInfo
         Dim i As Integer
-        Dim sptName As String = Nothing
+        Dim sptText As String = Nothing
         Dim ret = False
 
         Try
@@ -431,11 +431,11 @@ EndProc:
             End If
 
             Dim tmpFile As String = m_vmsObj.getOneTempFile
-            sptName = ifoHeader & "Spt" & vbCrLf
+            sptText = ifoHeader & "Spt" & vbCrLf
 
-            sptName = sptName & "実行数=" & result2SnG.Count.ToString & vbCrLf
+            sptText = sptText & "実行数=" & result2SnG.Count.ToString & vbCrLf
             For i = 0 To result2SnG.Count - 1
-                sptName = sptName & "実行" & (i + 1).ToString & "=" & _
+                sptText = sptText & "実行" & (i + 1).ToString & "=" & _
                 result2SnG.Keys(i) & vbCrLf
 
                 scriptBody = Nothing
@@ -454,15 +454,15 @@ EndProc:
                 script = script & scriptBody
                 script = script & ifoScriptEd
 
-                sptName = sptName & "スクリプト" & (i + 1).ToString & "=" & _
+                sptText = sptText & "スクリプト" & (i + 1).ToString & "=" & _
                 script & vbCrLf
             Next
 
-            sptName = sptName & "削除数=" & dataInfo2DeleteScript.Count.ToString & vbCrLf
+            sptText = sptText & "削除数=" & dataInfo2DeleteScript.Count.ToString & vbCrLf
             For i = 0 To dataInfo2DeleteScript.Count - 1
                 data = dataInfo2DeleteScript.Keys(i)
 
-                sptName = sptName & "削除" & (i + 1).ToString & "=" & _
+                sptText = sptText & "削除" & (i + 1).ToString & "=" & _
                 data.Name & vbCrLf
 
                 script = vbCrLf & ifoScriptSt & vbCrLf
@@ -471,12 +471,12 @@ EndProc:
                 script = script & dataInfo2DeleteScript(i) & vbCrLf
                 script = script & ifoScriptEd
 
-                sptName = sptName & "Dスクリプト" & (i + 1).ToString & "=" & _
+                sptText = sptText & "Dスクリプト" & (i + 1).ToString & "=" & _
                 script & vbCrLf
             Next
 
             ' Same pattern as the data file: write to a temp file, then copy over the target.
-            My.Computer.FileSystem.WriteAllText(tmpFile, sptName, False, SJISencode)
+            My.Computer.FileSystem.WriteAllText(tmpFile, sptText, False, SJISencode)
             My.Computer.FileSystem.CopyFile(tmpFile, ifoSptFile, True)
 
         Catch ex As Exception
