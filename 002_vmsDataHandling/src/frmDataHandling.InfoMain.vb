@@ -429,20 +429,20 @@ Partial Public Class frmDataHandling
         Dim existVdt As Boolean
         Dim outputVdtPath() As String
         Dim sr As System.IO.StreamReader = Nothing
-        Dim superiorObjectName As Long
+        Dim rEnvId As Long
         Dim startRid() As Integer
         Dim actionType() As Boolean
         Dim inputVdt() As String
-        Dim outputSize() As String
-        Dim feedId As Integer
-        Dim outVdt As String
+        Dim windowInfo() As String
+        Dim dataTypeCode As Integer
+        Dim value As String
         Dim vdtCount As Integer
-        Dim temp As Object
+        Dim prjFlow As Object
 
-        ReDim outputSize(3)
+        ReDim windowInfo(3)
         isVisible = True
         ReDim outputVdtPath(0)
-        superiorObjectName = 0
+        rEnvId = 0
         ReDim startRid(-1)
         ReDim inputVdt(-1)
         actionType = Nothing
@@ -455,17 +455,17 @@ Partial Public Class frmDataHandling
                 Exit Function
             End If
             'フロー制御情報ファイル取得
-            temp = m_vmsObj.getVmsPrjFlow(m_myIconKey)
+            prjFlow = m_vmsObj.getVmsPrjFlow(m_myIconKey)
             ReDim outputDataInfo(0)
             sr = New System.IO.StreamReader(ifoDataFile, SJISencode)
             While sr.Peek() >= 0
                 targetString = Nothing
-                outVdt = Nothing
+                value = Nothing
                 Dim data As String = sr.ReadLine()
-                Call getBothSides(data, targetString, outVdt, "=")
+                Call getBothSides(data, targetString, value, "=")
                 '入力件数の場合
                 If StrComp(targetString, "入力数") = 0 Then
-                    inputCount = CType(outVdt, Integer)
+                    inputCount = CType(value, Integer)
                     ' Saved data is applied only when its input count equals the current number of
                     ' inputs.
                     If inputCount = name2InputDataInfo.Count Then
@@ -476,12 +476,12 @@ Partial Public Class frmDataHandling
                     ReDim fp(0)
                     'データ区分を取得
                     dataNo = CType(Replace(targetString, "入力", ""), Integer)
-                    fp = Split(outVdt, ifoJoinDelm)
+                    fp = Split(value, ifoJoinDelm)
                     ' Input numbers in the file are 1-based; field 1 holds the visibility flag.
                     info = DirectCast(name2InputDataInfo(dataNo - 1), DataInfo)
                     info.Visible = CType(fp(1), Boolean)
                 ElseIf StrComp(targetString, "結果数") = 0 Then
-                    outputCount = CType(outVdt, Integer)
+                    outputCount = CType(value, Integer)
                     ReDim outputDataInfo(outputCount - 1)
                     ReDim outputVdtPath(outputCount - 1)
                 ElseIf targetString Like "結果*" Then
@@ -493,14 +493,14 @@ Partial Public Class frmDataHandling
                     If dataNo > outputCount Then
                         Exit Function
                     End If
-                    fp = Split(outVdt, ifoJoinDelm)
+                    fp = Split(value, ifoJoinDelm)
                     outputFullNameTree = fp(0)
                     fp2 = Split(outputFullNameTree, ifoTreeDelm)
                     outputFullName = fp2(fp2.Count - 1)
-                    ' With only two fields, feedId and isVisible keep the values from the previous
+                    ' With only two fields, dataTypeCode and isVisible keep the values from the previous
                     ' result line (0 and True before the first one), not fresh defaults.
                     If fp.Length > 2 Then
-                        feedId = CType(fp(2), Integer)
+                        dataTypeCode = CType(fp(2), Integer)
                         isVisible = CType(fp(3), Boolean)
                     End If
                     existVdt = CType(fp(1), Boolean)
@@ -510,14 +510,14 @@ Partial Public Class frmDataHandling
                         ' not dataNo, picks the file.
                         outputVdtDir = m_vmsObj.getOutputVdtFile(vdtCount)
                         'R向け置き換え
-                        If getRealVdtPath(temp, outputVdtDir) = False Then
+                        If getRealVdtPath(prjFlow, outputVdtDir) = False Then
                             Exit Function
                         End If
                         outputVdtPath(vdtCount) = outputVdtDir
                         vdtCount += 1
                     End If
                     outputDataInfo(dataNo - 1) = New DataInfo(outputFullName, existVdt, outputVdtDir, _
-                                                                CType(feedId, DataType), "")
+                                                                CType(dataTypeCode, DataType), "")
                     outputDataInfo(dataNo - 1).FullName = outputFullNameTree
                     outputDataInfo(dataNo - 1).ExistVdt = isVisible
 
@@ -555,24 +555,24 @@ Partial Public Class frmDataHandling
                     ' returns False with the earlier outputs already added.
                     name2OutputDataInfo.Add(outputFullName, outputDataInfo(dataNo - 1))
                 ElseIf targetString Like "画面情報" Then
-                    outputSize = Split(outVdt, ifoJoinDelm)
+                    windowInfo = Split(value, ifoJoinDelm)
                     ' A manual start position is needed or Windows Forms ignores the stored
                     ' Location when the form is shown.
                     Me.StartPosition = FormStartPosition.Manual
                     ' Stored as x, y, width, height, separated by ifoJoinDelm.
-                    Me.Location = New Point(outputSize(0), outputSize(1))
-                    Me.Size = New Size(outputSize(2), outputSize(3))
+                    Me.Location = New Point(windowInfo(0), windowInfo(1))
+                    Me.Size = New Size(windowInfo(2), windowInfo(3))
                 ElseIf targetString Like "対象テーブル幅" Then
                     ' The string is converted implicitly; a non-numeric or out-of-range value
                     ' throws and the load returns False.
-                    Me.BaseSplitContainer.SplitterDistance = outVdt
+                    Me.BaseSplitContainer.SplitterDistance = value
                 ElseIf targetString Like "列追加グリッド幅" Then
                 ElseIf targetString Like "集計グリッド高さ" Then
-                    Me.Agg_HSplitContainer.SplitterDistance = outVdt
+                    Me.Agg_HSplitContainer.SplitterDistance = value
                 ElseIf targetString Like "集計キー列幅" Then
-                    Me.Agg_VSplitContainer.SplitterDistance = outVdt
+                    Me.Agg_VSplitContainer.SplitterDistance = value
                 ElseIf targetString Like "非表示削除確認" Then
-                    commonModalMsgBox.NoAgain = CType(outVdt, Boolean)
+                    commonModalMsgBox.NoAgain = CType(value, Boolean)
                 End If
             End While
 
@@ -582,14 +582,14 @@ Partial Public Class frmDataHandling
                 'RオブジェクトID、RID,バージョン確認、RオブジェクトIDにより、新たにオブジェクトを作成する
                 If System.IO.File.Exists(outputVdtPath(0)) Then
                     'ステップの実行数取得
-                    If m_RUtils.realizeRObjByVdt(outputVdtPath, superiorObjectName, _
+                    If m_RUtils.realizeRObjByVdt(outputVdtPath, rEnvId, _
                                              startRid, inputVdt, actionType) = False Then
                         Exit Function
                     End If
                 Else
                     ReDim startRid(vdtCount - 1)
                     ReDim actionType(vdtCount - 1)
-                    If m_RUtils.validateRObjInfo(superiorObjectName, _
+                    If m_RUtils.validateRObjInfo(rEnvId, _
                                                        startRid(0), actionType(0)) = False Then
                         Exit Function
                     End If
@@ -602,7 +602,7 @@ Partial Public Class frmDataHandling
             Else
                 ReDim startRid(0)
                 ReDim actionType(0)
-                If m_RUtils.validateRObjInfo(superiorObjectName, _
+                If m_RUtils.validateRObjInfo(rEnvId, _
                                                        startRid(0), actionType(0)) = False Then
                     Exit Function
                 End If
@@ -616,7 +616,7 @@ Partial Public Class frmDataHandling
                 info.RObjectName = "vrp" & startRid(0).ToString
             Next
             ' Set only when the whole file was loaded; any earlier exit keeps the previous values.
-            CurrREnvID = superiorObjectName
+            CurrREnvID = rEnvId
             CurrRID = startRid(0)
         Catch ex As Exception
             Exit Function
