@@ -41,15 +41,15 @@ Partial Public Class frmDataHandling
 
             ' The upper bound is Count - 1, so the array has exactly one slot per input dataset;
             ' with zero datasets it is an empty array.
-            Dim setDINum(name2InputDataInfo.Count - 1) As DataInfo
-            For i As Integer = 0 To setDINum.Count - 1
+            Dim inputDataInfos(name2InputDataInfo.Count - 1) As DataInfo
+            For i As Integer = 0 To inputDataInfos.Count - 1
                 ' CType throws if an entry is not a DataInfo, which ends in the Catch and returns
                 ' False.
-                setDINum(i) = CType(name2InputDataInfo(i), DataInfo)
+                inputDataInfos(i) = CType(name2InputDataInfo(i), DataInfo)
             Next
             ' The tree gets the datasets in the same order as name2InputDataInfo, so the active
             ' dataset is the first entry passed.
-            Me.m_dataTree.SetNode(setDINum)
+            Me.m_dataTree.SetNode(inputDataInfos)
 
         Catch ex As Exception
             ' Any exception here, including a failed cast or a tree error, gives False with no
