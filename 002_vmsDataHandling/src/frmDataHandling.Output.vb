@@ -13,11 +13,8 @@ Imports RServCommon
 Partial Public Class frmDataHandling
     Inherits System.Windows.Forms.Form
 
-#Region "Data member"
-
     '##20100623 Sta not R
     '##20100623 End
-#End Region
 
 #Region "前回終了通知の出力先ファイル"
     ''' <summary>
@@ -166,7 +163,7 @@ Partial Public Class frmDataHandling
             ' Database-only result: makeResultOK builds vdt 0 and no output is copied.
             If tmpStr Is Nothing And Me.makeVdtForDB Then
                 Dim resultFile As String
-                resultFile = CStr(m_vmsObj.getOutputVdtFile(0))
+                resultFile = m_vmsObj.getOutputVdtFile(0)
                 If makeResultOK(resultFile) = False Then
                     Exit Function
                 End If
@@ -271,9 +268,9 @@ Partial Public Class frmDataHandling
             pr = m_vmsObj.systemCmd & "\dataViewer\" & "gv2client.exe"
 
             'ファイルをCreate後、明示的にCloseを呼ぶ
-            lockFile = CStr(m_vmsObj.getOneTempFile() & ".lock.txt")
+            lockFile = m_vmsObj.getOneTempFile() & ".lock.txt"
             ' The empty lock file goes to the viewer with -l. Its text, read back after startup,
-            ' becomes gv2FramdId.
+            ' becomes gv2FrameId.
             File.Create(lockFile).Close()
 
             ' For example, icon key 5 gives "vdmNode5.table_graph_view.$$$.ifo" in ifoFile's
@@ -311,7 +308,7 @@ Partial Public Class frmDataHandling
             ' False.
             gv2.WaitForInputIdle()
 
-            gv2FramdId = My.Computer.FileSystem.ReadAllText(lockFile, UTF8encode).Trim
+            gv2FrameId = My.Computer.FileSystem.ReadAllText(lockFile, UTF8encode).Trim
 
         Catch ex As Exception
             displayGv2 = False
@@ -435,7 +432,7 @@ Partial Public Class frmDataHandling
     Private Sub makeCommandXML(ByVal writer As XmlWriter, ByVal ope As String, Optional ByVal filePath As String = Nothing)
         writer.WriteStartElement(ope)
         writer.WriteStartAttribute(xmlFrameId)
-        writer.WriteString(gv2FramdId)
+        writer.WriteString(gv2FrameId)
         writer.WriteEndAttribute()
         ' In VB an empty string equals Nothing, so an empty path also writes no path element.
         If filePath <> Nothing Then

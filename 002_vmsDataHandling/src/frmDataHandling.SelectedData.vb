@@ -68,7 +68,6 @@ if(not is.null(result)){dump_to_file(result, "<%= tmpFile %>" );}
 
         Catch ex As Exception
             ' Any exception ends with False; ret is set to True only after every step passed.
-            Dim o = ex
             GoTo EndProc
         End Try
         ret = True
@@ -232,7 +231,6 @@ EndProc:
             setInfoTabs()
 
         Catch ex As Exception
-            Dim o = ex
             GoTo EndProc
         End Try
         ' The previous cursor is restored on both the success path and the failure path.
@@ -245,7 +243,7 @@ EndProc:
         Return ret
     End Function
 
-    Private Function makeInfoWindowRaram(ByRef script As String) As Boolean
+    Private Function makeInfoWindowParam(ByRef script As String) As Boolean
         Dim ret As Boolean
         Dim data(3) As String
 
@@ -269,14 +267,11 @@ EndProc:
     End Function
 
     Private Function makeInfoData() As Boolean
-        Dim dataName As String = Nothing
+        Dim dataText As String = Nothing
         Dim inputData As DataInfo = Nothing
         Dim outputData As DataInfo = Nothing
-        Dim outputPath As String
-        Dim outputi As Integer
 
         Dim Ids() As String
-        Dim resultIds() As String
         Dim dbName As String
 
         Dim i As Integer
@@ -286,15 +281,14 @@ EndProc:
         Dim j As Integer
         Dim str2 As String
         Dim node As TreeNode
-        Dim script As String
         Dim ret = False
 
         Try
             Dim tmpFile As String = m_vmsObj.getOneTempFile
 
-            ' makeInfoWindowRaram assigns its ByRef argument, so dataName starts out as the window
+            ' makeInfoWindowParam assigns its ByRef argument, so dataText starts out as the window
             ' section; its return value is not checked.
-            makeInfoWindowRaram(dataName)
+            makeInfoWindowParam(dataText)
 
             ' With no output data only the window section is written; the input and result lists
             ' are left out.
@@ -302,8 +296,8 @@ EndProc:
                 GoTo OutFunc1
             End If
 
-            dataName = dataName & ifoHeader & "Data(名前,表示の有無,データタイプ,VAP形式出力の有無)" & vbCrLf
-            dataName = dataName & "入力数=" & name2InputDataInfo.Count.ToString & vbCrLf
+            dataText = dataText & ifoHeader & "Data(名前,表示の有無,データタイプ,VAP形式出力の有無)" & vbCrLf
+            dataText = dataText & "入力数=" & name2InputDataInfo.Count.ToString & vbCrLf
             ' A single input is written as "入力1" with ifoInputName unnumbered; with several inputs
             ' the name carries the same 1-based number as the key.
             If name2InputDataInfo.Count = 1 Then
@@ -318,7 +312,7 @@ EndProc:
                 If inputData.Type = DataType.IsTable Or inputData.Type = DataType.IsView Then existVdt = False
                 st = st & ifoJoinDelm & Convert.ToInt32(existVdt)
 
-                dataName = dataName & "入力1=" & st & vbCrLf
+                dataText = dataText & "入力1=" & st & vbCrLf
             Else
                 i = 0
                 For Each inputDataName As String In name2InputDataInfo.Keys
@@ -333,12 +327,12 @@ EndProc:
                     If inputData.Type = DataType.IsTable Or inputData.Type = DataType.IsView Then existVdt = False
                     st = st & ifoJoinDelm & Convert.ToInt32(existVdt)
 
-                    dataName = dataName & "入力" & (i + 1).ToString & "=" & st & vbCrLf
+                    dataText = dataText & "入力" & (i + 1).ToString & "=" & st & vbCrLf
                     i = i + 1
                 Next
             End If
 
-            dataName = dataName & "結果数=" & name2OutputDataInfo.Count.ToString & vbCrLf
+            dataText = dataText & "結果数=" & name2OutputDataInfo.Count.ToString & vbCrLf
             i = 0
 
             For Each outputDataName As String In name2OutputDataInfo.Keys
@@ -356,7 +350,7 @@ EndProc:
                 ' equal a node's FullPath.
                 tempIds = CType(Ids.Clone, String())
 
-                dbName = getDBName(CStr(Ids(0)))
+                dbName = getDBName(Ids(0))
                 For j = 1 To Ids.Length - 1
                     ' This is the path down to level j, e.g. Ids = {A, B, C} and j = 1 gives A and
                     ' B joined with ifoTreeDelm, matched against every output node's FullPath.
@@ -399,17 +393,16 @@ EndProc:
                 st = st & ifoJoinDelm & str2
                 st = st & ifoJoinDelm & Convert.ToInt32(existVdt)
 
-                dataName = dataName & "結果" & (i + 1).ToString & "=" & st & vbCrLf
+                dataText = dataText & "結果" & (i + 1).ToString & "=" & st & vbCrLf
                 i = i + 1
             Next
 
 OutFunc1:
             ' The text goes to a temp file first and is then copied over ifoDataFile, so an
             ' exception while building or writing leaves the previous settings file as it was.
-            My.Computer.FileSystem.WriteAllText(tmpFile, dataName, False, SJISencode)
+            My.Computer.FileSystem.WriteAllText(tmpFile, dataText, False, SJISencode)
             My.Computer.FileSystem.CopyFile(tmpFile, ifoDataFile, True)
         Catch ex As Exception
-            Dim o = ex
             GoTo EndProc
         End Try
         ret = True
@@ -425,7 +418,7 @@ EndProc:
         Dim scriptBody As String
         Dim data As DataInfo
         Dim i As Integer
-        Dim sptName As String = Nothing
+        Dim sptText As String = Nothing
         Dim ret = False
 
         Try
@@ -438,11 +431,11 @@ EndProc:
             End If
 
             Dim tmpFile As String = m_vmsObj.getOneTempFile
-            sptName = ifoHeader & "Spt" & vbCrLf
+            sptText = ifoHeader & "Spt" & vbCrLf
 
-            sptName = sptName & "実行数=" & result2SnG.Count.ToString & vbCrLf
+            sptText = sptText & "実行数=" & result2SnG.Count.ToString & vbCrLf
             For i = 0 To result2SnG.Count - 1
-                sptName = sptName & "実行" & (i + 1).ToString & "=" & _
+                sptText = sptText & "実行" & (i + 1).ToString & "=" & _
                 result2SnG.Keys(i) & vbCrLf
 
                 scriptBody = Nothing
@@ -461,15 +454,15 @@ EndProc:
                 script = script & scriptBody
                 script = script & ifoScriptEd
 
-                sptName = sptName & "スクリプト" & (i + 1).ToString & "=" & _
+                sptText = sptText & "スクリプト" & (i + 1).ToString & "=" & _
                 script & vbCrLf
             Next
 
-            sptName = sptName & "削除数=" & dataInfo2DeleteScript.Count.ToString & vbCrLf
+            sptText = sptText & "削除数=" & dataInfo2DeleteScript.Count.ToString & vbCrLf
             For i = 0 To dataInfo2DeleteScript.Count - 1
                 data = dataInfo2DeleteScript.Keys(i)
 
-                sptName = sptName & "削除" & (i + 1).ToString & "=" & _
+                sptText = sptText & "削除" & (i + 1).ToString & "=" & _
                 data.Name & vbCrLf
 
                 script = vbCrLf & ifoScriptSt & vbCrLf
@@ -478,16 +471,15 @@ EndProc:
                 script = script & dataInfo2DeleteScript(i) & vbCrLf
                 script = script & ifoScriptEd
 
-                sptName = sptName & "Dスクリプト" & (i + 1).ToString & "=" & _
+                sptText = sptText & "Dスクリプト" & (i + 1).ToString & "=" & _
                 script & vbCrLf
             Next
 
             ' Same pattern as the data file: write to a temp file, then copy over the target.
-            My.Computer.FileSystem.WriteAllText(tmpFile, sptName, False, SJISencode)
+            My.Computer.FileSystem.WriteAllText(tmpFile, sptText, False, SJISencode)
             My.Computer.FileSystem.CopyFile(tmpFile, ifoSptFile, True)
 
         Catch ex As Exception
-            Dim o = ex
             GoTo EndProc
         End Try
         ret = True
