@@ -45,16 +45,12 @@ Public Class clsDataTree
         Dim fg As Brush = New SolidBrush(e.Node.ForeColor)
         Dim bg As Brush = New SolidBrush(GradientActiveCaption)
         Dim backColor As Brush = New SolidBrush(Window)
-        Dim brush As Brush
         Dim font As System.Drawing.Font = e.Node.NodeFont
         Dim iconMinusPlus As System.Drawing.Image
         Dim x As Integer = e.Bounds.X
         Dim y As Integer = e.Bounds.Y
         Dim fullHeight As Integer = e.Bounds.Height
         Dim width As Integer = e.Node.Bounds.X
-        Dim height As Integer = e.Node.Bounds.Y
-        Dim rootHeight As Integer = e.Node.Bounds.Height
-        Dim rootWidth As Integer = e.Node.Bounds.Width
         Dim level As Integer
         Dim pix As Integer
         Dim lineWidth As Integer = 10
