@@ -50,8 +50,8 @@ Public Class clsDataTree
         Dim x As Integer = e.Bounds.X
         Dim y As Integer = e.Bounds.Y
         Dim fullHeight As Integer = e.Bounds.Height
-        Dim width As Integer = e.Node.Bounds.X
-        Dim level As Integer
+        Dim nodeX As Integer = e.Node.Bounds.X
+        Dim drawX As Integer
         Dim pix As Integer
         Dim lineWidth As Integer = 10
         Dim offset As Integer = 10
@@ -67,45 +67,45 @@ Public Class clsDataTree
 
                 ' Text is indented 20 pixels per level from the row's left edge, e.g. level 2
                 ' starts 40 pixels in.
-                level = e.Bounds.Left + e.Node.Level * 20
+                drawX = e.Bounds.Left + e.Node.Level * 20
 
-                e.Graphics.DrawString(e.Node.Text, font, fg, level, e.Bounds.Top + 1)
+                e.Graphics.DrawString(e.Node.Text, font, fg, drawX, e.Bounds.Top + 1)
 
                 'Draw lines
                 'Calculating the line width and root position 
                 If e.Node.Level = 0 And e.Node.Index = 0 Then
                     'If it's a root node 
-                    lineWidth = ((width - offset) - x) / 2
+                    lineWidth = ((nodeX - offset) - x) / 2
                     ' For the first root node the connector starts halfway between the row edge
                     ' and the text, e.g. node X 50, row X 0, offset 10: lineWidth 20, pix 20.
                     ' Other nodes start 10 pixels left of the text with a fixed width of 10.
-                    pix = width - offset - lineWidth
+                    pix = nodeX - offset - lineWidth
                 Else
-                    pix = width - offset
+                    pix = nodeX - offset
                 End If
 
                 Using dashColor As New Pen(Color.Gray)
                     dashColor.DashStyle = Drawing2D.DashStyle.Dot
-                    Dim level2 As Integer
+                    Dim drawY As Integer
                     Dim parent As TreeNode
                     Dim p As Integer
 
                     ' Vertical middle of the row plus one pixel, e.g. row top 32 and height 16
                     ' give 41.
-                    level2 = CInt(y + (fullHeight / 2)) + 1
+                    drawY = CInt(y + (fullHeight / 2)) + 1
                     'rootLine
-                    e.Graphics.DrawLine(dashColor, pix, level2, pix + lineWidth, level2)
+                    e.Graphics.DrawLine(dashColor, pix, drawY, pix + lineWidth, drawY)
                     'VerLine
                     If Not e.Node.PrevNode Is Nothing OrElse Not e.Node.Parent Is Nothing Then
                         ' The upper half of the vertical line is drawn only when a sibling or
                         ' parent sits above this node.
-                        e.Graphics.DrawLine(dashColor, pix, y, pix, level2)
+                        e.Graphics.DrawLine(dashColor, pix, y, pix, drawY)
                     End If
 
                     If Not e.Node.NextNode Is Nothing Then
                         ' Extends the vertical line down to the top of the next sibling so the
                         ' branch stays connected.
-                        e.Graphics.DrawLine(dashColor, pix, level2, pix, e.Node.NextNode.Bounds.Top)
+                        e.Graphics.DrawLine(dashColor, pix, drawY, pix, e.Node.NextNode.Bounds.Top)
                     End If
 
                     parent = e.Node.Parent
@@ -127,9 +127,9 @@ Public Class clsDataTree
                             iconMinusPlus = My.Resources.minus
                         End If
                         ' Centres the plus/minus icon on the connector's x position.
-                        level = pix - iconMinusPlus.Width / 2
-                        level2 = CInt(y + (fullHeight - iconMinusPlus.Height) / 2) + 2
-                        e.Graphics.DrawImage(iconMinusPlus, level, level2)
+                        drawX = pix - iconMinusPlus.Width / 2
+                        drawY = CInt(y + (fullHeight - iconMinusPlus.Height) / 2) + 2
+                        e.Graphics.DrawImage(iconMinusPlus, drawX, drawY)
                     End If
                 End Using
 
