@@ -78,7 +78,7 @@ Public Class clsStartVmsDataHandling
 
         ODBC = ""
         myInputTables = ""
-        Dim myOutputTable As String = ""
+        Dim myOutputFolder As String = ""
         myOutputTables = ""
 
         Try
@@ -95,11 +95,11 @@ Public Class clsStartVmsDataHandling
 
             Dim myAllInfo As String = mySr.ReadToEnd
 
-            myOutputTable = readInfoStrMsg(myAllInfo, "出力フォルダ")
-            If myOutputTable <> "" Then
+            myOutputFolder = readInfoStrMsg(myAllInfo, "出力フォルダ")
+            If myOutputFolder <> "" Then
                 ' The output folder option is written behind "//", so it is emitted as a comment
                 ' line.
-                myHeader = myHeader & "//sys_proc_opt(" & myKey & ",""outputFolder""," & quote(myOutputTable) & ");" & vbNewLine
+                myHeader = myHeader & "//sys_proc_opt(" & myKey & ",""outputFolder""," & quote(myOutputFolder) & ");" & vbNewLine
             End If
 
             ODBC = readInfoStrMsg(myAllInfo, "ODBC")
