@@ -112,14 +112,11 @@ Public Class clsStartRDataHandling
         Dim myKey As String
         Dim mySr As IO.StreamReader = Nothing
 
-        Dim ODBC As String
         Dim myInputTables As String
         Dim myOutputTables As String
         Dim i As Integer
 
-        ODBC = ""
         myInputTables = ""
-        Dim myOutputTable As String = ""
         myOutputTables = ""
 
         Try
