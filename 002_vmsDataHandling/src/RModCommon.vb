@@ -38,8 +38,6 @@ Module RModCommon
     Public Function isRData(ByVal vmsObj As Object, ByVal vdtPath As String,
             Optional ByRef REnvID As Long = 0, Optional ByRef RID As Integer = 0) As Boolean
         Dim vdt As New VDTFile()
-        Dim brow() As String = New String(-1) {}
-        Dim nCol As Integer = 0
         Try
             If Not vdt.readVdt(vdtPath, False) Then
                 Return False
