@@ -26,7 +26,6 @@ Public Class frmTableSelection
         ' calls reuse both lists as the user left them.
         If (dbname Is Nothing) Then
             'initialize
-            Dim dataTbl As DataTable = Nothing
             'cod init (最初：DBの接続 ⇒ データをまとめてGridControlに送る）'
             dbname = dbScript.getConnectionDBName()
             ' Returning Nothing gives DialogResult.None (0), and the form is not shown.
