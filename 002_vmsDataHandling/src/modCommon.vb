@@ -78,23 +78,23 @@ Module modCommon
     Public Function IsDB(ByVal vmsObj As Object, ByVal vdtPath As String, Optional ByVal silent As Boolean = False) As Boolean
         ' Any exception is swallowed by the empty Catch and leaves the result False. Both column
         ' names must match exactly and in this order.
-        Dim smciType As Integer
-        Dim cycle As Integer
-        Dim Comps() As String
-        Dim Dimensions() As Short
+        Dim nRow As Integer
+        Dim nCol As Integer
+        Dim colNames() As String
+        Dim colTypes() As Short
         IsDB = False
         Try
-            ReDim Comps(0)
-            ReDim Dimensions(0)
+            ReDim colNames(0)
+            ReDim colTypes(0)
             ' Sheet information is read through the module-level m_vmsObj. vmsObj is used only to
             ' print the message.
-            If (Not m_vmsObj.getDataSheetInfoByFileName(vdtPath, smciType, cycle, Comps, Dimensions)) Then
+            If (Not m_vmsObj.getDataSheetInfoByFileName(vdtPath, nRow, nCol, colNames, colTypes)) Then
                 If (silent = False) Then vmsObj.printMsgToVMS("ファイル情報の読み込みに失敗しました。")
                 Exit Function
             End If
-            ' And evaluates both comparisons, so Comps(1) is read even when the first fails. A
+            ' And evaluates both comparisons, so colNames(1) is read even when the first fails. A
             ' sheet with one column throws here and ends as False.
-            If (StrComp(Comps(0), "parameter") = 0 And StrComp(Comps(1), "value") = 0) Then
+            If (StrComp(colNames(0), "parameter") = 0 And StrComp(colNames(1), "value") = 0) Then
                 IsDB = True
             Else
                 IsDB = False
