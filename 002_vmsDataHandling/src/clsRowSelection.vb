@@ -1665,7 +1665,7 @@ readStrData:
 
                     End Select
                     If rltStr.Count < maxCount Then
-                        maxCount = CInt(rltStr.Count())
+                        maxCount = rltStr.Count()
                     End If
                     '-----------------------------------------------------------------------
                     'カウントの合計を計算
@@ -1806,7 +1806,7 @@ setSortOrder:
 
                 End Select
                 If (rltStr.Count < maxCount) Then
-                    maxCount = CInt(rltStr.Count())
+                    maxCount = rltStr.Count()
                 End If
 
                 childrenRows = dataSource.Rows(row.ParentRow.Index).GetChildRows(0)(row.Index).GetChildRows(0)
@@ -2088,7 +2088,7 @@ setSortOrder:
             ' also ends the read.
             Do
                 'テキストファイルの読み込み 
-                line = CType(sr.ReadLine(), String)
+                line = sr.ReadLine()
                 '読み込むものがなければ終了
                 If (line = Nothing) Then Exit Do
 
@@ -2460,7 +2460,7 @@ writeData:
     Private Sub menuItemReload_Click(ByVal sender As Object, ByVal e As EventArgs)
 
         Dim tempStr As String = contextMenuRow.Cells("列名").Text
-        Dim maxNum As Integer = CInt(Me.checkStrMaxText(True))
+        Dim maxNum As Integer = Me.checkStrMaxText(True)
 
         ' The prompt appears only when the column is not cached and the maximum display count is
         ' at least maxRow.
@@ -2505,7 +2505,7 @@ writeData:
         Dim willRead As Boolean = False
 
         tempStr = contextMenuRow.Cells("列名").Text
-        maxNum = CInt(Me.checkStrMaxText(True))
+        maxNum = Me.checkStrMaxText(True)
         Try
             For i = 0 To contextMenuRow.ChildBands(0).Rows.Count - 1
                 If contextMenuRow.ChildBands(0).Rows(i).Cells("件数").Value Is DBNull.Value Then
@@ -2656,7 +2656,7 @@ writeData:
                             ' Keys.Shift is &H10000, Control &H20000 and Alt &H40000. A quotient
                             ' of 1 therefore means Shift alone; Shift with Control gives 3 and is
                             ' not a range click.
-                            shift = CType((System.Windows.Forms.Control.ModifierKeys \ &H10000), Int16)
+                            shift = CType(System.Windows.Forms.Control.ModifierKeys \ &H10000, Int16)
                             If shift <> 1 Then
                                 Me.lastCell = myCell
                                 GoTo setLine
@@ -2715,7 +2715,7 @@ setLine:
             Exit Sub
         End If
         Dim tempStr As String = e.Row.Cells("列名").Text
-        Dim maxNum As Integer = CInt(Me.checkStrMaxText(True))
+        Dim maxNum As Integer = Me.checkStrMaxText(True)
         ' Answering No cancels the expansion as well as the load.
         If (Me.existDetailColumn(tempStr, strDataInfo, maxNum) = False) AndAlso maxRow <= maxNum Then
             If modCommon.MsgBoxQueModal("データ情報取得に時間がかかる場合があります。続けますか？", False) = MsgBoxResult.No Then
@@ -2756,11 +2756,11 @@ setLine:
                     Dim target As String = ""
                     If (Not lastCell Is Nothing) And (Not currentCell Is Nothing) Then
                         If lastCell.Row.Index > currentCell.Row.Index Then
-                            stRow = CInt(currentCell.Row.Index)
-                            endRow = CInt(lastCell.Row.Index)
+                            stRow = currentCell.Row.Index
+                            endRow = lastCell.Row.Index
                         Else
-                            stRow = CInt(lastCell.Row.Index)
-                            endRow = CInt(currentCell.Row.Index)
+                            stRow = lastCell.Row.Index
+                            endRow = currentCell.Row.Index
                         End If
                         cols = currentCell.Row.ParentRow.ChildBands(0)
                         ' Fills the rows from the lower to the higher index with the anchor's
@@ -2859,7 +2859,7 @@ setLine:
                     ' Continues when the column is 件数 or パーセンテージ, or when the cell shows ***.
                     If Not tempStr = "件数" And Not tempStr = "パーセンテージ" And Not key = notCalc Then Return
 
-                    maxNum = CInt(Me.checkStrMaxText(True))
+                    maxNum = Me.checkStrMaxText(True)
 
                     If Me.dataSheetInfo.nRow >= maxRow Then
                         If modCommon.MsgBoxQueModal("このデータの詳細表示は、行数が多いため、時間がかかる恐れがあります。続けますか？", False) = MsgBoxResult.No Then
