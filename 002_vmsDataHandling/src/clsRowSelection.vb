@@ -682,7 +682,6 @@ Public Class clsRowSelection
                                     ByRef guiScript As String, ByRef msg As String, ByRef deleteOK As String) As String
 
         Dim strScriptFirst As String
-        Dim strScriptTotal As String = ""
         Dim outputName As String
         Dim childrenRows As UltraWinDataSource.UltraDataRowsCollection
         Dim childrenRow As UltraWinDataSource.UltraDataRow
@@ -1161,7 +1160,6 @@ Public Class clsRowSelection
     End Function
 
     Private Sub saveDataInfo(ByVal colName As String, ByVal display As Integer, ByVal strData As ArrayList, ByRef info As ArrayList)
-        Dim exist As Boolean = False
         Dim i As Integer
         Dim target As New TempInfoColumn()
 
@@ -1842,9 +1840,7 @@ setSortOrder:
     Private Sub displayDataDetailData(ByVal colName As String, ByVal row As UltraWinGrid.UltraGridRow)
 
         Dim display As Integer
-        Dim i As Integer
 
-        i = 0
         Dim rltArray As ArrayList = New ArrayList
         If Me.setDetailColumn(colName, Me.rangeDataInfo, display, rltArray) = True Then
             writeRangeCell(row, display, rltArray)
