@@ -2529,8 +2529,8 @@ writeData:
     Public Function RowSelGrid_AfterCellListCloseUp(ByVal sender As Object, ByVal e As UltraWinGrid.CellEventArgs) Handles RowSel_UltraGrid.AfterCellListCloseUp
 
         Dim target As String
-        Dim count As Integer = -1
-        Dim clumnIndex As Integer
+        Dim display As Integer = -1
+        Dim columnIndex As Integer
         Dim columnType As Integer
         Dim childrenRows As UltraWinDataSource.UltraDataRowsCollection
         Dim dataRow As UltraWinGrid.UltraGridRow
@@ -2546,13 +2546,13 @@ writeData:
             ' defValue False returns -1 instead of the default.
             If Me.checkStrMaxText(False) < 0 Then Return False
             dataRow.Cells("対象").Value = ""
-            count = -1
-            writeRangeCell(dataRow, count)
+            display = -1
+            writeRangeCell(dataRow, display)
             target = e.Cell.Text.Trim()
-            clumnIndex = Me.colNameIndex(target)
+            columnIndex = Me.colNameIndex(target)
             ' An unknown column gives index -1, and indexing colTypes with it throws, which ends
             ' in the catch and returns False.
-            columnType = dataSheetInfo.colTypes(clumnIndex)
+            columnType = dataSheetInfo.colTypes(columnIndex)
             ' Type 1 is a string column. Types above 1 are numeric. Zero or below, including the
             ' row-number pseudo column's -1, falls to the last branch.
             If columnType = 1 Then
@@ -2821,7 +2821,7 @@ setLine:
         Dim tempStr As String
         Dim maxNum As Integer
         Dim key As String
-        Dim isRnage1, isRange2 As Boolean
+        Dim isRange1, isRange2 As Boolean
 
         Try
             tempStr = e.Cell.Column.Key
@@ -2830,9 +2830,9 @@ setLine:
                     If (tempStr = "条件結合") Then
                         changeCondStr(e.Cell)
                     Else
-                        isRnage1 = Me.rangeData1ColName.Contains(tempStr)
+                        isRange1 = Me.rangeData1ColName.Contains(tempStr)
                         isRange2 = Me.rangeData2ColName.Contains(tempStr)
-                        If (isRnage1 = False) And (isRange2 = False) Then Return
+                        If (isRange1 = False) And (isRange2 = False) Then Return
                         key = e.Cell.Value.ToString().Trim()
                         If key = notCalc Then
                             ' Large data asks first. isRange2 requests quartiles only when a
