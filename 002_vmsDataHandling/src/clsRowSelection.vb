@@ -589,9 +589,9 @@ Public Class clsRowSelection
                                     ByRef outputTable As OrderedDictionary, ByRef scriptList As ArrayList, ByRef guiScript As String) As String
 
         Dim strScriptFirst As String = ""
-        Dim conditionArray As String() = Nothing
+        Dim condDefArray As String() = Nothing
         Dim andOrArray As String() = Nothing
-        Dim opeStrArray As String() = Nothing
+        Dim guiArray As String() = Nothing
 
         Try
             strScriptFirst = "input <- " + ActiveDataInfo.RName + vbCrLf
@@ -600,30 +600,30 @@ Public Class clsRowSelection
             Dim outputName As String
             Dim childrenRow As UltraWinDataSource.UltraDataRow
             Dim childrenRows As UltraWinDataSource.UltraDataRowsCollection = dataRowParent.GetChildRows(0)
-            ReDim conditionArray(childrenRows.Count - 1)
+            ReDim condDefArray(childrenRows.Count - 1)
             ReDim andOrArray(childrenRows.Count - 1)
-            Dim colOpeStrArray(childrenRows.Count - 1) As String
-            ReDim opeStrArray(childrenRows.Count - 1)
+            Dim condArray(childrenRows.Count - 1) As String
+            ReDim guiArray(childrenRows.Count - 1)
             For i = 0 To childrenRows.Count - 1
                 childrenRow = childrenRows.Item(i)
-                If getScriptConditionRData(childrenRow, conditionArray(i), colOpeStrArray(i), andOrArray(i), opeStrArray(i)) = False Then
+                If getScriptConditionRData(childrenRow, condDefArray(i), condArray(i), andOrArray(i), guiArray(i)) = False Then
                     Return Nothing
                 End If
             Next
 
             For i = 0 To childrenRows.Count - 1
-                If conditionArray(i) <> "" Then
-                    strScriptFirst += conditionArray(i) + vbCrLf
+                If condDefArray(i) <> "" Then
+                    strScriptFirst += condDefArray(i) + vbCrLf
                 End If
             Next
 
             Dim condStr As String = ""
             For i = 0 To childrenRows.Count - 1
-                If Trim(colOpeStrArray(i)) <> "" Then
+                If Trim(condArray(i)) <> "" Then
                     If condStr = "" Then
-                        condStr = colOpeStrArray(i)
+                        condStr = condArray(i)
                     Else
-                        condStr += andOrArray(i) + colOpeStrArray(i)
+                        condStr += andOrArray(i) + condArray(i)
                     End If
                 End If
             Next
@@ -664,7 +664,7 @@ Public Class clsRowSelection
 
                 'GUI画面の表示保存のためのスクリプト
                 For i = 0 To childrenRows.Count - 1
-                    guiScript += "結果" + (idx + 1).ToString() + ".条件" + (i + 1).ToString() + "=" + opeStrArray(i) + vbCrLf
+                    guiScript += "結果" + (idx + 1).ToString() + ".条件" + (i + 1).ToString() + "=" + guiArray(i) + vbCrLf
                 Next
 
             Else
@@ -700,36 +700,34 @@ Public Class clsRowSelection
                 condScriptParall += "nparallel = " + NParallel.ToString + ";" + vbCrLf
             End If
 
-            Dim conditionArray(childrenRows.Count - 1) As String
+            Dim condDefArray(childrenRows.Count - 1) As String
+            Dim guiArray(childrenRows.Count - 1) As String
             Dim andOrArray(childrenRows.Count - 1) As String
-            Dim colNameArray(childrenRows.Count - 1) As String
-            Dim colOpeStrArray(childrenRows.Count - 1) As String
+            Dim condArray(childrenRows.Count - 1) As String
             For i = 0 To childrenRows.Count - 1
                 childrenRow = childrenRows.Item(i)
-                ' Because of the argument order, conditionArray receives the pattern definition
-                ' and colOpeStrArray the condition. colNameArray receives the and/or joiner, and
-                ' andOrArray the GUI text.
-                If getScriptCondition(childrenRow, conditionArray(i), colOpeStrArray(i), colNameArray(i), andOrArray(i)) = False Then
+                ' In argument order, condDefArray receives the pattern definition, condArray the
+                ' condition, andOrArray the and/or joiner and guiArray the GUI text.
+                If getScriptCondition(childrenRow, condDefArray(i), condArray(i), andOrArray(i), guiArray(i)) = False Then
                     Return Nothing
                 End If
             Next
 
             For i = 0 To childrenRows.Count - 1
-                If conditionArray(i) <> "" Then
-                    script += conditionArray(i) + vbCrLf
+                If condDefArray(i) <> "" Then
+                    script += condDefArray(i) + vbCrLf
                 End If
             Next
 
             Dim condStr As String = ""
             For i = 0 To childrenRows.Count - 1
-                If Trim(colOpeStrArray(i)) <> "" Then
+                If Trim(condArray(i)) <> "" Then
                     If condStr = "" Then
-                        condStr = colOpeStrArray(i)
+                        condStr = condArray(i)
                     Else
-                        ' Joiners come from colNameArray; see the argument order above. No
-                        ' parentheses are added, so mixed and/or follows the script's own
+                        ' No parentheses are added, so mixed and/or follows the script's own
                         ' precedence.
-                        condStr += colNameArray(i) + colOpeStrArray(i)
+                        condStr += andOrArray(i) + condArray(i)
                     End If
                 End If
             Next
@@ -778,9 +776,9 @@ Public Class clsRowSelection
                 End If
 
                 For i = 0 To childrenRows.Count - 1
-                    ' andOrArray holds the GUI text of each condition here, which is what gets
-                    ' saved as 結果N.条件M.
-                    guiScript += "結果" + (idx + 1).ToString() + ".条件" + (i + 1).ToString() + "=" + andOrArray(i) + vbCrLf
+                    ' guiArray holds the GUI text of each condition, which is what gets saved as
+                    ' 結果N.条件M.
+                    guiScript += "結果" + (idx + 1).ToString() + ".条件" + (i + 1).ToString() + "=" + guiArray(i) + vbCrLf
                 Next
             Else
                 Return Nothing
@@ -825,22 +823,22 @@ Public Class clsRowSelection
                 origConfirmName = getResultName(origConfirmName)
             End If
             Dim createStr As String
-            Dim conditionArray(childrenRows.Count - 1) As String
+            Dim condDefArray(childrenRows.Count - 1) As String
+            Dim guiArray(childrenRows.Count - 1) As String
             Dim andOrArray(childrenRows.Count - 1) As String
-            Dim colNameArray(childrenRows.Count - 1) As String
-            Dim colOpeStrArray(childrenRows.Count - 1) As String
+            Dim condArray(childrenRows.Count - 1) As String
             For i = 0 To childrenRows.Count - 1
                 childrenRow = childrenRows.Item(i)
-                If getScriptConditionDB(childrenRow, conditionArray(i), colOpeStrArray(i), colNameArray(i), andOrArray(i)) = False Then
+                If getScriptConditionDB(childrenRow, condDefArray(i), condArray(i), andOrArray(i), guiArray(i)) = False Then
                     Return Nothing
                 End If
                 ' Access cannot use row-number conditions at all. MySQL rejects them only when
                 ' outputDB is 1.
-                If (dbType.IndexOf("Access") >= 0) And (colOpeStrArray(i).IndexOf("rownum") >= 0) Then
+                If (dbType.IndexOf("Access") >= 0) And (condArray(i).IndexOf("rownum") >= 0) Then
                     modCommon.MsgBoxExclaModal("Access では、行番号を条件に作成することができません。")
                     Return Nothing
                 End If
-                If (dbType.IndexOf("MySQL") >= 0) And (colOpeStrArray(i).IndexOf("rownum") >= 0) And (outputDB = 1) Then
+                If (dbType.IndexOf("MySQL") >= 0) And (condArray(i).IndexOf("rownum") >= 0) And (outputDB = 1) Then
                     modCommon.MsgBoxExclaModal("MySQL では、行番号を条件に View を作成することができません。")
                     Return Nothing
                 End If
@@ -848,11 +846,11 @@ Public Class clsRowSelection
 
             Dim condStr As String = ""
             For i = 0 To childrenRows.Count - 1
-                If Trim(colOpeStrArray(i)) <> "" Then
+                If Trim(condArray(i)) <> "" Then
                     If condStr = "" Then
-                        condStr = colOpeStrArray(i)
+                        condStr = condArray(i)
                     Else
-                        condStr += colNameArray(i) + colOpeStrArray(i)
+                        condStr += andOrArray(i) + condArray(i)
                     End If
                 End If
             Next
@@ -1000,7 +998,7 @@ Public Class clsRowSelection
 
 
                 For i = 0 To childrenRows.Count - 1
-                    guiScript += "結果" + (idx + 1).ToString() + ".条件" + (i + 1).ToString() + "=" + andOrArray(i) + vbCrLf
+                    guiScript += "結果" + (idx + 1).ToString() + ".条件" + (i + 1).ToString() + "=" + guiArray(i) + vbCrLf
                 Next
             Else
                 Return Nothing
@@ -1023,34 +1021,33 @@ Public Class clsRowSelection
             childrenRows = dataRowParent.GetChildRows(0)
             strScriptFirst = "table = read_file(" + modCommon.quote(ActiveDataInfo.DataPath) + ");" + vbCrLf
 
-            Dim conditionArray(childrenRows.Count - 1) As String
+            Dim condDefArray(childrenRows.Count - 1) As String
+            Dim guiArray(childrenRows.Count - 1) As String
             Dim andOrArray(childrenRows.Count - 1) As String
-            Dim colNameArray(childrenRows.Count - 1) As String
-            Dim colOpeStrArray(childrenRows.Count - 1) As String
+            Dim condArray(childrenRows.Count - 1) As String
             For i = 0 To childrenRows.Count - 1
                 childrenRow = childrenRows.Item(i)
-                ' Same argument order as in getScriptResultBD: colNameArray gets the joiner and
-                ' andOrArray the GUI text.
-                If getScriptCondition(childrenRow, conditionArray(i), colOpeStrArray(i), colNameArray(i), andOrArray(i)) = False Then
+                ' As in getScriptResultBD, andOrArray gets the joiner and guiArray the GUI text.
+                If getScriptCondition(childrenRow, condDefArray(i), condArray(i), andOrArray(i), guiArray(i)) = False Then
                     Return Nothing
                 End If
             Next
 
             For i = 0 To childrenRows.Count - 1
-                If conditionArray(i) <> "" Then
-                    strScriptFirst += conditionArray(i) + vbCrLf
+                If condDefArray(i) <> "" Then
+                    strScriptFirst += condDefArray(i) + vbCrLf
                 End If
             Next
 
             Dim condStr As String = ""
             For i = 0 To childrenRows.Count - 1
-                If Trim(colOpeStrArray(i)) <> "" Then
+                If Trim(condArray(i)) <> "" Then
                     If condStr = "" Then
-                        condStr = colOpeStrArray(i)
+                        condStr = condArray(i)
                     Else
                         ' For example, x > 3 followed by a または row with y <= 5 gives: table( "x" )
                         ' > 3 or table( "y" ) <= 5
-                        condStr += colNameArray(i) + colOpeStrArray(i)
+                        condStr += andOrArray(i) + condArray(i)
                     End If
                 End If
             Next
@@ -1084,7 +1081,7 @@ Public Class clsRowSelection
                 End If
 
                 For i = 0 To childrenRows.Count - 1
-                    guiScript += "結果" + (idx + 1).ToString() + ".条件" + (i + 1).ToString() + "=" + andOrArray(i) + vbCrLf
+                    guiScript += "結果" + (idx + 1).ToString() + ".条件" + (i + 1).ToString() + "=" + guiArray(i) + vbCrLf
                 Next
 
             Else
