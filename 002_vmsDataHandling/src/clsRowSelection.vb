@@ -688,7 +688,7 @@ Public Class clsRowSelection
         Dim existLineNumber As Boolean = False
         Dim script As String = ""
         Dim postScript As String = ""
-        Dim strFinalScript As String = ""
+        Dim vdtFile As String = ""
         Dim strPreScript As String = ""
         Dim condScriptParall As String = ""
 
@@ -750,9 +750,9 @@ Public Class clsRowSelection
                 strScriptFirst += "   result = sel ( " + condStr + ", table );" + vbCrLf
                 postScript = "outputFolder1 = " + modCommon.quote(modCommon.BigDataProperty.OutputFolder + "\" + outputName) + "; //" + vbCrLf
                 getEndCondScriptBD(outputName, postScript, strScriptFirst)
-                strFinalScript = m_vmsObj.getOneTempFile & ".vdt"
-                strScriptFirst += "if(not is.null( " + outputName + " )){ dump_to_file(" + outputName + ", " + quote(strFinalScript) + "); } //" + vbCrLf
-                outputTable.Add(outputName, strFinalScript)
+                vdtFile = m_vmsObj.getOneTempFile & ".vdt"
+                strScriptFirst += "if(not is.null( " + outputName + " )){ dump_to_file(" + outputName + ", " + quote(vdtFile) + "); } //" + vbCrLf
+                outputTable.Add(outputName, vdtFile)
                 getScriptResultBD = outputName
                 scriptList.Add(condScriptParall + strScriptFirst)
 
@@ -768,9 +768,9 @@ Public Class clsRowSelection
                     strScriptFirst += "   result = sel ( not ( " + condStr + " ), table );" + vbCrLf
                     postScript = "outputFolder1 = " + modCommon.quote(modCommon.BigDataProperty.OutputFolder + "\" + outputName) + "; //" + vbCrLf
                     getEndCondScriptBD(outputName, postScript, strScriptFirst)
-                    strFinalScript = m_vmsObj.getOneTempFile & ".vdt"
-                    strScriptFirst += "if(not is.null( " + outputName + " )){ dump_to_file(" + outputName + ", " + quote(strFinalScript) + "); } //" + vbCrLf
-                    outputTable.Add(outputName, strFinalScript)
+                    vdtFile = m_vmsObj.getOneTempFile & ".vdt"
+                    strScriptFirst += "if(not is.null( " + outputName + " )){ dump_to_file(" + outputName + ", " + quote(vdtFile) + "); } //" + vbCrLf
+                    outputTable.Add(outputName, vdtFile)
                     getScriptResultBD = getScriptResultBD + "," + outputName
                     scriptList.Add(condScriptParall + strScriptFirst)
                 End If
@@ -916,13 +916,13 @@ Public Class clsRowSelection
                     End If
                     strScriptFirst = m_dbScript.getSelectTableScript(confirmName, script) + vbCrLf
                 End If
-                Dim strEndScript As String
+                Dim vdtFile As String
                 If outputVdt = True Then
-                    strEndScript = m_vmsObj.getOneTempFile & ".vdt"
+                    vdtFile = m_vmsObj.getOneTempFile & ".vdt"
                     ' With binary output, the created object is also dumped to a temporary .vdt
                     ' file. That path, not "DB", is then recorded in outputTable.
-                    strScriptFirst += "if(not is.null(" + createStr + ")){dump_to_file(" + createStr + ", " + quote(strEndScript) + ");} //" + vbCrLf
-                    outputTable.Add(outputName, strEndScript)
+                    strScriptFirst += "if(not is.null(" + createStr + ")){dump_to_file(" + createStr + ", " + quote(vdtFile) + ");} //" + vbCrLf
+                    outputTable.Add(outputName, vdtFile)
                 Else
                     outputTable.Add(outputName, "DB")
                 End If
@@ -983,10 +983,10 @@ Public Class clsRowSelection
                     End If
 
                     If outputVdt = True Then
-                        Dim strEndScript1 As String
-                        strEndScript1 = m_vmsObj.getOneTempFile & ".vdt"
-                        strScriptFirst += "if(not is.null(" + createStr + ")){dump_to_file(" + createStr + ", " + quote(strEndScript1) + ");} //" + vbCrLf
-                        outputTable.Add(outputName, strEndScript1)
+                        Dim notVdtFile As String
+                        notVdtFile = m_vmsObj.getOneTempFile & ".vdt"
+                        strScriptFirst += "if(not is.null(" + createStr + ")){dump_to_file(" + createStr + ", " + quote(notVdtFile) + ");} //" + vbCrLf
+                        outputTable.Add(outputName, notVdtFile)
                     Else
                         outputTable.Add(outputName, "DB")
                     End If
@@ -1062,9 +1062,9 @@ Public Class clsRowSelection
                 outputName = dataRowParent.Item("結果名").ToString.Trim
                 Dim script As String = outputName + " = sel ( " + condStr + ", table );" + vbCrLf
 
-                Dim strEndScript As String = m_vmsObj.getOneTempFile & ".vdt"
-                script += "if(not is.null(" + outputName + ")){dump_to_file(" + outputName + ", " + quote(strEndScript) + ");} //" + vbCrLf
-                outputTable.Add(outputName, strEndScript)
+                Dim vdtFile As String = m_vmsObj.getOneTempFile & ".vdt"
+                script += "if(not is.null(" + outputName + ")){dump_to_file(" + outputName + ", " + quote(vdtFile) + ");} //" + vbCrLf
+                outputTable.Add(outputName, vdtFile)
                 getScriptResultVAP = outputName
                 scriptList.Add(strScriptFirst + script)
                 'Negativeなデータ名
@@ -1073,9 +1073,9 @@ Public Class clsRowSelection
                     ' Negates the whole combined condition, with the same pattern definitions and
                     ' rIndex as the positive entry.
                     script = outputName + " = sel ( not ( " + condStr + " ), table );" + vbCrLf
-                    strEndScript = m_vmsObj.getOneTempFile & ".vdt"
-                    script += "if(not is.null(" + outputName + ")){dump_to_file(" + outputName + ", " + quote(strEndScript) + ");} //" + vbCrLf
-                    outputTable.Add(outputName, strEndScript)
+                    vdtFile = m_vmsObj.getOneTempFile & ".vdt"
+                    script += "if(not is.null(" + outputName + ")){dump_to_file(" + outputName + ", " + quote(vdtFile) + ");} //" + vbCrLf
+                    outputTable.Add(outputName, vdtFile)
                     getScriptResultVAP = getScriptResultVAP + "," + outputName
                     scriptList.Add(strScriptFirst + script)
                 End If
