@@ -163,7 +163,7 @@ Public Class clsRowSelection
     ''' </summary>
     Private Function checkResultName() As Boolean
         'ダブっているかを認識するために、HashTableを使って高速化を図る。
-        Dim oldName As String = ""
+        Dim errMsg As String = ""
         Dim dbName As String = ""
         Dim schName As String = ""
         Dim userName As String = ""
@@ -174,14 +174,14 @@ Public Class clsRowSelection
         Dim existHash As Hashtable
 
         Call CallGetAllDataNames()
-        Dim checkRow As TreeNode
+        Dim childNode As TreeNode
         'データ名を一旦全部リストに入れる。
         dataNames = New ArrayList
         existNames = New ArrayList
         existHash = New Hashtable()
         ' Hashtable.Add throws on a duplicate key, so child node texts must be unique.
-        For Each checkRow In modCommon.ActiveDataInfo.Node.Nodes
-            existHash.Add(checkRow.Text, checkRow.Name)
+        For Each childNode In modCommon.ActiveDataInfo.Node.Nodes
+            existHash.Add(childNode.Text, childNode.Name)
         Next
         For i = 0 To dataSource.Rows.Count - 1
             '---------------------------------------------------------------------
@@ -189,25 +189,25 @@ Public Class clsRowSelection
             Dim strResult As String = dataSource.Rows(i).Item("結果名").ToString.Trim
             Dim strNotResult As String = dataSource.Rows(i).Item("NOT結果名").ToString.Trim
             '空白と特定の予約語がないかをチェック　データ名チェック
-            If Not isGoodName(strResult, oldName) Then
+            If Not isGoodName(strResult, errMsg) Then
                 Me.rowSelGrid.Rows(i).Cells("結果名").Activate()
                 ' The message for an empty name differs between the first row and later rows.
-                If oldName = "" Then
-                    oldName = "結果名を入力してください。"
+                If errMsg = "" Then
+                    errMsg = "結果名を入力してください。"
                     If i > 0 Then
-                        oldName = "空欄の結果名があります。"
+                        errMsg = "空欄の結果名があります。"
                     End If
                 End If
-                MsgBoxExclaModal(oldName)
+                MsgBoxExclaModal(errMsg)
                 checkResultName = False
                 Exit Function
             End If
 
             ' A rejected NOT name stops the check only when isGoodName gave a message.
-            If Not isGoodName(strNotResult, oldName) Then
+            If Not isGoodName(strNotResult, errMsg) Then
                 Me.rowSelGrid.Rows(i).Cells("NOT結果名").Activate()
-                If oldName <> "" Then
-                    MsgBoxExclaModal(oldName)
+                If errMsg <> "" Then
+                    MsgBoxExclaModal(errMsg)
                     checkResultName = False
                     Exit Function
                 End If
@@ -313,9 +313,9 @@ Public Class clsRowSelection
                     Continue For
                 End If
 
-                If Not isGoodName(strNot, oldName) Then
+                If Not isGoodName(strNot, errMsg) Then
                     Me.rowSelGrid.Rows(j).Cells("NOT結果名").Activate()
-                    MsgBoxExclaModal(oldName)
+                    MsgBoxExclaModal(errMsg)
                     Return False
                 End If
 
