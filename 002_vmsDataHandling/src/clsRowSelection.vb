@@ -2062,14 +2062,14 @@ setSortOrder:
     'パラメータのセット
     'ここでは、指定された処理が行われたかを返します。
     Public Overrides Function setParameter(param As String) As Boolean
-        Dim result As UltraWinDataSource.UltraDataRowsCollection = Nothing
+        Dim condRows As UltraWinDataSource.UltraDataRowsCollection = Nothing
         Dim resultRow As UltraWinDataSource.UltraDataRow = Nothing
-        Dim detailRow As UltraWinDataSource.UltraDataRow
+        Dim condRow As UltraWinDataSource.UltraDataRow
         Dim line As String
         Dim key As String
         Dim joinStr As String
         Dim colNameGrid As UltraWinGrid.UltraGridCell
-        Dim count As Integer
+        Dim resultNo As Integer
 
         setParameter = False
 
@@ -2092,9 +2092,9 @@ setSortOrder:
                 ' This pattern must be tested before the plain "結果*" branch below, because "結果*"
                 ' also matches every condition key.
                 If key Like "結果*.条件*" Then
-                    ' Parses N from a key of the form 結果N.条件M. For example, "結果2.条件3" gives count
-                    ' 2, and the next line gives row 3.
-                    count = CInt(Strings.Mid(key, Strings.Len("結果") + 1, Strings.InStr(key, ".") - Strings.Len("結果") - 1))
+                    ' Parses N from a key of the form 結果N.条件M. For example, "結果2.条件3" gives
+                    ' resultNo 2, and the next line gives row 3.
+                    resultNo = CInt(Strings.Mid(key, Strings.Len("結果") + 1, Strings.InStr(key, ".") - Strings.Len("結果") - 1))
                     Dim row As Integer = CInt(Strings.Right(key, Strings.Len(key) - (Strings.InStr(key, "条件") + Strings.Len("条件") - 1)))
                     ' RowSel_AddCond attaches to the active row, and RowSel_AddResult makes each
                     ' new result active. So a 結果N line must come before its 結果N.条件M lines, and
@@ -2105,22 +2105,22 @@ setSortOrder:
                     ' The limit of 5 keeps everything after the fourth delimiter in ret(4), so the
                     ' target text may itself contain the delimiter.
                     Dim ret As String() = Strings.Split(joinStr, ifoJoinDelm, 5)
-                    result = resultRow.GetChildRows(0)
-                    detailRow = result.Item(result.Count - 1)
-                    detailRow.Item("条件結合") = ret(0)
-                    detailRow.Item("列名") = ret(1)
-                    colNameGrid = Me.rowSelGrid.Rows(count - 1).ChildBands(0).Rows(row - 1).Cells("列名")
+                    condRows = resultRow.GetChildRows(0)
+                    condRow = condRows.Item(condRows.Count - 1)
+                    condRow.Item("条件結合") = ret(0)
+                    condRow.Item("列名") = ret(1)
+                    colNameGrid = Me.rowSelGrid.Rows(resultNo - 1).ChildBands(0).Rows(row - 1).Cells("列名")
                     If Not Me.colNameSimulation(colNameGrid) Then GoTo writeData
                     ' The simulated column pick clears 対象 and sets a default 列属性 and 条件演算. The
                     ' saved values are therefore written only after it.
-                    detailRow.Item("列属性") = ret(2)
-                    detailRow.Item("条件演算") = ret(3)
-                    detailRow.Item("対象") = ret(4)
+                    condRow.Item("列属性") = ret(2)
+                    condRow.Item("条件演算") = ret(3)
+                    condRow.Item("対象") = ret(4)
 
                 ElseIf key Like "結果*" Then
-                    count = CInt(Replace(key, "結果", ""))
+                    resultNo = CInt(Replace(key, "結果", ""))
                     Dim ret As String() = Strings.Split(joinStr, ifoJoinDelm)
-                    If (count > 1) Then
+                    If (resultNo > 1) Then
                         RowSel_AddResult()
                     End If
                     resultRow = dataSource.Rows.Item(dataSource.Rows.Count - 1)
