@@ -2163,7 +2163,7 @@ writeData:
 
     Public Overrides Function makeScriptFileRData(ByVal rObjName As String, ByRef outputTable As OrderedDictionary, ByRef scriptList As ArrayList,
             ByRef gui As String, ByRef msg As String) As Boolean
-        Dim childrenRow As UltraWinDataSource.UltraDataRow
+        Dim resultRow As UltraWinDataSource.UltraDataRow
         Dim result As String
         Dim gui1 As String = ""
         Dim i As Integer
@@ -2175,8 +2175,8 @@ writeData:
             Dim strScript As String = ""
             For i = 0 To dataSource.Rows.Count - 1
                 result = ""
-                childrenRow = dataSource.Rows.Item(i)
-                Dim strPartial As String = getScriptResultRData(rObjName, childrenRow, i, outputTable, scriptList, result)
+                resultRow = dataSource.Rows.Item(i)
+                Dim strPartial As String = getScriptResultRData(rObjName, resultRow, i, outputTable, scriptList, result)
                 If strPartial Is Nothing Then
                     Return False
                 End If
@@ -2208,7 +2208,7 @@ writeData:
     Public Overrides Function makeScriptFileBD(ByRef outputTable As OrderedDictionary, ByRef scriptList As ArrayList,
             ByRef gui As String, ByRef msg As String) As Boolean
 
-        Dim childrenRow As UltraWinDataSource.UltraDataRow
+        Dim resultRow As UltraWinDataSource.UltraDataRow
         Dim result As String
         Dim gui1 As String = ""
         Dim i As Integer
@@ -2222,8 +2222,8 @@ writeData:
             gui = ""
             For i = 0 To dataSource.Rows.Count - 1
                 result = ""
-                childrenRow = dataSource.Rows.Item(i)
-                strPartial = getScriptResultBD(childrenRow, i, outputTable, scriptList, result, msg, deleteOK)
+                resultRow = dataSource.Rows.Item(i)
+                strPartial = getScriptResultBD(resultRow, i, outputTable, scriptList, result, msg, deleteOK)
                 If strPartial Is Nothing Then
                     Return False
                 End If
@@ -2257,7 +2257,7 @@ writeData:
     Public Overrides Function makeScriptFileDB(ByRef outputTable As OrderedDictionary, ByRef script As ArrayList,
             ByRef gui As String, ByRef msg As String, ByVal outputDB As Integer, ByVal outputVdt As Boolean) As Boolean
 
-        Dim childrenRow As UltraWinDataSource.UltraDataRow
+        Dim resultRow As UltraWinDataSource.UltraDataRow
         Dim result As String
         Dim gui1 As String = ""
         Dim strArray() As String = Strings.Split(ActiveDataInfo.Name, ".")
@@ -2271,8 +2271,8 @@ writeData:
             gui = ""
             For i = 0 To dataSource.Rows.Count - 1
                 result = ""
-                childrenRow = dataSource.Rows.Item(i)
-                strPartial = getScriptResultDB(childrenRow, i, outputDB, outputVdt, outputTable, script, result)
+                resultRow = dataSource.Rows.Item(i)
+                strPartial = getScriptResultDB(resultRow, i, outputDB, outputVdt, outputTable, script, result)
 
                 If strPartial Is Nothing Then
                     Return False
@@ -2304,7 +2304,7 @@ writeData:
     End Function
 
     Public Overrides Function makeScriptFileVAP(ByRef outputTable As OrderedDictionary, ByRef scriptList As ArrayList, ByRef gui As String, ByRef msg As String) As Boolean
-        Dim childrenRow As UltraWinDataSource.UltraDataRow
+        Dim resultRow As UltraWinDataSource.UltraDataRow
         Dim result As String
         Dim gui1 As String = ""
         Dim i As Integer
@@ -2316,8 +2316,8 @@ writeData:
             gui = ""
             For i = 0 To dataSource.Rows.Count - 1
                 result = ""
-                childrenRow = dataSource.Rows.Item(i)
-                Dim strPartial As String = getScriptResultVAP(childrenRow, i, outputTable, scriptList, result)
+                resultRow = dataSource.Rows.Item(i)
+                Dim strPartial As String = getScriptResultVAP(resultRow, i, outputTable, scriptList, result)
                 If strPartial Is Nothing Then
                     Return False
                 End If
