@@ -2604,7 +2604,7 @@ writeData:
         Dim myColumn As UltraWinGrid.UltraGridColumn
         Dim myElement As Infragistics.Win.UIElement
         Dim shift As Short
-        Dim key As String
+        Dim cellText As String
 
         Try
 
@@ -2634,9 +2634,9 @@ writeData:
                             Me.changeCondStr(myCell)
                         ElseIf Me.rangeData1ColName.Contains(myCell.Column.Key) Or Me.rangeData2ColName.Contains(myCell.Column.Key) Then
                             ' Clicking a range value copies it to 対象 unless it is blank or ***.
-                            key = myCell.Value.ToString().Trim()
-                            If (key <> "") And (key <> notCalc) Then
-                                myCell.Row.Cells("対象").Value = key
+                            cellText = myCell.Value.ToString().Trim()
+                            If (cellText <> "") And (cellText <> notCalc) Then
+                                myCell.Row.Cells("対象").Value = cellText
                             End If
                         End If
 
@@ -2739,7 +2739,7 @@ setLine:
     Public Sub RowSelGrid_CellChange(ByVal sender As Object, ByVal e As UltraWinGrid.CellEventArgs) Handles RowSel_UltraGrid.CellChange
 
         Dim i, stRow, endRow As Integer
-        Dim cols As UltraWinGrid.UltraGridChildBand
+        Dim detailBand As UltraWinGrid.UltraGridChildBand
         Dim onoff As Boolean
         Dim changeFlg As Boolean
 
@@ -2755,12 +2755,12 @@ setLine:
                             stRow = lastCell.Row.Index
                             endRow = currentCell.Row.Index
                         End If
-                        cols = currentCell.Row.ParentRow.ChildBands(0)
+                        detailBand = currentCell.Row.ParentRow.ChildBands(0)
                         ' Fills the rows from the lower to the higher index with the anchor's
                         ' value. The anchor then moves to the clicked cell.
                         onoff = CBool(lastCell.Value)
                         For i = stRow To endRow
-                            cols.Rows(i).Cells("選択").Value = onoff
+                            detailBand.Rows(i).Cells("選択").Value = onoff
                         Next
                         lastCell = currentCell
                         currentCell = Nothing
@@ -2770,19 +2770,19 @@ setLine:
                         changeFlg = False
                     End If
 
-                    cols = e.Cell.Row.ParentRow.ChildBands(0)
-                    For i = 0 To cols.Rows.Count - 1
+                    detailBand = e.Cell.Row.ParentRow.ChildBands(0)
+                    For i = 0 To detailBand.Rows.Count - 1
                         ' The clicked checkbox's Value still holds its state before the click, so
                         ' it counts as selected when Value is False.
                         If (i = e.Cell.Row.Index) And Not changeFlg Then
                             '実際に書き直された時は、スキップする。
-                            If cols.Rows(i).Cells("選択").Value = False Then
-                                target += (cols.Rows(i).Cells("内容").Value).ToString
+                            If detailBand.Rows(i).Cells("選択").Value = False Then
+                                target += (detailBand.Rows(i).Cells("内容").Value).ToString
                                 target += ","
                             End If
                         Else
-                            If cols.Rows(i).Cells("選択").Value = True Then
-                                target += (cols.Rows(i).Cells("内容").Value).ToString
+                            If detailBand.Rows(i).Cells("選択").Value = True Then
+                                target += (detailBand.Rows(i).Cells("内容").Value).ToString
                                 target += ","
                             End If
                         End If
@@ -2817,7 +2817,7 @@ setLine:
         Dim allData As Boolean = True
         Dim tempStr As String
         Dim maxNum As Integer
-        Dim key As String
+        Dim cellText As String
         Dim isRange1, isRange2 As Boolean
 
         Try
@@ -2830,8 +2830,8 @@ setLine:
                         isRange1 = Me.rangeData1ColName.Contains(tempStr)
                         isRange2 = Me.rangeData2ColName.Contains(tempStr)
                         If (isRange1 = False) And (isRange2 = False) Then Return
-                        key = e.Cell.Value.ToString().Trim()
-                        If key = notCalc Then
+                        cellText = e.Cell.Value.ToString().Trim()
+                        If cellText = notCalc Then
                             ' Large data asks first. isRange2 requests quartiles only when a
                             ' quartile column was double-clicked.
                             If Me.dataSheetInfo.nRow >= maxRow Then
@@ -2842,15 +2842,15 @@ setLine:
                             If allData = True Then
                                 Me.writeRangeData(e.Cell.Row, isRange2)
                             End If
-                        ElseIf key <> "" Then
-                            e.Cell.Row.Cells("対象").Value = key
+                        ElseIf cellText <> "" Then
+                            e.Cell.Row.Cells("対象").Value = cellText
                         End If
                     End If
 
                 Case "BandDetail"
-                    key = e.Cell.Value.ToString().Trim()
+                    cellText = e.Cell.Value.ToString().Trim()
                     ' Continues when the column is 件数 or パーセンテージ, or when the cell shows ***.
-                    If Not tempStr = "件数" And Not tempStr = "パーセンテージ" And Not key = notCalc Then Return
+                    If Not tempStr = "件数" And Not tempStr = "パーセンテージ" And Not cellText = notCalc Then Return
 
                     maxNum = Me.checkStrMaxText(True)
 
