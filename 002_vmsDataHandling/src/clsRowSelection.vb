@@ -866,7 +866,7 @@ Public Class clsRowSelection
 
                 ' outputDB = 2 takes the other branch: no drop step, no schema prefix, and the
                 ' name as entered.
-                If outputDB <> 2 Then
+                If outputDB <> DBOutput.outputArrowServer Then
                     ' For these databases, the name is upper-cased and the drop runs only when the
                     ' existence query returns exactly one row.
                     If dbType.IndexOf("Oracle") >= 0 Then
@@ -937,7 +937,7 @@ Public Class clsRowSelection
                     outputName = schemaName + "." + confirmName
                     createStr = outputName.Replace(".", "_")
 
-                    If outputDB <> 2 Then
+                    If outputDB <> DBOutput.outputArrowServer Then
                         If dbType.IndexOf("Oracle") >= 0 Then
                             confirmName = confirmName.ToUpper()
                             outputName = schemaName + "." + confirmName
@@ -2552,7 +2552,7 @@ writeData:
             columnType = dataSheetInfo.colTypes(columnIndex)
             ' Type 1 is a string column. Types above 1 are numeric. Zero or below, including the
             ' row-number pseudo column's -1, falls to the last branch.
-            If columnType = 1 Then
+            If columnType = dataHandling.DataSheetCommon.EnumColType.IsCharType Then
                 Me.displayStrDetailData(target, dataRow, False)
                 dataRow.Cells("列属性").Value = Me.strColType(columnType)
                 With dataRow.Cells("条件演算")
