@@ -163,7 +163,7 @@ Public Class clsRowSelection
     ''' </summary>
     Private Function checkResultName() As Boolean
         'ダブっているかを認識するために、HashTableを使って高速化を図る。
-        Dim oldName As String = ""
+        Dim errMsg As String = ""
         Dim dbName As String = ""
         Dim schName As String = ""
         Dim userName As String = ""
@@ -174,14 +174,14 @@ Public Class clsRowSelection
         Dim existHash As Hashtable
 
         Call CallGetAllDataNames()
-        Dim checkRow As TreeNode
+        Dim childNode As TreeNode
         'データ名を一旦全部リストに入れる。
         dataNames = New ArrayList
         existNames = New ArrayList
         existHash = New Hashtable()
         ' Hashtable.Add throws on a duplicate key, so child node texts must be unique.
-        For Each checkRow In modCommon.ActiveDataInfo.Node.Nodes
-            existHash.Add(checkRow.Text, checkRow.Name)
+        For Each childNode In modCommon.ActiveDataInfo.Node.Nodes
+            existHash.Add(childNode.Text, childNode.Name)
         Next
         For i = 0 To dataSource.Rows.Count - 1
             '---------------------------------------------------------------------
@@ -189,25 +189,25 @@ Public Class clsRowSelection
             Dim strResult As String = dataSource.Rows(i).Item("結果名").ToString.Trim
             Dim strNotResult As String = dataSource.Rows(i).Item("NOT結果名").ToString.Trim
             '空白と特定の予約語がないかをチェック　データ名チェック
-            If Not isGoodName(strResult, oldName) Then
+            If Not isGoodName(strResult, errMsg) Then
                 Me.rowSelGrid.Rows(i).Cells("結果名").Activate()
                 ' The message for an empty name differs between the first row and later rows.
-                If oldName = "" Then
-                    oldName = "結果名を入力してください。"
+                If errMsg = "" Then
+                    errMsg = "結果名を入力してください。"
                     If i > 0 Then
-                        oldName = "空欄の結果名があります。"
+                        errMsg = "空欄の結果名があります。"
                     End If
                 End If
-                MsgBoxExclaModal(oldName)
+                MsgBoxExclaModal(errMsg)
                 checkResultName = False
                 Exit Function
             End If
 
             ' A rejected NOT name stops the check only when isGoodName gave a message.
-            If Not isGoodName(strNotResult, oldName) Then
+            If Not isGoodName(strNotResult, errMsg) Then
                 Me.rowSelGrid.Rows(i).Cells("NOT結果名").Activate()
-                If oldName <> "" Then
-                    MsgBoxExclaModal(oldName)
+                If errMsg <> "" Then
+                    MsgBoxExclaModal(errMsg)
                     checkResultName = False
                     Exit Function
                 End If
@@ -313,9 +313,9 @@ Public Class clsRowSelection
                     Continue For
                 End If
 
-                If Not isGoodName(strNot, oldName) Then
+                If Not isGoodName(strNot, errMsg) Then
                     Me.rowSelGrid.Rows(j).Cells("NOT結果名").Activate()
-                    MsgBoxExclaModal(oldName)
+                    MsgBoxExclaModal(errMsg)
                     Return False
                 End If
 
@@ -589,9 +589,9 @@ Public Class clsRowSelection
                                     ByRef outputTable As OrderedDictionary, ByRef scriptList As ArrayList, ByRef guiScript As String) As String
 
         Dim strScriptFirst As String = ""
-        Dim conditionArray As String() = Nothing
+        Dim condDefArray As String() = Nothing
         Dim andOrArray As String() = Nothing
-        Dim opeStrArray As String() = Nothing
+        Dim guiArray As String() = Nothing
 
         Try
             strScriptFirst = "input <- " + ActiveDataInfo.RName + vbCrLf
@@ -600,30 +600,30 @@ Public Class clsRowSelection
             Dim outputName As String
             Dim childrenRow As UltraWinDataSource.UltraDataRow
             Dim childrenRows As UltraWinDataSource.UltraDataRowsCollection = dataRowParent.GetChildRows(0)
-            ReDim conditionArray(childrenRows.Count - 1)
+            ReDim condDefArray(childrenRows.Count - 1)
             ReDim andOrArray(childrenRows.Count - 1)
-            Dim colOpeStrArray(childrenRows.Count - 1) As String
-            ReDim opeStrArray(childrenRows.Count - 1)
+            Dim condArray(childrenRows.Count - 1) As String
+            ReDim guiArray(childrenRows.Count - 1)
             For i = 0 To childrenRows.Count - 1
                 childrenRow = childrenRows.Item(i)
-                If getScriptConditionRData(childrenRow, conditionArray(i), colOpeStrArray(i), andOrArray(i), opeStrArray(i)) = False Then
+                If getScriptConditionRData(childrenRow, condDefArray(i), condArray(i), andOrArray(i), guiArray(i)) = False Then
                     Return Nothing
                 End If
             Next
 
             For i = 0 To childrenRows.Count - 1
-                If conditionArray(i) <> "" Then
-                    strScriptFirst += conditionArray(i) + vbCrLf
+                If condDefArray(i) <> "" Then
+                    strScriptFirst += condDefArray(i) + vbCrLf
                 End If
             Next
 
             Dim condStr As String = ""
             For i = 0 To childrenRows.Count - 1
-                If Trim(colOpeStrArray(i)) <> "" Then
+                If Trim(condArray(i)) <> "" Then
                     If condStr = "" Then
-                        condStr = colOpeStrArray(i)
+                        condStr = condArray(i)
                     Else
-                        condStr += andOrArray(i) + colOpeStrArray(i)
+                        condStr += andOrArray(i) + condArray(i)
                     End If
                 End If
             Next
@@ -664,7 +664,7 @@ Public Class clsRowSelection
 
                 'GUI画面の表示保存のためのスクリプト
                 For i = 0 To childrenRows.Count - 1
-                    guiScript += "結果" + (idx + 1).ToString() + ".条件" + (i + 1).ToString() + "=" + opeStrArray(i) + vbCrLf
+                    guiScript += "結果" + (idx + 1).ToString() + ".条件" + (i + 1).ToString() + "=" + guiArray(i) + vbCrLf
                 Next
 
             Else
@@ -682,14 +682,13 @@ Public Class clsRowSelection
                                     ByRef guiScript As String, ByRef msg As String, ByRef deleteOK As String) As String
 
         Dim strScriptFirst As String
-        Dim strScriptTotal As String = ""
         Dim outputName As String
         Dim childrenRows As UltraWinDataSource.UltraDataRowsCollection
         Dim childrenRow As UltraWinDataSource.UltraDataRow
         Dim existLineNumber As Boolean = False
         Dim script As String = ""
         Dim postScript As String = ""
-        Dim strFinalScript As String = ""
+        Dim vdtFile As String = ""
         Dim strPreScript As String = ""
         Dim condScriptParall As String = ""
 
@@ -701,36 +700,34 @@ Public Class clsRowSelection
                 condScriptParall += "nparallel = " + NParallel.ToString + ";" + vbCrLf
             End If
 
-            Dim conditionArray(childrenRows.Count - 1) As String
+            Dim condDefArray(childrenRows.Count - 1) As String
+            Dim guiArray(childrenRows.Count - 1) As String
             Dim andOrArray(childrenRows.Count - 1) As String
-            Dim colNameArray(childrenRows.Count - 1) As String
-            Dim colOpeStrArray(childrenRows.Count - 1) As String
+            Dim condArray(childrenRows.Count - 1) As String
             For i = 0 To childrenRows.Count - 1
                 childrenRow = childrenRows.Item(i)
-                ' Because of the argument order, conditionArray receives the pattern definition
-                ' and colOpeStrArray the condition. colNameArray receives the and/or joiner, and
-                ' andOrArray the GUI text.
-                If getScriptCondition(childrenRow, conditionArray(i), colOpeStrArray(i), colNameArray(i), andOrArray(i)) = False Then
+                ' In argument order, condDefArray receives the pattern definition, condArray the
+                ' condition, andOrArray the and/or joiner and guiArray the GUI text.
+                If getScriptCondition(childrenRow, condDefArray(i), condArray(i), andOrArray(i), guiArray(i)) = False Then
                     Return Nothing
                 End If
             Next
 
             For i = 0 To childrenRows.Count - 1
-                If conditionArray(i) <> "" Then
-                    script += conditionArray(i) + vbCrLf
+                If condDefArray(i) <> "" Then
+                    script += condDefArray(i) + vbCrLf
                 End If
             Next
 
             Dim condStr As String = ""
             For i = 0 To childrenRows.Count - 1
-                If Trim(colOpeStrArray(i)) <> "" Then
+                If Trim(condArray(i)) <> "" Then
                     If condStr = "" Then
-                        condStr = colOpeStrArray(i)
+                        condStr = condArray(i)
                     Else
-                        ' Joiners come from colNameArray; see the argument order above. No
-                        ' parentheses are added, so mixed and/or follows the script's own
+                        ' No parentheses are added, so mixed and/or follows the script's own
                         ' precedence.
-                        condStr += colNameArray(i) + colOpeStrArray(i)
+                        condStr += andOrArray(i) + condArray(i)
                     End If
                 End If
             Next
@@ -753,9 +750,9 @@ Public Class clsRowSelection
                 strScriptFirst += "   result = sel ( " + condStr + ", table );" + vbCrLf
                 postScript = "outputFolder1 = " + modCommon.quote(modCommon.BigDataProperty.OutputFolder + "\" + outputName) + "; //" + vbCrLf
                 getEndCondScriptBD(outputName, postScript, strScriptFirst)
-                strFinalScript = m_vmsObj.getOneTempFile & ".vdt"
-                strScriptFirst += "if(not is.null( " + outputName + " )){ dump_to_file(" + outputName + ", " + quote(strFinalScript) + "); } //" + vbCrLf
-                outputTable.Add(outputName, strFinalScript)
+                vdtFile = m_vmsObj.getOneTempFile & ".vdt"
+                strScriptFirst += "if(not is.null( " + outputName + " )){ dump_to_file(" + outputName + ", " + quote(vdtFile) + "); } //" + vbCrLf
+                outputTable.Add(outputName, vdtFile)
                 getScriptResultBD = outputName
                 scriptList.Add(condScriptParall + strScriptFirst)
 
@@ -771,17 +768,17 @@ Public Class clsRowSelection
                     strScriptFirst += "   result = sel ( not ( " + condStr + " ), table );" + vbCrLf
                     postScript = "outputFolder1 = " + modCommon.quote(modCommon.BigDataProperty.OutputFolder + "\" + outputName) + "; //" + vbCrLf
                     getEndCondScriptBD(outputName, postScript, strScriptFirst)
-                    strFinalScript = m_vmsObj.getOneTempFile & ".vdt"
-                    strScriptFirst += "if(not is.null( " + outputName + " )){ dump_to_file(" + outputName + ", " + quote(strFinalScript) + "); } //" + vbCrLf
-                    outputTable.Add(outputName, strFinalScript)
+                    vdtFile = m_vmsObj.getOneTempFile & ".vdt"
+                    strScriptFirst += "if(not is.null( " + outputName + " )){ dump_to_file(" + outputName + ", " + quote(vdtFile) + "); } //" + vbCrLf
+                    outputTable.Add(outputName, vdtFile)
                     getScriptResultBD = getScriptResultBD + "," + outputName
                     scriptList.Add(condScriptParall + strScriptFirst)
                 End If
 
                 For i = 0 To childrenRows.Count - 1
-                    ' andOrArray holds the GUI text of each condition here, which is what gets
-                    ' saved as 結果N.条件M.
-                    guiScript += "結果" + (idx + 1).ToString() + ".条件" + (i + 1).ToString() + "=" + andOrArray(i) + vbCrLf
+                    ' guiArray holds the GUI text of each condition, which is what gets saved as
+                    ' 結果N.条件M.
+                    guiScript += "結果" + (idx + 1).ToString() + ".条件" + (i + 1).ToString() + "=" + guiArray(i) + vbCrLf
                 Next
             Else
                 Return Nothing
@@ -826,22 +823,22 @@ Public Class clsRowSelection
                 origConfirmName = getResultName(origConfirmName)
             End If
             Dim createStr As String
-            Dim conditionArray(childrenRows.Count - 1) As String
+            Dim condDefArray(childrenRows.Count - 1) As String
+            Dim guiArray(childrenRows.Count - 1) As String
             Dim andOrArray(childrenRows.Count - 1) As String
-            Dim colNameArray(childrenRows.Count - 1) As String
-            Dim colOpeStrArray(childrenRows.Count - 1) As String
+            Dim condArray(childrenRows.Count - 1) As String
             For i = 0 To childrenRows.Count - 1
                 childrenRow = childrenRows.Item(i)
-                If getScriptConditionDB(childrenRow, conditionArray(i), colOpeStrArray(i), colNameArray(i), andOrArray(i)) = False Then
+                If getScriptConditionDB(childrenRow, condDefArray(i), condArray(i), andOrArray(i), guiArray(i)) = False Then
                     Return Nothing
                 End If
                 ' Access cannot use row-number conditions at all. MySQL rejects them only when
                 ' outputDB is 1.
-                If (dbType.IndexOf("Access") >= 0) And (colOpeStrArray(i).IndexOf("rownum") >= 0) Then
+                If (dbType.IndexOf("Access") >= 0) And (condArray(i).IndexOf("rownum") >= 0) Then
                     modCommon.MsgBoxExclaModal("Access では、行番号を条件に作成することができません。")
                     Return Nothing
                 End If
-                If (dbType.IndexOf("MySQL") >= 0) And (colOpeStrArray(i).IndexOf("rownum") >= 0) And (outputDB = 1) Then
+                If (dbType.IndexOf("MySQL") >= 0) And (condArray(i).IndexOf("rownum") >= 0) And (outputDB = 1) Then
                     modCommon.MsgBoxExclaModal("MySQL では、行番号を条件に View を作成することができません。")
                     Return Nothing
                 End If
@@ -849,11 +846,11 @@ Public Class clsRowSelection
 
             Dim condStr As String = ""
             For i = 0 To childrenRows.Count - 1
-                If Trim(colOpeStrArray(i)) <> "" Then
+                If Trim(condArray(i)) <> "" Then
                     If condStr = "" Then
-                        condStr = colOpeStrArray(i)
+                        condStr = condArray(i)
                     Else
-                        condStr += colNameArray(i) + colOpeStrArray(i)
+                        condStr += andOrArray(i) + condArray(i)
                     End If
                 End If
             Next
@@ -869,7 +866,7 @@ Public Class clsRowSelection
 
                 ' outputDB = 2 takes the other branch: no drop step, no schema prefix, and the
                 ' name as entered.
-                If outputDB <> 2 Then
+                If outputDB <> DBOutput.outputArrowServer Then
                     ' For these databases, the name is upper-cased and the drop runs only when the
                     ' existence query returns exactly one row.
                     If dbType.IndexOf("Oracle") >= 0 Then
@@ -919,13 +916,13 @@ Public Class clsRowSelection
                     End If
                     strScriptFirst = m_dbScript.getSelectTableScript(confirmName, script) + vbCrLf
                 End If
-                Dim strEndScript As String
+                Dim vdtFile As String
                 If outputVdt = True Then
-                    strEndScript = m_vmsObj.getOneTempFile & ".vdt"
+                    vdtFile = m_vmsObj.getOneTempFile & ".vdt"
                     ' With binary output, the created object is also dumped to a temporary .vdt
                     ' file. That path, not "DB", is then recorded in outputTable.
-                    strScriptFirst += "if(not is.null(" + createStr + ")){dump_to_file(" + createStr + ", " + quote(strEndScript) + ");} //" + vbCrLf
-                    outputTable.Add(outputName, strEndScript)
+                    strScriptFirst += "if(not is.null(" + createStr + ")){dump_to_file(" + createStr + ", " + quote(vdtFile) + ");} //" + vbCrLf
+                    outputTable.Add(outputName, vdtFile)
                 Else
                     outputTable.Add(outputName, "DB")
                 End If
@@ -940,7 +937,7 @@ Public Class clsRowSelection
                     outputName = schemaName + "." + confirmName
                     createStr = outputName.Replace(".", "_")
 
-                    If outputDB <> 2 Then
+                    If outputDB <> DBOutput.outputArrowServer Then
                         If dbType.IndexOf("Oracle") >= 0 Then
                             confirmName = confirmName.ToUpper()
                             outputName = schemaName + "." + confirmName
@@ -986,10 +983,10 @@ Public Class clsRowSelection
                     End If
 
                     If outputVdt = True Then
-                        Dim strEndScript1 As String
-                        strEndScript1 = m_vmsObj.getOneTempFile & ".vdt"
-                        strScriptFirst += "if(not is.null(" + createStr + ")){dump_to_file(" + createStr + ", " + quote(strEndScript1) + ");} //" + vbCrLf
-                        outputTable.Add(outputName, strEndScript1)
+                        Dim notVdtFile As String
+                        notVdtFile = m_vmsObj.getOneTempFile & ".vdt"
+                        strScriptFirst += "if(not is.null(" + createStr + ")){dump_to_file(" + createStr + ", " + quote(notVdtFile) + ");} //" + vbCrLf
+                        outputTable.Add(outputName, notVdtFile)
                     Else
                         outputTable.Add(outputName, "DB")
                     End If
@@ -1001,7 +998,7 @@ Public Class clsRowSelection
 
 
                 For i = 0 To childrenRows.Count - 1
-                    guiScript += "結果" + (idx + 1).ToString() + ".条件" + (i + 1).ToString() + "=" + andOrArray(i) + vbCrLf
+                    guiScript += "結果" + (idx + 1).ToString() + ".条件" + (i + 1).ToString() + "=" + guiArray(i) + vbCrLf
                 Next
             Else
                 Return Nothing
@@ -1024,34 +1021,33 @@ Public Class clsRowSelection
             childrenRows = dataRowParent.GetChildRows(0)
             strScriptFirst = "table = read_file(" + modCommon.quote(ActiveDataInfo.DataPath) + ");" + vbCrLf
 
-            Dim conditionArray(childrenRows.Count - 1) As String
+            Dim condDefArray(childrenRows.Count - 1) As String
+            Dim guiArray(childrenRows.Count - 1) As String
             Dim andOrArray(childrenRows.Count - 1) As String
-            Dim colNameArray(childrenRows.Count - 1) As String
-            Dim colOpeStrArray(childrenRows.Count - 1) As String
+            Dim condArray(childrenRows.Count - 1) As String
             For i = 0 To childrenRows.Count - 1
                 childrenRow = childrenRows.Item(i)
-                ' Same argument order as in getScriptResultBD: colNameArray gets the joiner and
-                ' andOrArray the GUI text.
-                If getScriptCondition(childrenRow, conditionArray(i), colOpeStrArray(i), colNameArray(i), andOrArray(i)) = False Then
+                ' As in getScriptResultBD, andOrArray gets the joiner and guiArray the GUI text.
+                If getScriptCondition(childrenRow, condDefArray(i), condArray(i), andOrArray(i), guiArray(i)) = False Then
                     Return Nothing
                 End If
             Next
 
             For i = 0 To childrenRows.Count - 1
-                If conditionArray(i) <> "" Then
-                    strScriptFirst += conditionArray(i) + vbCrLf
+                If condDefArray(i) <> "" Then
+                    strScriptFirst += condDefArray(i) + vbCrLf
                 End If
             Next
 
             Dim condStr As String = ""
             For i = 0 To childrenRows.Count - 1
-                If Trim(colOpeStrArray(i)) <> "" Then
+                If Trim(condArray(i)) <> "" Then
                     If condStr = "" Then
-                        condStr = colOpeStrArray(i)
+                        condStr = condArray(i)
                     Else
                         ' For example, x > 3 followed by a または row with y <= 5 gives: table( "x" )
                         ' > 3 or table( "y" ) <= 5
-                        condStr += colNameArray(i) + colOpeStrArray(i)
+                        condStr += andOrArray(i) + condArray(i)
                     End If
                 End If
             Next
@@ -1066,9 +1062,9 @@ Public Class clsRowSelection
                 outputName = dataRowParent.Item("結果名").ToString.Trim
                 Dim script As String = outputName + " = sel ( " + condStr + ", table );" + vbCrLf
 
-                Dim strEndScript As String = m_vmsObj.getOneTempFile & ".vdt"
-                script += "if(not is.null(" + outputName + ")){dump_to_file(" + outputName + ", " + quote(strEndScript) + ");} //" + vbCrLf
-                outputTable.Add(outputName, strEndScript)
+                Dim vdtFile As String = m_vmsObj.getOneTempFile & ".vdt"
+                script += "if(not is.null(" + outputName + ")){dump_to_file(" + outputName + ", " + quote(vdtFile) + ");} //" + vbCrLf
+                outputTable.Add(outputName, vdtFile)
                 getScriptResultVAP = outputName
                 scriptList.Add(strScriptFirst + script)
                 'Negativeなデータ名
@@ -1077,15 +1073,15 @@ Public Class clsRowSelection
                     ' Negates the whole combined condition, with the same pattern definitions and
                     ' rIndex as the positive entry.
                     script = outputName + " = sel ( not ( " + condStr + " ), table );" + vbCrLf
-                    strEndScript = m_vmsObj.getOneTempFile & ".vdt"
-                    script += "if(not is.null(" + outputName + ")){dump_to_file(" + outputName + ", " + quote(strEndScript) + ");} //" + vbCrLf
-                    outputTable.Add(outputName, strEndScript)
+                    vdtFile = m_vmsObj.getOneTempFile & ".vdt"
+                    script += "if(not is.null(" + outputName + ")){dump_to_file(" + outputName + ", " + quote(vdtFile) + ");} //" + vbCrLf
+                    outputTable.Add(outputName, vdtFile)
                     getScriptResultVAP = getScriptResultVAP + "," + outputName
                     scriptList.Add(strScriptFirst + script)
                 End If
 
                 For i = 0 To childrenRows.Count - 1
-                    guiScript += "結果" + (idx + 1).ToString() + ".条件" + (i + 1).ToString() + "=" + andOrArray(i) + vbCrLf
+                    guiScript += "結果" + (idx + 1).ToString() + ".条件" + (i + 1).ToString() + "=" + guiArray(i) + vbCrLf
                 Next
 
             Else
@@ -1161,7 +1157,6 @@ Public Class clsRowSelection
     End Function
 
     Private Sub saveDataInfo(ByVal colName As String, ByVal display As Integer, ByVal strData As ArrayList, ByRef info As ArrayList)
-        Dim exist As Boolean = False
         Dim i As Integer
         Dim target As New TempInfoColumn()
 
@@ -1665,7 +1660,7 @@ readStrData:
 
                     End Select
                     If rltStr.Count < maxCount Then
-                        maxCount = CInt(rltStr.Count())
+                        maxCount = rltStr.Count()
                     End If
                     '-----------------------------------------------------------------------
                     'カウントの合計を計算
@@ -1806,7 +1801,7 @@ setSortOrder:
 
                 End Select
                 If (rltStr.Count < maxCount) Then
-                    maxCount = CInt(rltStr.Count())
+                    maxCount = rltStr.Count()
                 End If
 
                 childrenRows = dataSource.Rows(row.ParentRow.Index).GetChildRows(0)(row.Index).GetChildRows(0)
@@ -1842,9 +1837,7 @@ setSortOrder:
     Private Sub displayDataDetailData(ByVal colName As String, ByVal row As UltraWinGrid.UltraGridRow)
 
         Dim display As Integer
-        Dim i As Integer
 
-        i = 0
         Dim rltArray As ArrayList = New ArrayList
         If Me.setDetailColumn(colName, Me.rangeDataInfo, display, rltArray) = True Then
             writeRangeCell(row, display, rltArray)
@@ -2069,14 +2062,14 @@ setSortOrder:
     'パラメータのセット
     'ここでは、指定された処理が行われたかを返します。
     Public Overrides Function setParameter(param As String) As Boolean
-        Dim result As UltraWinDataSource.UltraDataRowsCollection = Nothing
+        Dim condRows As UltraWinDataSource.UltraDataRowsCollection = Nothing
         Dim resultRow As UltraWinDataSource.UltraDataRow = Nothing
-        Dim detailRow As UltraWinDataSource.UltraDataRow
+        Dim condRow As UltraWinDataSource.UltraDataRow
         Dim line As String
         Dim key As String
         Dim joinStr As String
         Dim colNameGrid As UltraWinGrid.UltraGridCell
-        Dim count As Integer
+        Dim resultNo As Integer
 
         setParameter = False
 
@@ -2088,7 +2081,7 @@ setSortOrder:
             ' also ends the read.
             Do
                 'テキストファイルの読み込み 
-                line = CType(sr.ReadLine(), String)
+                line = sr.ReadLine()
                 '読み込むものがなければ終了
                 If (line = Nothing) Then Exit Do
 
@@ -2099,9 +2092,9 @@ setSortOrder:
                 ' This pattern must be tested before the plain "結果*" branch below, because "結果*"
                 ' also matches every condition key.
                 If key Like "結果*.条件*" Then
-                    ' Parses N from a key of the form 結果N.条件M. For example, "結果2.条件3" gives count
-                    ' 2, and the next line gives row 3.
-                    count = CInt(Strings.Mid(key, Strings.Len("結果") + 1, Strings.InStr(key, ".") - Strings.Len("結果") - 1))
+                    ' Parses N from a key of the form 結果N.条件M. For example, "結果2.条件3" gives
+                    ' resultNo 2, and the next line gives row 3.
+                    resultNo = CInt(Strings.Mid(key, Strings.Len("結果") + 1, Strings.InStr(key, ".") - Strings.Len("結果") - 1))
                     Dim row As Integer = CInt(Strings.Right(key, Strings.Len(key) - (Strings.InStr(key, "条件") + Strings.Len("条件") - 1)))
                     ' RowSel_AddCond attaches to the active row, and RowSel_AddResult makes each
                     ' new result active. So a 結果N line must come before its 結果N.条件M lines, and
@@ -2112,22 +2105,22 @@ setSortOrder:
                     ' The limit of 5 keeps everything after the fourth delimiter in ret(4), so the
                     ' target text may itself contain the delimiter.
                     Dim ret As String() = Strings.Split(joinStr, ifoJoinDelm, 5)
-                    result = resultRow.GetChildRows(0)
-                    detailRow = result.Item(result.Count - 1)
-                    detailRow.Item("条件結合") = ret(0)
-                    detailRow.Item("列名") = ret(1)
-                    colNameGrid = Me.rowSelGrid.Rows(count - 1).ChildBands(0).Rows(row - 1).Cells("列名")
+                    condRows = resultRow.GetChildRows(0)
+                    condRow = condRows.Item(condRows.Count - 1)
+                    condRow.Item("条件結合") = ret(0)
+                    condRow.Item("列名") = ret(1)
+                    colNameGrid = Me.rowSelGrid.Rows(resultNo - 1).ChildBands(0).Rows(row - 1).Cells("列名")
                     If Not Me.colNameSimulation(colNameGrid) Then GoTo writeData
                     ' The simulated column pick clears 対象 and sets a default 列属性 and 条件演算. The
                     ' saved values are therefore written only after it.
-                    detailRow.Item("列属性") = ret(2)
-                    detailRow.Item("条件演算") = ret(3)
-                    detailRow.Item("対象") = ret(4)
+                    condRow.Item("列属性") = ret(2)
+                    condRow.Item("条件演算") = ret(3)
+                    condRow.Item("対象") = ret(4)
 
                 ElseIf key Like "結果*" Then
-                    count = CInt(Replace(key, "結果", ""))
+                    resultNo = CInt(Replace(key, "結果", ""))
                     Dim ret As String() = Strings.Split(joinStr, ifoJoinDelm)
-                    If (count > 1) Then
+                    If (resultNo > 1) Then
                         RowSel_AddResult()
                     End If
                     resultRow = dataSource.Rows.Item(dataSource.Rows.Count - 1)
@@ -2170,7 +2163,7 @@ writeData:
 
     Public Overrides Function makeScriptFileRData(ByVal rObjName As String, ByRef outputTable As OrderedDictionary, ByRef scriptList As ArrayList,
             ByRef gui As String, ByRef msg As String) As Boolean
-        Dim childrenRow As UltraWinDataSource.UltraDataRow
+        Dim resultRow As UltraWinDataSource.UltraDataRow
         Dim result As String
         Dim gui1 As String = ""
         Dim i As Integer
@@ -2182,8 +2175,8 @@ writeData:
             Dim strScript As String = ""
             For i = 0 To dataSource.Rows.Count - 1
                 result = ""
-                childrenRow = dataSource.Rows.Item(i)
-                Dim strPartial As String = getScriptResultRData(rObjName, childrenRow, i, outputTable, scriptList, result)
+                resultRow = dataSource.Rows.Item(i)
+                Dim strPartial As String = getScriptResultRData(rObjName, resultRow, i, outputTable, scriptList, result)
                 If strPartial Is Nothing Then
                     Return False
                 End If
@@ -2215,7 +2208,7 @@ writeData:
     Public Overrides Function makeScriptFileBD(ByRef outputTable As OrderedDictionary, ByRef scriptList As ArrayList,
             ByRef gui As String, ByRef msg As String) As Boolean
 
-        Dim childrenRow As UltraWinDataSource.UltraDataRow
+        Dim resultRow As UltraWinDataSource.UltraDataRow
         Dim result As String
         Dim gui1 As String = ""
         Dim i As Integer
@@ -2229,8 +2222,8 @@ writeData:
             gui = ""
             For i = 0 To dataSource.Rows.Count - 1
                 result = ""
-                childrenRow = dataSource.Rows.Item(i)
-                strPartial = getScriptResultBD(childrenRow, i, outputTable, scriptList, result, msg, deleteOK)
+                resultRow = dataSource.Rows.Item(i)
+                strPartial = getScriptResultBD(resultRow, i, outputTable, scriptList, result, msg, deleteOK)
                 If strPartial Is Nothing Then
                     Return False
                 End If
@@ -2264,7 +2257,7 @@ writeData:
     Public Overrides Function makeScriptFileDB(ByRef outputTable As OrderedDictionary, ByRef script As ArrayList,
             ByRef gui As String, ByRef msg As String, ByVal outputDB As Integer, ByVal outputVdt As Boolean) As Boolean
 
-        Dim childrenRow As UltraWinDataSource.UltraDataRow
+        Dim resultRow As UltraWinDataSource.UltraDataRow
         Dim result As String
         Dim gui1 As String = ""
         Dim strArray() As String = Strings.Split(ActiveDataInfo.Name, ".")
@@ -2278,8 +2271,8 @@ writeData:
             gui = ""
             For i = 0 To dataSource.Rows.Count - 1
                 result = ""
-                childrenRow = dataSource.Rows.Item(i)
-                strPartial = getScriptResultDB(childrenRow, i, outputDB, outputVdt, outputTable, script, result)
+                resultRow = dataSource.Rows.Item(i)
+                strPartial = getScriptResultDB(resultRow, i, outputDB, outputVdt, outputTable, script, result)
 
                 If strPartial Is Nothing Then
                     Return False
@@ -2311,7 +2304,7 @@ writeData:
     End Function
 
     Public Overrides Function makeScriptFileVAP(ByRef outputTable As OrderedDictionary, ByRef scriptList As ArrayList, ByRef gui As String, ByRef msg As String) As Boolean
-        Dim childrenRow As UltraWinDataSource.UltraDataRow
+        Dim resultRow As UltraWinDataSource.UltraDataRow
         Dim result As String
         Dim gui1 As String = ""
         Dim i As Integer
@@ -2323,8 +2316,8 @@ writeData:
             gui = ""
             For i = 0 To dataSource.Rows.Count - 1
                 result = ""
-                childrenRow = dataSource.Rows.Item(i)
-                Dim strPartial As String = getScriptResultVAP(childrenRow, i, outputTable, scriptList, result)
+                resultRow = dataSource.Rows.Item(i)
+                Dim strPartial As String = getScriptResultVAP(resultRow, i, outputTable, scriptList, result)
                 If strPartial Is Nothing Then
                     Return False
                 End If
@@ -2460,7 +2453,7 @@ writeData:
     Private Sub menuItemReload_Click(ByVal sender As Object, ByVal e As EventArgs)
 
         Dim tempStr As String = contextMenuRow.Cells("列名").Text
-        Dim maxNum As Integer = CInt(Me.checkStrMaxText(True))
+        Dim maxNum As Integer = Me.checkStrMaxText(True)
 
         ' The prompt appears only when the column is not cached and the maximum display count is
         ' at least maxRow.
@@ -2505,7 +2498,7 @@ writeData:
         Dim willRead As Boolean = False
 
         tempStr = contextMenuRow.Cells("列名").Text
-        maxNum = CInt(Me.checkStrMaxText(True))
+        maxNum = Me.checkStrMaxText(True)
         Try
             For i = 0 To contextMenuRow.ChildBands(0).Rows.Count - 1
                 If contextMenuRow.ChildBands(0).Rows(i).Cells("件数").Value Is DBNull.Value Then
@@ -2533,8 +2526,8 @@ writeData:
     Public Function RowSelGrid_AfterCellListCloseUp(ByVal sender As Object, ByVal e As UltraWinGrid.CellEventArgs) Handles RowSel_UltraGrid.AfterCellListCloseUp
 
         Dim target As String
-        Dim count As Integer = -1
-        Dim clumnIndex As Integer
+        Dim display As Integer = -1
+        Dim columnIndex As Integer
         Dim columnType As Integer
         Dim childrenRows As UltraWinDataSource.UltraDataRowsCollection
         Dim dataRow As UltraWinGrid.UltraGridRow
@@ -2550,16 +2543,16 @@ writeData:
             ' defValue False returns -1 instead of the default.
             If Me.checkStrMaxText(False) < 0 Then Return False
             dataRow.Cells("対象").Value = ""
-            count = -1
-            writeRangeCell(dataRow, count)
+            display = -1
+            writeRangeCell(dataRow, display)
             target = e.Cell.Text.Trim()
-            clumnIndex = Me.colNameIndex(target)
+            columnIndex = Me.colNameIndex(target)
             ' An unknown column gives index -1, and indexing colTypes with it throws, which ends
             ' in the catch and returns False.
-            columnType = dataSheetInfo.colTypes(clumnIndex)
+            columnType = dataSheetInfo.colTypes(columnIndex)
             ' Type 1 is a string column. Types above 1 are numeric. Zero or below, including the
             ' row-number pseudo column's -1, falls to the last branch.
-            If columnType = 1 Then
+            If columnType = dataHandling.DataSheetCommon.EnumColType.IsCharType Then
                 Me.displayStrDetailData(target, dataRow, False)
                 dataRow.Cells("列属性").Value = Me.strColType(columnType)
                 With dataRow.Cells("条件演算")
@@ -2611,7 +2604,7 @@ writeData:
         Dim myColumn As UltraWinGrid.UltraGridColumn
         Dim myElement As Infragistics.Win.UIElement
         Dim shift As Short
-        Dim key As String
+        Dim cellText As String
 
         Try
 
@@ -2641,9 +2634,9 @@ writeData:
                             Me.changeCondStr(myCell)
                         ElseIf Me.rangeData1ColName.Contains(myCell.Column.Key) Or Me.rangeData2ColName.Contains(myCell.Column.Key) Then
                             ' Clicking a range value copies it to 対象 unless it is blank or ***.
-                            key = myCell.Value.ToString().Trim()
-                            If (key <> "") And (key <> notCalc) Then
-                                myCell.Row.Cells("対象").Value = key
+                            cellText = myCell.Value.ToString().Trim()
+                            If (cellText <> "") And (cellText <> notCalc) Then
+                                myCell.Row.Cells("対象").Value = cellText
                             End If
                         End If
 
@@ -2656,7 +2649,7 @@ writeData:
                             ' Keys.Shift is &H10000, Control &H20000 and Alt &H40000. A quotient
                             ' of 1 therefore means Shift alone; Shift with Control gives 3 and is
                             ' not a range click.
-                            shift = CType((System.Windows.Forms.Control.ModifierKeys \ &H10000), Int16)
+                            shift = CType(System.Windows.Forms.Control.ModifierKeys \ &H10000, Int16)
                             If shift <> 1 Then
                                 Me.lastCell = myCell
                                 GoTo setLine
@@ -2715,7 +2708,7 @@ setLine:
             Exit Sub
         End If
         Dim tempStr As String = e.Row.Cells("列名").Text
-        Dim maxNum As Integer = CInt(Me.checkStrMaxText(True))
+        Dim maxNum As Integer = Me.checkStrMaxText(True)
         ' Answering No cancels the expansion as well as the load.
         If (Me.existDetailColumn(tempStr, strDataInfo, maxNum) = False) AndAlso maxRow <= maxNum Then
             If modCommon.MsgBoxQueModal("データ情報取得に時間がかかる場合があります。続けますか？", False) = MsgBoxResult.No Then
@@ -2746,7 +2739,7 @@ setLine:
     Public Sub RowSelGrid_CellChange(ByVal sender As Object, ByVal e As UltraWinGrid.CellEventArgs) Handles RowSel_UltraGrid.CellChange
 
         Dim i, stRow, endRow As Integer
-        Dim cols As UltraWinGrid.UltraGridChildBand
+        Dim detailBand As UltraWinGrid.UltraGridChildBand
         Dim onoff As Boolean
         Dim changeFlg As Boolean
 
@@ -2756,18 +2749,18 @@ setLine:
                     Dim target As String = ""
                     If (Not lastCell Is Nothing) And (Not currentCell Is Nothing) Then
                         If lastCell.Row.Index > currentCell.Row.Index Then
-                            stRow = CInt(currentCell.Row.Index)
-                            endRow = CInt(lastCell.Row.Index)
+                            stRow = currentCell.Row.Index
+                            endRow = lastCell.Row.Index
                         Else
-                            stRow = CInt(lastCell.Row.Index)
-                            endRow = CInt(currentCell.Row.Index)
+                            stRow = lastCell.Row.Index
+                            endRow = currentCell.Row.Index
                         End If
-                        cols = currentCell.Row.ParentRow.ChildBands(0)
+                        detailBand = currentCell.Row.ParentRow.ChildBands(0)
                         ' Fills the rows from the lower to the higher index with the anchor's
                         ' value. The anchor then moves to the clicked cell.
                         onoff = CBool(lastCell.Value)
                         For i = stRow To endRow
-                            cols.Rows(i).Cells("選択").Value = onoff
+                            detailBand.Rows(i).Cells("選択").Value = onoff
                         Next
                         lastCell = currentCell
                         currentCell = Nothing
@@ -2777,19 +2770,19 @@ setLine:
                         changeFlg = False
                     End If
 
-                    cols = e.Cell.Row.ParentRow.ChildBands(0)
-                    For i = 0 To cols.Rows.Count - 1
+                    detailBand = e.Cell.Row.ParentRow.ChildBands(0)
+                    For i = 0 To detailBand.Rows.Count - 1
                         ' The clicked checkbox's Value still holds its state before the click, so
                         ' it counts as selected when Value is False.
                         If (i = e.Cell.Row.Index) And Not changeFlg Then
                             '実際に書き直された時は、スキップする。
-                            If cols.Rows(i).Cells("選択").Value = False Then
-                                target += (cols.Rows(i).Cells("内容").Value).ToString
+                            If detailBand.Rows(i).Cells("選択").Value = False Then
+                                target += (detailBand.Rows(i).Cells("内容").Value).ToString
                                 target += ","
                             End If
                         Else
-                            If cols.Rows(i).Cells("選択").Value = True Then
-                                target += (cols.Rows(i).Cells("内容").Value).ToString
+                            If detailBand.Rows(i).Cells("選択").Value = True Then
+                                target += (detailBand.Rows(i).Cells("内容").Value).ToString
                                 target += ","
                             End If
                         End If
@@ -2824,8 +2817,8 @@ setLine:
         Dim allData As Boolean = True
         Dim tempStr As String
         Dim maxNum As Integer
-        Dim key As String
-        Dim isRnage1, isRange2 As Boolean
+        Dim cellText As String
+        Dim isRange1, isRange2 As Boolean
 
         Try
             tempStr = e.Cell.Column.Key
@@ -2834,11 +2827,11 @@ setLine:
                     If (tempStr = "条件結合") Then
                         changeCondStr(e.Cell)
                     Else
-                        isRnage1 = Me.rangeData1ColName.Contains(tempStr)
+                        isRange1 = Me.rangeData1ColName.Contains(tempStr)
                         isRange2 = Me.rangeData2ColName.Contains(tempStr)
-                        If (isRnage1 = False) And (isRange2 = False) Then Return
-                        key = e.Cell.Value.ToString().Trim()
-                        If key = notCalc Then
+                        If (isRange1 = False) And (isRange2 = False) Then Return
+                        cellText = e.Cell.Value.ToString().Trim()
+                        If cellText = notCalc Then
                             ' Large data asks first. isRange2 requests quartiles only when a
                             ' quartile column was double-clicked.
                             If Me.dataSheetInfo.nRow >= maxRow Then
@@ -2849,17 +2842,17 @@ setLine:
                             If allData = True Then
                                 Me.writeRangeData(e.Cell.Row, isRange2)
                             End If
-                        ElseIf key <> "" Then
-                            e.Cell.Row.Cells("対象").Value = key
+                        ElseIf cellText <> "" Then
+                            e.Cell.Row.Cells("対象").Value = cellText
                         End If
                     End If
 
                 Case "BandDetail"
-                    key = e.Cell.Value.ToString().Trim()
+                    cellText = e.Cell.Value.ToString().Trim()
                     ' Continues when the column is 件数 or パーセンテージ, or when the cell shows ***.
-                    If Not tempStr = "件数" And Not tempStr = "パーセンテージ" And Not key = notCalc Then Return
+                    If Not tempStr = "件数" And Not tempStr = "パーセンテージ" And Not cellText = notCalc Then Return
 
-                    maxNum = CInt(Me.checkStrMaxText(True))
+                    maxNum = Me.checkStrMaxText(True)
 
                     If Me.dataSheetInfo.nRow >= maxRow Then
                         If modCommon.MsgBoxQueModal("このデータの詳細表示は、行数が多いため、時間がかかる恐れがあります。続けますか？", False) = MsgBoxResult.No Then
