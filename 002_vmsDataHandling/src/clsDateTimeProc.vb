@@ -582,7 +582,6 @@ Public Class clsDateTimeProc : Inherits clsBase
         Dim inCol As String
         Dim joinFunc As String
         Dim tgtCol As String
-        Dim joinFunc2 As String
 
         Dim timeColOrDate As String
         Dim periodColOrDate As String
@@ -697,12 +696,11 @@ Public Class clsDateTimeProc : Inherits clsBase
         Next
         joinFunc = joinFunc & "}"
 
-        joinFunc2 = joinFunc
         gui = gui & vbCrLf
 
         If PeriodCalcCheckBox.Checked = True Then
             tmpScript = "periodAns = date_proc_period(" & inCol & "," & tgtCol & "," & _
-                joinFunc2 & ");" & vbCrLf
+                joinFunc & ");" & vbCrLf
             script = script & tmpScript
         End If
 
@@ -731,12 +729,11 @@ Public Class clsDateTimeProc : Inherits clsBase
         Next
         joinFunc = joinFunc & "}"
 
-        joinFunc2 = joinFunc
         gui = gui & vbCrLf
 
         If OffsetCheckBox.Checked = True Then
             ' Offsets use the first target's value and format as the base date.
-            offsetScript = "offsetAns = date_proc_offset(" & timeColOrDate & "," & ttgtCol & "," & tinCol & "," & joinFunc2 & ");" & vbCrLf
+            offsetScript = "offsetAns = date_proc_offset(" & timeColOrDate & "," & ttgtCol & "," & tinCol & "," & joinFunc & ");" & vbCrLf
             script = script & offsetScript
         End If
 
