@@ -364,11 +364,11 @@ Public Class clsDateTimeProc : Inherits clsBase
         Dim inCol As String
         Dim joinFunc As String
 
-        Dim tmpScript As String
+        Dim periodScript As String
         Dim offsetScript As String
 
         Dim cformat As String
-        Dim item As String
+        Dim baseScript As String
         Dim wformat() As String
         Dim wform As String
 
@@ -400,7 +400,7 @@ Public Class clsDateTimeProc : Inherits clsBase
 
         gui = gui & "," & TgtColCombobox.Text & "," & cformat & "," & TgtDateTimePicker.Text & vbCrLf
 
-        item = ""
+        baseScript = ""
         gui = gui & "分解出力=" & Convert.ToInt32(SepItemCheckBox.Checked) & vbCrLf
 
         tjoinFunc = ""
@@ -423,7 +423,7 @@ Public Class clsDateTimeProc : Inherits clsBase
 
         ' The R variable items is reassigned by each section, and each vrp call must come right
         ' after its own items line.
-        item = item & "items <- " & tjoinFunc & vbCrLf
+        baseScript = baseScript & "items <- " & tjoinFunc & vbCrLf
         gui = gui & vbCrLf
 
         wform = ""
@@ -441,33 +441,33 @@ Public Class clsDateTimeProc : Inherits clsBase
             wform = "NULL"
         End If
 
-        item = item & "wformat <- " & wform & vbCrLf
+        baseScript = baseScript & "wformat <- " & wform & vbCrLf
 
         gui = gui & "曜日形式=" & SepItemDowComboBox.Text & vbCrLf
 
         If SepItemCheckBox.Checked = True Then
-            item = item & "baseAns <- vrp.RDateProcInfo(col,cformat,items,wformat)" & vbCrLf
-            script = script & item
+            baseScript = baseScript & "baseAns <- vrp.RDateProcInfo(col,cformat,items,wformat)" & vbCrLf
+            script = script & baseScript
         Else
             ' Cleared so the cbind step below sees this section as absent.
-            item = ""
+            baseScript = ""
         End If
 
-        tmpScript = ""
+        periodScript = ""
         gui = gui & "期間計算=" & Convert.ToInt32(PeriodCalcCheckBox.Checked) & vbCrLf
         gui = gui & "終期対象="
         If PeriodTgtColRadioButton.Checked = True Then
-            tmpScript = tmpScript & "tcol <- input[," & quote(PeriodTgtColComboBox.Text) & "]" & vbCrLf
+            periodScript = periodScript & "tcol <- input[," & quote(PeriodTgtColComboBox.Text) & "]" & vbCrLf
             cformat = periodDateFormat
             gui = gui & "列名"
         Else
-            tmpScript = tmpScript & "tcol <- " & quote(PeriodTgtDateTimePicker.Text) & vbCrLf
+            periodScript = periodScript & "tcol <- " & quote(PeriodTgtDateTimePicker.Text) & vbCrLf
             cformat = "%Y年%m月%d日　%H:%M:%S"
             gui = gui & "日付"
         End If
 
         ttgtCol = quote(cformat)
-        tmpScript = tmpScript & "tcformat <- " & ttgtCol & vbCrLf
+        periodScript = periodScript & "tcformat <- " & ttgtCol & vbCrLf
         gui = gui & "," & PeriodTgtColComboBox.Text & "," & cformat & "," & PeriodTgtDateTimePicker.Text & vbCrLf
 
         gui = gui & "計算方向=" & PeriodCalcDirComboBox.SelectedIndex & vbCrLf
@@ -492,14 +492,14 @@ Public Class clsDateTimeProc : Inherits clsBase
             End If
         Next
         joinFunc = joinFunc & ")"
-        tmpScript = tmpScript & "items <- " & joinFunc & vbCrLf
+        periodScript = periodScript & "items <- " & joinFunc & vbCrLf
         gui = gui & vbCrLf
 
         If PeriodCalcCheckBox.Checked = True Then
-            tmpScript = tmpScript & "periodAns <- vrp.RDateProcPeriod(" & inCol & ",items)" & vbCrLf
-            script = script & tmpScript
+            periodScript = periodScript & "periodAns <- vrp.RDateProcPeriod(" & inCol & ",items)" & vbCrLf
+            script = script & periodScript
         Else
-            tmpScript = ""
+            periodScript = ""
         End If
 
 
@@ -551,10 +551,10 @@ Public Class clsDateTimeProc : Inherits clsBase
         ' Results are bound in the fixed order baseAns, periodAns, offsetAns, taking only sections
         ' whose script was kept. checkParameter ensures at least one is present.
         joinFunc = ""
-        If item <> "" Then
+        If baseScript <> "" Then
             joinFunc = "baseAns"
         End If
-        If tmpScript <> "" Then
+        If periodScript <> "" Then
             If joinFunc <> "" Then
                 joinFunc = joinFunc & ","
             End If
@@ -585,11 +585,11 @@ Public Class clsDateTimeProc : Inherits clsBase
 
         Dim timeColOrDate As String
         Dim periodColOrDate As String
-        Dim tmpScript As String
+        Dim periodScript As String
         Dim offsetScript As String
 
         Dim cformat As String
-        Dim item As String
+        Dim baseScript As String
         Dim wformat() As String
         Dim wform As String
 
@@ -616,7 +616,7 @@ Public Class clsDateTimeProc : Inherits clsBase
         ttgtCol = quote(cformat)
         gui = gui & "," & TgtColCombobox.Text & "," & cformat & "," & TgtDateTimePicker.Text & vbCrLf
 
-        item = ""
+        baseScript = ""
         gui = gui & "分解出力=" & Convert.ToInt32(SepItemCheckBox.Checked) & vbCrLf
 
         joinFunc = ""
@@ -647,16 +647,16 @@ Public Class clsDateTimeProc : Inherits clsBase
         gui = gui & "曜日形式=" & SepItemDowComboBox.Text & vbCrLf
 
         If SepItemCheckBox.Checked = True Then
-            item = "baseAns = date_proc_info(" & timeColOrDate & "," & ttgtCol & "," & inCol
+            baseScript = "baseAns = date_proc_info(" & timeColOrDate & "," & ttgtCol & "," & inCol
             ' The weekday format argument is omitted entirely when the combo is disabled.
             If wform <> "" Then
-                item = item & "," & wform
+                baseScript = baseScript & "," & wform
             End If
-            item = item & ");" & vbCrLf
-            script = script & item
+            baseScript = baseScript & ");" & vbCrLf
+            script = script & baseScript
         End If
 
-        tmpScript = ""
+        periodScript = ""
         gui = gui & "期間計算=" & Convert.ToInt32(PeriodCalcCheckBox.Checked) & vbCrLf
         gui = gui & "終期対象="
         If PeriodTgtColRadioButton.Checked = True Then
@@ -699,9 +699,9 @@ Public Class clsDateTimeProc : Inherits clsBase
         gui = gui & vbCrLf
 
         If PeriodCalcCheckBox.Checked = True Then
-            tmpScript = "periodAns = date_proc_period(" & inCol & "," & tgtCol & "," & _
+            periodScript = "periodAns = date_proc_period(" & inCol & "," & tgtCol & "," & _
                 joinFunc & ");" & vbCrLf
-            script = script & tmpScript
+            script = script & periodScript
         End If
 
         offsetScript = ""
@@ -746,10 +746,10 @@ Public Class clsDateTimeProc : Inherits clsBase
         End If
 
         joinFunc = ""
-        If item <> "" Then
+        If baseScript <> "" Then
             joinFunc = "baseAns"
         End If
-        If tmpScript <> "" Then
+        If periodScript <> "" Then
             If joinFunc <> "" Then
                 joinFunc = joinFunc & ","
             End If
