@@ -46,11 +46,11 @@ Public Class clsDateTimeProc : Inherits clsBase
     ''' Each entry is a comma list of seven weekday labels plus an error label, which is 8 elements
     ''' as checkParameter requires. Here the week starts on Monday, numbered 1..7.
     ''' </summary>
-    Private items() As String = {"月,火,水,木,金,土,日,Error", "1,2,3,4,5,6,7,-1", "1月,2火,3水,4木,5金,6土,7日,Error", "Mon,Tue,Wed,Thu,Fri,Sat,Sun,Error"}
+    Private dowFormats() As String = {"月,火,水,木,金,土,日,Error", "1,2,3,4,5,6,7,-1", "1月,2火,3水,4木,5金,6土,7日,Error", "Mon,Tue,Wed,Thu,Fri,Sat,Sun,Error"}
     ''' <summary>
     ''' The R variant starts the week on Sunday, numbered 0..6. The error label stays last.
     ''' </summary>
-    Private Ritems() As String = {"日,月,火,水,木,金,土,Error", "0,1,2,3,4,5,6,-1", "0日,1月,2火,3水,4木,5金,6土,Error", "Sun,Mon,Tue,Wed,Thu,Fri,Sat,Error"}
+    Private RDowFormats() As String = {"日,月,火,水,木,金,土,Error", "0,1,2,3,4,5,6,-1", "0日,1月,2火,3水,4木,5金,6土,Error", "Sun,Mon,Tue,Wed,Thu,Fri,Sat,Error"}
 
     Public Sub New()
 
@@ -126,14 +126,14 @@ Public Class clsDateTimeProc : Inherits clsBase
             SepItemCheckedListBox.Items.Clear()
             SepItemCheckedListBox.Items.AddRange(infoRItems)
             SepItemDowComboBox.Items.Clear()
-            SepItemDowComboBox.Items.AddRange(Ritems)
+            SepItemDowComboBox.Items.AddRange(RDowFormats)
         Else
             dateFormat = defaultDateFormat
             periodDateFormat = defaultDateFormat
             SepItemCheckedListBox.Items.Clear()
             SepItemCheckedListBox.Items.AddRange(infoItems)
             SepItemDowComboBox.Items.Clear()
-            SepItemDowComboBox.Items.AddRange(items)
+            SepItemDowComboBox.Items.AddRange(dowFormats)
         End If
 
         TgtColLabel.Text = "（日付形式＝" & Trim(dateFormat) & "）"
