@@ -310,7 +310,6 @@ ErrorJump:
         Dim colSel As String
         Dim i As Integer
         Dim script As String = ""
-        Dim iRow As Integer          'インデックス
         Dim ResultName As String      '結果データ名称
         Dim result2 As String = ""
 
@@ -409,7 +408,6 @@ ErrorJump:
         Dim HostDBName As String
         Dim ResultName As String
         Dim fNameKey As String
-        Dim condFlag1 As Boolean = False
         Dim sFncName As String = ""
 
         makeScriptFileDB = False
@@ -541,12 +539,10 @@ ErrorJump:
             scriptList.Add(pkgScript & script)
 
         Catch ex As Exception
-            condFlag1 = False
             Exit Function
         End Try
 
-        condFlag1 = True
-        Return condFlag1
+        Return True
     End Function
 
     Public Overrides Function makeScriptFileVAP(ByRef outputTable As Collections.Specialized.OrderedDictionary, _
