@@ -68,12 +68,12 @@ Public Class clsColSelection
 		Dim cell As DataGridViewCell
         Dim nCol As Integer
         Dim colNames() As String
-        Dim colTypeNames() As Short
+        Dim colTypes() As Short
         Dim iRow As Integer
 
         nCol = vmsDataHandling.ActiveDataInfo.DataSheetInfo.nCol
         colNames = vmsDataHandling.ActiveDataInfo.DataSheetInfo.colNames
-        colTypeNames = vmsDataHandling.ActiveDataInfo.DataSheetInfo.colTypes
+        colTypes = vmsDataHandling.ActiveDataInfo.DataSheetInfo.colTypes
 
         colSelGrid.SuspendLayout()
 
@@ -96,7 +96,7 @@ Public Class clsColSelection
             cell.Style.Alignment = DataGridViewContentAlignment.MiddleLeft
 
             cell = colSelGrid.Item(colSelGrid.Columns.Item("ColSel_GridColumnType").Index, colSelGrid.Rows.Count - 1)
-            cell.Value = strColType(colTypeNames(iRow))
+            cell.Value = strColType(colTypes(iRow))
         Next iRow
         ' ResumeLayout(False) does not force an immediate layout pass.
         colSelGrid.ResumeLayout(False)
@@ -311,7 +311,7 @@ ErrorJump:
         Dim i As Integer
         Dim script As String = ""
         Dim ResultName As String      '結果データ名称
-        Dim result2 As String = ""
+        Dim outputScript As String = ""
 
         makeScriptFileBD = False
         Try
@@ -352,10 +352,10 @@ ErrorJump:
             script &= "   result = table(" & colSel & ");" & vbCrLf
             '#End Region
 
-            result2 = "outputFolder1 = " & quote(BigDataProperty.OutputFolder & "\" & ResultName) & "; //" & vbCrLf
+            outputScript = "outputFolder1 = " & quote(BigDataProperty.OutputFolder & "\" & ResultName) & "; //" & vbCrLf
 
             ' 終了条件スクリプト
-            getEndCondScriptBD(ResultName, result2, script)
+            getEndCondScriptBD(ResultName, outputScript, script)
 
             ' ifoJoinDelm also serves as the argument separator in the generated script, here and
             ' in the column lists.
@@ -395,11 +395,11 @@ ErrorJump:
         Dim iRow As Integer          'インデックス
         Dim script As String
         Dim pkgScript As String
-        Dim header As String = ""
+        Dim dsn As String = ""
         Dim TableName As String
         Dim temptable As String
         Dim DB As String = ""
-        Dim HostDB As String = ""
+        Dim pswd As String = ""
         Dim colSelScript As String
         Dim colSel As String
         Dim tableNames As String
@@ -408,7 +408,7 @@ ErrorJump:
         Dim HostDBName As String
         Dim ResultName As String
         Dim fNameKey As String
-        Dim sFncName As String = ""
+        Dim driver As String = ""
 
         makeScriptFileDB = False
         Try
@@ -416,7 +416,7 @@ ErrorJump:
             gui = ""
 
             '#Region "Modelテーブル、Resultテーブル作成""
-            m_dbScript.getDBInfo(header, DB, HostDB, sFncName)
+            m_dbScript.getDBInfo(dsn, DB, pswd, driver)
 
             ' パッケージ
             pkgScript = m_dbScript.getDefScript(False) & "//" & vbCrLf
@@ -464,7 +464,7 @@ ErrorJump:
                 ' Oracle and HANA need the upper-cased name, so tableNames and temptable are
                 ' rebuilt from it to keep the outputTable key consistent. A check query stores its
                 ' rows in result, and the table is dropped only when exactly one row comes back.
-                If sFncName.IndexOf("Oracle") >= 0 Then ' Oracle
+                If driver.IndexOf("Oracle") >= 0 Then ' Oracle
                     TableName = TableName.ToUpper
                     tableNames = HostDBName & "." & TableName
                     temptable = tableNames.Replace(".", "_")
@@ -475,7 +475,7 @@ ErrorJump:
                     DeleteScript = m_dbScript.getDeleteTableScript(TableName, outputDB)
                     script &= "if(nrow(result)==1){" & m_dbScript.getVAPRunScript(DeleteScript, "") & "}" & vbCrLf 'テーブル削除
 
-                ElseIf sFncName.IndexOf("HDB") >= 0 Then ' HANA
+                ElseIf driver.IndexOf("HDB") >= 0 Then ' HANA
                     TableName = TableName.ToUpper
                     tableNames = HostDBName & "." & TableName
                     temptable = tableNames.Replace(".", "_")
