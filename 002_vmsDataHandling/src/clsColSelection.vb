@@ -679,7 +679,7 @@ ErrorJump:
 
                     ' 左Shift+クリックであれば、範囲選択開始
                     If ((Control.ModifierKeys And Keys.Shift) = Keys.Shift) And (col1 = 0) And (row1 >= 0) Then
-                        If ((e.ColumnIndex = 0)) And (e.RowIndex >= 0) Then
+                        If (e.ColumnIndex = 0) And (e.RowIndex >= 0) Then
                             ' 選択開始セルとマウスカーソルのあったセルから範囲を決定
                             colMin = Math.Min(col1, e.ColumnIndex)
                             colMax = Math.Max(col1, e.ColumnIndex)
@@ -703,10 +703,6 @@ ErrorJump:
         End Try
 
     End Sub
-#End Region
-
-#Region "その他"
-
 #End Region
 
 End Class
