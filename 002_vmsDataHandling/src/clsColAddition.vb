@@ -378,7 +378,6 @@ setFinish:
             ' For example, "db.res" becomes "db_res", the name used when dumping the result.
             newTBName = origTBName.Replace(".", "_")
 
-            Dim tmpColName As String = String.Empty
             Dim selName As String = "select " & resultOfCondBD & ".*"
             Dim originalColName As String
             Dim formula As String
