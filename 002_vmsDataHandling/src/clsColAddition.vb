@@ -106,30 +106,30 @@ Public Class clsColAddition
     Public Overrides Function checkParameter() As Boolean
         Dim ret As Boolean = False
         Dim strName As String = ""
-        Dim coldata As String = Nothing
+        Dim changedName As String = Nothing
         ret = False
         strName = resultNameText.Text.Trim
-        ' checkResultName may supply a replacement name through coldata, which is written back
+        ' checkResultName may supply a replacement name through changedName, which is written back
         ' to the text box.
-        If Me.checkResultName(strName, coldata) = False Then
+        If Me.checkResultName(strName, changedName) = False Then
             Return ret
         Else
-            If coldata IsNot Nothing Then
-                resultNameText.Text = coldata
+            If changedName IsNot Nothing Then
+                resultNameText.Text = changedName
             End If
         End If
         Dim chk As Boolean = True
-        Dim Hited1 As Boolean = False
-        Dim Hited2 As Boolean = False
-        Dim bl2, bl3 As Boolean
+        Dim emptyNameFound As Boolean = False
+        Dim emptyFormulaFound As Boolean = False
+        Dim nameEmpty, formulaEmpty As Boolean
         Dim colName As String
         For row As Integer = 0 To colAddGrid.RowCount - 1
-            ' bl2 is True when the name cell is empty and bl3 when the formula cell is empty.
-            ' chk stays True only while no row has both filled.
-            bl2 = True
-            bl3 = True
+            ' nameEmpty is True when the name cell is empty and formulaEmpty when the formula cell
+            ' is empty. chk stays True only while no row has both filled.
+            nameEmpty = True
+            formulaEmpty = True
             If colAddGrid.Item(0, row).Value IsNot Nothing Then
-                bl2 = False
+                nameEmpty = False
                 colName = colAddGrid.Item(0, row).Value.ToString.Trim
                 ' A new column whose name already exists in the active sheet stops the check
                 ' at once, before the other rows are looked at.
@@ -139,19 +139,19 @@ Public Class clsColAddition
                 End If
             End If
             If colAddGrid.Item(1, row).Value IsNot Nothing Then
-                bl3 = False
+                formulaEmpty = False
             End If
 
-            If bl2 And bl3 Then
+            If nameEmpty And formulaEmpty Then
             Else
-                If bl2 = False And bl3 = False Then
+                If nameEmpty = False And formulaEmpty = False Then
                     chk = False
                 Else
-                    If bl2 Then
-                        Hited1 = True
+                    If nameEmpty Then
+                        emptyNameFound = True
                     End If
-                    If bl3 Then
-                        Hited2 = True
+                    If formulaEmpty Then
+                        emptyFormulaFound = True
                     End If
                 End If
             End If
@@ -159,9 +159,9 @@ Public Class clsColAddition
         If chk Then
             MsgBoxExclaModal("列名と計算式を1つ以上記入してください。")
         Else
-            If Hited1 Then
+            If emptyNameFound Then
                 MsgBoxExclaModal("空欄の列名があります。")
-            ElseIf Hited2 Then
+            ElseIf emptyFormulaFound Then
                 MsgBoxExclaModal("空欄の計算式があります。")
             Else
                 ret = True
