@@ -188,20 +188,20 @@ Public Class clsColAddition
                 End If
 
                 Dim leftSide As String = Nothing
-                Dim newStr As String = Nothing
-                getBothSides(rLine, leftSide, newStr, "=")
+                Dim rightSide As String = Nothing
+                getBothSides(rLine, leftSide, rightSide, "=")
                 If leftSide Like "列*" Then
                     ' The value is the column name, the delimiter, then the formula. The
                     ' formula may itself contain the delimiter, so everything after the first
                     ' piece is joined back together.
-                    Dim splitData() As String = Split(newStr, ifoJoinDelm)
+                    Dim splitData() As String = Split(rightSide, ifoJoinDelm)
                     Dim sName As String = splitData(0)
                     splitData(0) = Nothing
-                    Dim critStr As String = String.Join(ifoJoinDelm, splitData)
+                    Dim formula As String = String.Join(ifoJoinDelm, splitData)
                     ' Joining with the emptied first slot leaves a leading delimiter; exactly
                     ' one character is dropped here.
-                    critStr = Microsoft.VisualBasic.Strings.Right(critStr, Len(critStr) - 1)
-                    If containsColumnFormula(critStr) = False Then
+                    formula = Microsoft.VisualBasic.Strings.Right(formula, Len(formula) - 1)
+                    If containsColumnFormula(formula) = False Then
                         GoTo setSkip
                     End If
 
@@ -217,15 +217,15 @@ Public Class clsColAddition
                         Next
                     Loop
                     colAddGrid.Item(0, idx - 1).Value = sName
-                    colAddGrid.Item(1, idx - 1).Value = critStr
+                    colAddGrid.Item(1, idx - 1).Value = formula
                 ElseIf leftSide Like "結果" Then
-                    resultNameText.Text = newStr
+                    resultNameText.Text = rightSide
                 ElseIf leftSide Like "並列実行数" Then
-                    NParallel = CInt(newStr)
+                    NParallel = CInt(rightSide)
                 ElseIf leftSide Like "バイナリ出力" Then
-                    OutputVdtCheck.Checked = CBool(newStr)
+                    OutputVdtCheck.Checked = CBool(rightSide)
                 ElseIf leftSide Like "出力形式" Then
-                    DBTypeCombo.SelectedIndex = CInt(newStr)
+                    DBTypeCombo.SelectedIndex = CInt(rightSide)
                 End If
             Loop
             ' Puts the current cell on the row after the last restored column, or on row 0
