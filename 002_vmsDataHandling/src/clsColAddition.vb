@@ -284,7 +284,7 @@ setFinish:
         Return flag
     End Function
     Public Overrides Function makeScriptFileBD(ByRef outputTable As OrderedDictionary, ByRef scriptList As ArrayList, ByRef gui As String, ByRef msg As String) As Boolean
-        Dim resultStr As String = ""
+        Dim vdtPath As String = ""
         Dim flag As Boolean = False
         Try
             Dim scriptStr As String = ""
@@ -302,7 +302,7 @@ setFinish:
             Dim resultName As String = resultNameText.Text.Trim
             gui = gui & "結果=" & resultName & vbCrLf
 
-            resultStr = m_vmsObj.getOneTempFile & ".vdt"
+            vdtPath = m_vmsObj.getOneTempFile & ".vdt"
 
             ' Condition script lines are added before the column definitions that use table.
             getProCondScriptBD(scriptStr)
@@ -331,10 +331,10 @@ setFinish:
 
             getEndCondScriptBD(resultName, sLine, scriptStr)
 
-            scriptStr = scriptStr & "dump_to_file(" & resultName & ", " & quote(resultStr) & "); //" & vbCrLf
+            scriptStr = scriptStr & "dump_to_file(" & resultName & ", " & quote(vdtPath) & "); //" & vbCrLf
             gui = gui & "並列実行数=" & NParallel.ToString & vbCrLf
             gui = "## " & resultName & vbCrLf & "操作=3" & vbCrLf & gui
-            outputTable.Add(resultName, resultStr)
+            outputTable.Add(resultName, vdtPath)
             scriptList.Add(scriptStr)
 
         Catch ex As Exception
@@ -352,7 +352,7 @@ setFinish:
         Dim constList As String = ""
         Dim dbType As String = ""
         Dim fromTable As String = ""
-        Dim iPath As String
+        Dim vdtPath As String
         Try
             Dim scriptStr As String = ""
             gui = ""
@@ -432,11 +432,11 @@ setFinish:
                 scriptStr = m_dbScript.getSelectTableScript(tableName, selName) & vbCrLf
             End If
             If outputVdt = True Then
-                iPath = m_vmsObj.getOneTempFile & ".vdt"
-                scriptStr = scriptStr & "if(not is.null(" & newTBName & ")){dump_to_file(" & newTBName & ", " & quote(iPath) & ");} //" & vbCrLf
+                vdtPath = m_vmsObj.getOneTempFile & ".vdt"
+                scriptStr = scriptStr & "if(not is.null(" & newTBName & ")){dump_to_file(" & newTBName & ", " & quote(vdtPath) & ");} //" & vbCrLf
                 ' outputTable maps the result name to the dump file, or to "DB" when the
                 ' result stays in the database.
-                outputTable.Add(origTBName, iPath)
+                outputTable.Add(origTBName, vdtPath)
             Else
                 outputTable.Add(origTBName, "DB")
             End If
@@ -456,7 +456,7 @@ setFinish:
         Return flag
     End Function
     Public Overrides Function makeScriptFileVAP(ByRef outputTable As OrderedDictionary, ByRef scriptList As ArrayList, ByRef gui As String, ByRef msg As String) As Boolean
-        Dim resultStr As String = ""
+        Dim vdtPath As String = ""
         Dim flag As Boolean = False
         Try
             Dim scriptStr As String = ""
@@ -465,7 +465,7 @@ setFinish:
             Dim resultName As String = resultNameText.Text.Trim
             gui = gui & "結果=" & resultName & vbCrLf
 
-            resultStr = m_vmsObj.getOneTempFile & ".vdt"
+            vdtPath = m_vmsObj.getOneTempFile & ".vdt"
 
             scriptStr = scriptStr & "table = read_file(" & quote(ActiveDataInfo.DataPath) & ");" & vbCrLf
 
@@ -486,10 +486,10 @@ setFinish:
             Next
 
             scriptStr = scriptStr & resultName & " = cbind(table" & tmpColName & ");" & vbCrLf
-            scriptStr = scriptStr & "dump_to_file(" & resultName & ", " & quote(resultStr) & "); //" & vbCrLf
+            scriptStr = scriptStr & "dump_to_file(" & resultName & ", " & quote(vdtPath) & "); //" & vbCrLf
 
             gui = "## " & resultName & vbCrLf & "操作=3" & vbCrLf & gui
-            outputTable.Add(resultName, resultStr)
+            outputTable.Add(resultName, vdtPath)
             scriptList.Add(scriptStr)
 
         Catch ex As Exception
