@@ -349,14 +349,14 @@ setFinish:
     Public Overrides Function makeScriptFileDB(ByRef outputTable As OrderedDictionary, ByRef scriptList As ArrayList, ByRef gui As String, ByRef msg As String, ByVal outputDB As Integer, ByVal outputVdt As Boolean) As Boolean
         Dim flag As Boolean = False
         Dim dbName As String = ""
-        Dim constList As String = ""
+        Dim pswd As String = ""
         Dim dbType As String = ""
-        Dim fromTable As String = ""
+        Dim uid As String = ""
         Dim vdtPath As String
         Try
             Dim scriptStr As String = ""
             gui = ""
-            m_dbScript.getDBInfo(dbName, fromTable, constList, dbType)
+            m_dbScript.getDBInfo(dbName, uid, pswd, dbType)
             Dim defScript As String
             defScript = m_dbScript.getDefScript(False) & "//" & vbCrLf
             Dim fromTableDBName As String
@@ -366,7 +366,7 @@ setFinish:
             Dim resultOfCondDBName As String
             resultOfCondDBName = getDBName(resultOfCondBD)
             If resultOfCondDBName <> "" Then
-                resultOfCondDBName = fromTable
+                resultOfCondDBName = uid
                 resultOfCondDBName = resultOfCondDBName.ToUpper
             End If
 
@@ -378,7 +378,7 @@ setFinish:
             ' For example, "db.res" becomes "db_res", the name used when dumping the result.
             newTBName = origTBName.Replace(".", "_")
 
-            Dim selName As String = "select " & resultOfCondBD & ".*"
+            Dim selectScript As String = "select " & resultOfCondBD & ".*"
             Dim originalColName As String
             Dim formula As String
             For Row As Integer = 0 To colAddGrid.RowCount - 1
@@ -389,11 +389,11 @@ setFinish:
                 formula = colAddGrid.Item(1, Row).Value.ToString.Trim
                 ' Each formula becomes a parenthesised select expression aliased by the new
                 ' column name, added after all existing columns.
-                selName = selName & ", (" & formula & ") as " & originalColName
+                selectScript = selectScript & ", (" & formula & ") as " & originalColName
                 gui = gui & "列" & (Row + 1).ToString & "=" & originalColName & "," & formula & vbCrLf
             Next
-            selName = selName & " from " & resultOfCondBD
-            Dim createTblScript As String
+            selectScript = selectScript & " from " & resultOfCondBD
+            Dim deleteScript As String
             If outputDB <> DBOutput.outputArrowServer Then
                 ' For Oracle and HDB, the name is upper-cased, the table's existence is
                 ' checked, and it is dropped only when that check returns one row. Other
@@ -403,24 +403,24 @@ setFinish:
                     origTBName = fromTableDBName & "." & tableName
                     newTBName = origTBName.Replace(".", "_")
 
-                    createTblScript = m_dbScript.getConfirmTableScriptForOracle(tableName)
-                    scriptStr = m_dbScript.getVAPRunScript(createTblScript, "result") & vbCrLf
-                    createTblScript = m_dbScript.getDeleteTableScript(tableName, outputDB)
-                    scriptStr = scriptStr & "if(nrow(result)==1){" & m_dbScript.getVAPRunScript(createTblScript, "") & "}" & vbCrLf
+                    deleteScript = m_dbScript.getConfirmTableScriptForOracle(tableName)
+                    scriptStr = m_dbScript.getVAPRunScript(deleteScript, "result") & vbCrLf
+                    deleteScript = m_dbScript.getDeleteTableScript(tableName, outputDB)
+                    scriptStr = scriptStr & "if(nrow(result)==1){" & m_dbScript.getVAPRunScript(deleteScript, "") & "}" & vbCrLf
                 ElseIf dbType.IndexOf("HDB") >= 0 Then
                     tableName = tableName.ToUpper
                     origTBName = fromTableDBName & "." & tableName
                     newTBName = origTBName.Replace(".", "_")
 
-                    createTblScript = m_dbScript.getConfirmTableScriptForHana(tableName)
-                    scriptStr = m_dbScript.getVAPRunScript(createTblScript, "result") & vbCrLf
-                    createTblScript = m_dbScript.getDeleteTableScript(tableName, outputDB)
-                    scriptStr = scriptStr & "if(nrow(result)==1){" & m_dbScript.getVAPRunScript(createTblScript, "") & "}" & vbCrLf
+                    deleteScript = m_dbScript.getConfirmTableScriptForHana(tableName)
+                    scriptStr = m_dbScript.getVAPRunScript(deleteScript, "result") & vbCrLf
+                    deleteScript = m_dbScript.getDeleteTableScript(tableName, outputDB)
+                    scriptStr = scriptStr & "if(nrow(result)==1){" & m_dbScript.getVAPRunScript(deleteScript, "") & "}" & vbCrLf
                 Else
-                    createTblScript = m_dbScript.getDeleteTableScript(tableName, outputDB)
-                    scriptStr = m_dbScript.getVAPRunScript(createTblScript, "") & vbCrLf
+                    deleteScript = m_dbScript.getDeleteTableScript(tableName, outputDB)
+                    scriptStr = m_dbScript.getVAPRunScript(deleteScript, "") & vbCrLf
                 End If
-                scriptStr = scriptStr & m_dbScript.getCreateTableScript(tableName, selName, outputDB, False) & vbCrLf
+                scriptStr = scriptStr & m_dbScript.getCreateTableScript(tableName, selectScript, outputDB, False) & vbCrLf
                 If outputVdt = True Then
                     scriptStr = scriptStr & m_dbScript.getResultVAPRunScript(tableName, newTBName) & vbCrLf
                 End If
@@ -429,7 +429,7 @@ setFinish:
                 ' database name.
                 origTBName = tableName
                 newTBName = tableName
-                scriptStr = m_dbScript.getSelectTableScript(tableName, selName) & vbCrLf
+                scriptStr = m_dbScript.getSelectTableScript(tableName, selectScript) & vbCrLf
             End If
             If outputVdt = True Then
                 vdtPath = m_vmsObj.getOneTempFile & ".vdt"
@@ -580,10 +580,10 @@ setFinish:
             newStr = "input[," & quote(newStr) & "]"
         Else
             Dim dbName As String = ""
-            Dim constList As String = ""
+            Dim pswd As String = ""
             Dim dbType As String = ""
-            Dim fromTable As String = ""
-            m_dbScript.getDBInfo(dbName, fromTable, constList, dbType)
+            Dim uid As String = ""
+            m_dbScript.getDBInfo(dbName, uid, pswd, dbType)
             If dbType.IndexOf("Oracle") >= 0 Or dbType.IndexOf("PostgreSQL") >= 0 Or dbType.IndexOf("HDB") >= 0 Then
                 newStr = quote(newStr)
             End If
