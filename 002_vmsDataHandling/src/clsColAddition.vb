@@ -549,8 +549,8 @@ setFinish:
         End If
     End Sub
     Public Sub ColAddListBox_MouseDoubleClick(ByVal sender As Object, ByVal e As MouseEventArgs) Handles ColAdd_ListBox.MouseDoubleClick
-        Dim dmyStr As String = Nothing
-        Dim seltx As String = Nothing
+        Dim selText As String = Nothing
+        Dim cellText As String = Nothing
         Dim newStr As String = Nothing
         Dim leftStr As String = Nothing
         Dim rightStr As String = Nothing
@@ -595,32 +595,32 @@ setFinish:
                 leftStr = colAddGrid.CurrentCell.Value.ToString
             End If
         Else
-            seltx = currentTextBox.Text
+            cellText = currentTextBox.Text
             If currentTextBox.SelectedText = "" Then
-                dmyStr = Nothing
+                selText = Nothing
             Else
-                dmyStr = currentTextBox.SelectedText
+                selText = currentTextBox.SelectedText
             End If
             ' Splits the text at the caret. For example, "a+b" with the caret at 2 becomes
             ' "a+" and "b", and the reference goes between them.
             idx = currentTextBox.SelectionStart
-            leftStr = Microsoft.VisualBasic.Strings.Left(seltx, idx)
-            rightStr = Microsoft.VisualBasic.Strings.Right(seltx, Len(seltx) - idx)
+            leftStr = Microsoft.VisualBasic.Strings.Left(cellText, idx)
+            rightStr = Microsoft.VisualBasic.Strings.Right(cellText, Len(cellText) - idx)
         End If
 
-        If dmyStr IsNot Nothing Then
+        If selText IsNot Nothing Then
             ' Only the selected span, which starts at the caret, is replaced.
-            seltx = leftStr & newStr & Mid(rightStr, Len(dmyStr) + 1)
+            cellText = leftStr & newStr & Mid(rightStr, Len(selText) + 1)
         Else
-            seltx = leftStr & newStr & rightStr
+            cellText = leftStr & newStr & rightStr
         End If
-        colAddGrid.CurrentCell.Value = seltx
+        colAddGrid.CurrentCell.Value = cellText
 
         colAddGrid.Focus()
         ' Places the caret after an inserted reference, or selects the reference when it
         ' replaced a selection.
         If currentTextBox IsNot Nothing Then
-            If dmyStr = "" Then
+            If selText = "" Then
                 currentTextBox.SelectionStart = idx + Len(newStr)
                 currentTextBox.SelectionLength = 0
             Else
