@@ -106,30 +106,30 @@ Public Class clsColAddition
     Public Overrides Function checkParameter() As Boolean
         Dim ret As Boolean = False
         Dim strName As String = ""
-        Dim coldata As String = Nothing
+        Dim changedName As String = Nothing
         ret = False
         strName = resultNameText.Text.Trim
-        ' checkResultName may supply a replacement name through coldata, which is written back
+        ' checkResultName may supply a replacement name through changedName, which is written back
         ' to the text box.
-        If Me.checkResultName(strName, coldata) = False Then
+        If Me.checkResultName(strName, changedName) = False Then
             Return ret
         Else
-            If coldata IsNot Nothing Then
-                resultNameText.Text = coldata
+            If changedName IsNot Nothing Then
+                resultNameText.Text = changedName
             End If
         End If
         Dim chk As Boolean = True
-        Dim Hited1 As Boolean = False
-        Dim Hited2 As Boolean = False
-        Dim bl2, bl3 As Boolean
+        Dim emptyNameFound As Boolean = False
+        Dim emptyFormulaFound As Boolean = False
+        Dim nameEmpty, formulaEmpty As Boolean
         Dim colName As String
         For row As Integer = 0 To colAddGrid.RowCount - 1
-            ' bl2 is True when the name cell is empty and bl3 when the formula cell is empty.
-            ' chk stays True only while no row has both filled.
-            bl2 = True
-            bl3 = True
+            ' nameEmpty is True when the name cell is empty and formulaEmpty when the formula cell
+            ' is empty. chk stays True only while no row has both filled.
+            nameEmpty = True
+            formulaEmpty = True
             If colAddGrid.Item(0, row).Value IsNot Nothing Then
-                bl2 = False
+                nameEmpty = False
                 colName = colAddGrid.Item(0, row).Value.ToString.Trim
                 ' A new column whose name already exists in the active sheet stops the check
                 ' at once, before the other rows are looked at.
@@ -139,19 +139,19 @@ Public Class clsColAddition
                 End If
             End If
             If colAddGrid.Item(1, row).Value IsNot Nothing Then
-                bl3 = False
+                formulaEmpty = False
             End If
 
-            If bl2 And bl3 Then
+            If nameEmpty And formulaEmpty Then
             Else
-                If bl2 = False And bl3 = False Then
+                If nameEmpty = False And formulaEmpty = False Then
                     chk = False
                 Else
-                    If bl2 Then
-                        Hited1 = True
+                    If nameEmpty Then
+                        emptyNameFound = True
                     End If
-                    If bl3 Then
-                        Hited2 = True
+                    If formulaEmpty Then
+                        emptyFormulaFound = True
                     End If
                 End If
             End If
@@ -159,9 +159,9 @@ Public Class clsColAddition
         If chk Then
             MsgBoxExclaModal("列名と計算式を1つ以上記入してください。")
         Else
-            If Hited1 Then
+            If emptyNameFound Then
                 MsgBoxExclaModal("空欄の列名があります。")
-            ElseIf Hited2 Then
+            ElseIf emptyFormulaFound Then
                 MsgBoxExclaModal("空欄の計算式があります。")
             Else
                 ret = True
@@ -188,20 +188,20 @@ Public Class clsColAddition
                 End If
 
                 Dim leftSide As String = Nothing
-                Dim newStr As String = Nothing
-                getBothSides(rLine, leftSide, newStr, "=")
+                Dim rightSide As String = Nothing
+                getBothSides(rLine, leftSide, rightSide, "=")
                 If leftSide Like "列*" Then
                     ' The value is the column name, the delimiter, then the formula. The
                     ' formula may itself contain the delimiter, so everything after the first
                     ' piece is joined back together.
-                    Dim splitData() As String = Split(newStr, ifoJoinDelm)
+                    Dim splitData() As String = Split(rightSide, ifoJoinDelm)
                     Dim sName As String = splitData(0)
                     splitData(0) = Nothing
-                    Dim critStr As String = String.Join(ifoJoinDelm, splitData)
+                    Dim formula As String = String.Join(ifoJoinDelm, splitData)
                     ' Joining with the emptied first slot leaves a leading delimiter; exactly
                     ' one character is dropped here.
-                    critStr = Microsoft.VisualBasic.Strings.Right(critStr, Len(critStr) - 1)
-                    If containsColumnFormula(critStr) = False Then
+                    formula = Microsoft.VisualBasic.Strings.Right(formula, Len(formula) - 1)
+                    If containsColumnFormula(formula) = False Then
                         GoTo setSkip
                     End If
 
@@ -217,15 +217,15 @@ Public Class clsColAddition
                         Next
                     Loop
                     colAddGrid.Item(0, idx - 1).Value = sName
-                    colAddGrid.Item(1, idx - 1).Value = critStr
+                    colAddGrid.Item(1, idx - 1).Value = formula
                 ElseIf leftSide Like "結果" Then
-                    resultNameText.Text = newStr
+                    resultNameText.Text = rightSide
                 ElseIf leftSide Like "並列実行数" Then
-                    NParallel = CInt(newStr)
+                    NParallel = CInt(rightSide)
                 ElseIf leftSide Like "バイナリ出力" Then
-                    OutputVdtCheck.Checked = CBool(newStr)
+                    OutputVdtCheck.Checked = CBool(rightSide)
                 ElseIf leftSide Like "出力形式" Then
-                    DBTypeCombo.SelectedIndex = CInt(newStr)
+                    DBTypeCombo.SelectedIndex = CInt(rightSide)
                 End If
             Loop
             ' Puts the current cell on the row after the last restored column, or on row 0
@@ -284,7 +284,7 @@ setFinish:
         Return flag
     End Function
     Public Overrides Function makeScriptFileBD(ByRef outputTable As OrderedDictionary, ByRef scriptList As ArrayList, ByRef gui As String, ByRef msg As String) As Boolean
-        Dim resultStr As String = ""
+        Dim vdtPath As String = ""
         Dim flag As Boolean = False
         Try
             Dim scriptStr As String = ""
@@ -302,7 +302,7 @@ setFinish:
             Dim resultName As String = resultNameText.Text.Trim
             gui = gui & "結果=" & resultName & vbCrLf
 
-            resultStr = m_vmsObj.getOneTempFile & ".vdt"
+            vdtPath = m_vmsObj.getOneTempFile & ".vdt"
 
             ' Condition script lines are added before the column definitions that use table.
             getProCondScriptBD(scriptStr)
@@ -331,10 +331,10 @@ setFinish:
 
             getEndCondScriptBD(resultName, sLine, scriptStr)
 
-            scriptStr = scriptStr & "dump_to_file(" & resultName & ", " & quote(resultStr) & "); //" & vbCrLf
+            scriptStr = scriptStr & "dump_to_file(" & resultName & ", " & quote(vdtPath) & "); //" & vbCrLf
             gui = gui & "並列実行数=" & NParallel.ToString & vbCrLf
             gui = "## " & resultName & vbCrLf & "操作=3" & vbCrLf & gui
-            outputTable.Add(resultName, resultStr)
+            outputTable.Add(resultName, vdtPath)
             scriptList.Add(scriptStr)
 
         Catch ex As Exception
@@ -349,14 +349,14 @@ setFinish:
     Public Overrides Function makeScriptFileDB(ByRef outputTable As OrderedDictionary, ByRef scriptList As ArrayList, ByRef gui As String, ByRef msg As String, ByVal outputDB As Integer, ByVal outputVdt As Boolean) As Boolean
         Dim flag As Boolean = False
         Dim dbName As String = ""
-        Dim constList As String = ""
+        Dim pswd As String = ""
         Dim dbType As String = ""
-        Dim fromTable As String = ""
-        Dim iPath As String
+        Dim uid As String = ""
+        Dim vdtPath As String
         Try
             Dim scriptStr As String = ""
             gui = ""
-            m_dbScript.getDBInfo(dbName, fromTable, constList, dbType)
+            m_dbScript.getDBInfo(dbName, uid, pswd, dbType)
             Dim defScript As String
             defScript = m_dbScript.getDefScript(False) & "//" & vbCrLf
             Dim fromTableDBName As String
@@ -366,7 +366,7 @@ setFinish:
             Dim resultOfCondDBName As String
             resultOfCondDBName = getDBName(resultOfCondBD)
             If resultOfCondDBName <> "" Then
-                resultOfCondDBName = fromTable
+                resultOfCondDBName = uid
                 resultOfCondDBName = resultOfCondDBName.ToUpper
             End If
 
@@ -378,8 +378,7 @@ setFinish:
             ' For example, "db.res" becomes "db_res", the name used when dumping the result.
             newTBName = origTBName.Replace(".", "_")
 
-            Dim tmpColName As String = String.Empty
-            Dim selName As String = "select " & resultOfCondBD & ".*"
+            Dim selectScript As String = "select " & resultOfCondBD & ".*"
             Dim originalColName As String
             Dim formula As String
             For Row As Integer = 0 To colAddGrid.RowCount - 1
@@ -390,11 +389,11 @@ setFinish:
                 formula = colAddGrid.Item(1, Row).Value.ToString.Trim
                 ' Each formula becomes a parenthesised select expression aliased by the new
                 ' column name, added after all existing columns.
-                selName = selName & ", (" & formula & ") as " & originalColName
+                selectScript = selectScript & ", (" & formula & ") as " & originalColName
                 gui = gui & "列" & (Row + 1).ToString & "=" & originalColName & "," & formula & vbCrLf
             Next
-            selName = selName & " from " & resultOfCondBD
-            Dim createTblScript As String
+            selectScript = selectScript & " from " & resultOfCondBD
+            Dim deleteScript As String
             If outputDB <> DBOutput.outputArrowServer Then
                 ' For Oracle and HDB, the name is upper-cased, the table's existence is
                 ' checked, and it is dropped only when that check returns one row. Other
@@ -404,24 +403,24 @@ setFinish:
                     origTBName = fromTableDBName & "." & tableName
                     newTBName = origTBName.Replace(".", "_")
 
-                    createTblScript = m_dbScript.getConfirmTableScriptForOracle(tableName)
-                    scriptStr = m_dbScript.getVAPRunScript(createTblScript, "result") & vbCrLf
-                    createTblScript = m_dbScript.getDeleteTableScript(tableName, outputDB)
-                    scriptStr = scriptStr & "if(nrow(result)==1){" & m_dbScript.getVAPRunScript(createTblScript, "") & "}" & vbCrLf
+                    deleteScript = m_dbScript.getConfirmTableScriptForOracle(tableName)
+                    scriptStr = m_dbScript.getVAPRunScript(deleteScript, "result") & vbCrLf
+                    deleteScript = m_dbScript.getDeleteTableScript(tableName, outputDB)
+                    scriptStr = scriptStr & "if(nrow(result)==1){" & m_dbScript.getVAPRunScript(deleteScript, "") & "}" & vbCrLf
                 ElseIf dbType.IndexOf("HDB") >= 0 Then
                     tableName = tableName.ToUpper
                     origTBName = fromTableDBName & "." & tableName
                     newTBName = origTBName.Replace(".", "_")
 
-                    createTblScript = m_dbScript.getConfirmTableScriptForHana(tableName)
-                    scriptStr = m_dbScript.getVAPRunScript(createTblScript, "result") & vbCrLf
-                    createTblScript = m_dbScript.getDeleteTableScript(tableName, outputDB)
-                    scriptStr = scriptStr & "if(nrow(result)==1){" & m_dbScript.getVAPRunScript(createTblScript, "") & "}" & vbCrLf
+                    deleteScript = m_dbScript.getConfirmTableScriptForHana(tableName)
+                    scriptStr = m_dbScript.getVAPRunScript(deleteScript, "result") & vbCrLf
+                    deleteScript = m_dbScript.getDeleteTableScript(tableName, outputDB)
+                    scriptStr = scriptStr & "if(nrow(result)==1){" & m_dbScript.getVAPRunScript(deleteScript, "") & "}" & vbCrLf
                 Else
-                    createTblScript = m_dbScript.getDeleteTableScript(tableName, outputDB)
-                    scriptStr = m_dbScript.getVAPRunScript(createTblScript, "") & vbCrLf
+                    deleteScript = m_dbScript.getDeleteTableScript(tableName, outputDB)
+                    scriptStr = m_dbScript.getVAPRunScript(deleteScript, "") & vbCrLf
                 End If
-                scriptStr = scriptStr & m_dbScript.getCreateTableScript(tableName, selName, outputDB, False) & vbCrLf
+                scriptStr = scriptStr & m_dbScript.getCreateTableScript(tableName, selectScript, outputDB, False) & vbCrLf
                 If outputVdt = True Then
                     scriptStr = scriptStr & m_dbScript.getResultVAPRunScript(tableName, newTBName) & vbCrLf
                 End If
@@ -430,14 +429,14 @@ setFinish:
                 ' database name.
                 origTBName = tableName
                 newTBName = tableName
-                scriptStr = m_dbScript.getSelectTableScript(tableName, selName) & vbCrLf
+                scriptStr = m_dbScript.getSelectTableScript(tableName, selectScript) & vbCrLf
             End If
             If outputVdt = True Then
-                iPath = m_vmsObj.getOneTempFile & ".vdt"
-                scriptStr = scriptStr & "if(not is.null(" & newTBName & ")){dump_to_file(" & newTBName & ", " & quote(iPath) & ");} //" & vbCrLf
+                vdtPath = m_vmsObj.getOneTempFile & ".vdt"
+                scriptStr = scriptStr & "if(not is.null(" & newTBName & ")){dump_to_file(" & newTBName & ", " & quote(vdtPath) & ");} //" & vbCrLf
                 ' outputTable maps the result name to the dump file, or to "DB" when the
                 ' result stays in the database.
-                outputTable.Add(origTBName, iPath)
+                outputTable.Add(origTBName, vdtPath)
             Else
                 outputTable.Add(origTBName, "DB")
             End If
@@ -457,7 +456,7 @@ setFinish:
         Return flag
     End Function
     Public Overrides Function makeScriptFileVAP(ByRef outputTable As OrderedDictionary, ByRef scriptList As ArrayList, ByRef gui As String, ByRef msg As String) As Boolean
-        Dim resultStr As String = ""
+        Dim vdtPath As String = ""
         Dim flag As Boolean = False
         Try
             Dim scriptStr As String = ""
@@ -466,7 +465,7 @@ setFinish:
             Dim resultName As String = resultNameText.Text.Trim
             gui = gui & "結果=" & resultName & vbCrLf
 
-            resultStr = m_vmsObj.getOneTempFile & ".vdt"
+            vdtPath = m_vmsObj.getOneTempFile & ".vdt"
 
             scriptStr = scriptStr & "table = read_file(" & quote(ActiveDataInfo.DataPath) & ");" & vbCrLf
 
@@ -487,10 +486,10 @@ setFinish:
             Next
 
             scriptStr = scriptStr & resultName & " = cbind(table" & tmpColName & ");" & vbCrLf
-            scriptStr = scriptStr & "dump_to_file(" & resultName & ", " & quote(resultStr) & "); //" & vbCrLf
+            scriptStr = scriptStr & "dump_to_file(" & resultName & ", " & quote(vdtPath) & "); //" & vbCrLf
 
             gui = "## " & resultName & vbCrLf & "操作=3" & vbCrLf & gui
-            outputTable.Add(resultName, resultStr)
+            outputTable.Add(resultName, vdtPath)
             scriptList.Add(scriptStr)
 
         Catch ex As Exception
@@ -550,8 +549,8 @@ setFinish:
         End If
     End Sub
     Public Sub ColAddListBox_MouseDoubleClick(ByVal sender As Object, ByVal e As MouseEventArgs) Handles ColAdd_ListBox.MouseDoubleClick
-        Dim dmyStr As String = Nothing
-        Dim seltx As String = Nothing
+        Dim selText As String = Nothing
+        Dim cellText As String = Nothing
         Dim newStr As String = Nothing
         Dim leftStr As String = Nothing
         Dim rightStr As String = Nothing
@@ -581,10 +580,10 @@ setFinish:
             newStr = "input[," & quote(newStr) & "]"
         Else
             Dim dbName As String = ""
-            Dim constList As String = ""
+            Dim pswd As String = ""
             Dim dbType As String = ""
-            Dim fromTable As String = ""
-            m_dbScript.getDBInfo(dbName, fromTable, constList, dbType)
+            Dim uid As String = ""
+            m_dbScript.getDBInfo(dbName, uid, pswd, dbType)
             If dbType.IndexOf("Oracle") >= 0 Or dbType.IndexOf("PostgreSQL") >= 0 Or dbType.IndexOf("HDB") >= 0 Then
                 newStr = quote(newStr)
             End If
@@ -596,32 +595,32 @@ setFinish:
                 leftStr = colAddGrid.CurrentCell.Value.ToString
             End If
         Else
-            seltx = currentTextBox.Text
+            cellText = currentTextBox.Text
             If currentTextBox.SelectedText = "" Then
-                dmyStr = Nothing
+                selText = Nothing
             Else
-                dmyStr = currentTextBox.SelectedText
+                selText = currentTextBox.SelectedText
             End If
             ' Splits the text at the caret. For example, "a+b" with the caret at 2 becomes
             ' "a+" and "b", and the reference goes between them.
             idx = currentTextBox.SelectionStart
-            leftStr = Microsoft.VisualBasic.Strings.Left(seltx, idx)
-            rightStr = Microsoft.VisualBasic.Strings.Right(seltx, Len(seltx) - idx)
+            leftStr = Microsoft.VisualBasic.Strings.Left(cellText, idx)
+            rightStr = Microsoft.VisualBasic.Strings.Right(cellText, Len(cellText) - idx)
         End If
 
-        If dmyStr IsNot Nothing Then
+        If selText IsNot Nothing Then
             ' Only the selected span, which starts at the caret, is replaced.
-            seltx = leftStr & newStr & Mid(rightStr, Len(dmyStr) + 1)
+            cellText = leftStr & newStr & Mid(rightStr, Len(selText) + 1)
         Else
-            seltx = leftStr & newStr & rightStr
+            cellText = leftStr & newStr & rightStr
         End If
-        colAddGrid.CurrentCell.Value = seltx
+        colAddGrid.CurrentCell.Value = cellText
 
         colAddGrid.Focus()
         ' Places the caret after an inserted reference, or selects the reference when it
         ' replaced a selection.
         If currentTextBox IsNot Nothing Then
-            If dmyStr = "" Then
+            If selText = "" Then
                 currentTextBox.SelectionStart = idx + Len(newStr)
                 currentTextBox.SelectionLength = 0
             Else
