@@ -15,14 +15,6 @@ Imports vmsDataHandling.modCommon
 Partial Public Class frmDataHandling
     Inherits System.Windows.Forms.Form
 
-#Region "メンバー変数"
-
-#End Region
-
-#Region "表示速度向上のためのメンバー変数"
-
-#End Region
-
 #Region "共通処理"
 
     ''' <summary>

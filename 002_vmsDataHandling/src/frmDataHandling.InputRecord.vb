@@ -9,14 +9,6 @@ Imports BDMCommon.VAPCommon
 Partial Public Class frmDataHandling
     Inherits System.Windows.Forms.Form
 
-#Region "Member Variables"
-
-#End Region
-#Region "Variables"
-
-#End Region
-#Region "Methods 10"
-
     Private Function getMergedIfoScriptByOne(ByVal script As String, _
                ByRef mergedScript As String) As Boolean
 
@@ -560,7 +552,5 @@ Partial Public Class frmDataHandling
 
         m_vmsObj.printMsgToVMS(msg)
     End Sub
-
-#End Region
 
 End Class
