@@ -242,28 +242,30 @@ Partial Public Class frmDataHandling
 
     Private Function recordInputFile(ByVal tblSelect As Boolean) As Boolean
 
-        Dim nodeRecIcon As Short
+        Dim parentCount As Short
         Dim iconKey As Short
-        Dim addonCode As Short
+        Dim inputCount As Short
         Dim addonCaption As String = ""
         Dim dataPath As String = ""
         Dim dataRName As String = ""
         Dim inputType As DataType
-        Dim catchup As Integer = 0
-        Dim cntAddon As Integer = 0
-        Dim IsIsTableType As Boolean = False
+        Dim i As Integer = 0
+        Dim nameIndex As Integer = 0
+        Dim entryCount As Integer = 0
+        Dim isTableType As Boolean = False
         Dim keyList() As Short = New Short() {}
 
         Dim numOfDBIn As Integer = 0
         Dim serverName As String
         Dim databaseName As String
         Dim UID As String
-        Dim value As Integer
+        Dim captionCount As Integer
+        Dim j As Integer
         Dim caption2Count As Hashtable
         Dim inputDataNames() As String
         Dim nameExisted As String
         Dim name2Key As OrderedDictionary
-        Dim nameCatchup As String = ""
+        Dim parentCaption As String = ""
         Dim inputKey As String
         Dim inputName As String = ""
         Dim inputDataInfo As DataInfo()
@@ -279,20 +281,20 @@ Partial Public Class frmDataHandling
         recordInputFile = False
 
         Try
-            m_vmsObj.getMyParentIconKey(m_myIconKey, nodeRecIcon, keyList)
+            m_vmsObj.getMyParentIconKey(m_myIconKey, parentCount, keyList)
 
             prjFlow = m_vmsObj.getVmsPrjFlow(m_myIconKey)
             ' get dataPath
             ReDim inputDataNames(0)
-            m_vmsObj.getAddonCurrentInfo(m_myIconKey, addonCode, inputDataNames, addonCaption)
-            ' The array is trimmed or extended to exactly addonCode entries.
-            ReDim Preserve inputDataNames(addonCode - 1)
+            m_vmsObj.getAddonCurrentInfo(m_myIconKey, inputCount, inputDataNames, addonCaption)
+            ' The array is trimmed or extended to exactly inputCount entries.
+            ReDim Preserve inputDataNames(inputCount - 1)
 
             caption2Count = New Hashtable
             name2Key = New OrderedDictionary
-            For catchup = 0 To nodeRecIcon - 1 Step 1
-                iconKey = keyList(catchup)
-                nameCatchup = m_vmsObj.getMyCaption(iconKey, True).ToString
+            For i = 0 To parentCount - 1 Step 1
+                iconKey = keyList(i)
+                parentCaption = m_vmsObj.getMyCaption(iconKey, True).ToString
                 dataPath = ""
                 databaseName = ""
                 serverName = ""
@@ -313,7 +315,7 @@ Partial Public Class frmDataHandling
 
                 ' The file is actually run through a script to inspect its content. This is done
                 ' for every parent, so each one costs a temporary script, a CSV and a script run.
-                If IsDBImportData(inputDataNames(catchup), catchup, dataPath, databaseName, serverName, UID) Then
+                If IsDBImportData(inputDataNames(i), i, dataPath, databaseName, serverName, UID) Then
                     numOfDBIn = numOfDBIn + 1
                     If numOfDBIn > 1 Then
                         MsgBoxExclaModal("入力データアイコンは 1 つ以下にしてください。")
@@ -325,22 +327,22 @@ Partial Public Class frmDataHandling
                 End If
 
                 'Start 20091028
-                If caption2Count.Contains(nameCatchup) Then
-                    value = CInt((caption2Count(nameCatchup)))
-                    value = value + 1
-                    caption2Count(nameCatchup) = value
+                If caption2Count.Contains(parentCaption) Then
+                    captionCount = CInt((caption2Count(parentCaption)))
+                    captionCount = captionCount + 1
+                    caption2Count(parentCaption) = captionCount
 
-                    cntAddon = getIndexValueOrderedDictionary(nameCatchup, name2Key)
-                    If cntAddon >= 0 Then
-                        nameExisted = CStr((name2Key.Keys(cntAddon)))
-                        name2Key.RemoveAt(cntAddon)
-                        name2Key.Insert(cntAddon, nameExisted, (nameCatchup + "(1)"))
+                    nameIndex = getIndexValueOrderedDictionary(parentCaption, name2Key)
+                    If nameIndex >= 0 Then
+                        nameExisted = CStr((name2Key.Keys(nameIndex)))
+                        name2Key.RemoveAt(nameIndex)
+                        name2Key.Insert(nameIndex, nameExisted, (parentCaption + "(1)"))
                     End If
-                    name2Key.Add(iconKey.ToString, (nameCatchup & "(" & CStr(value) & ")"))
+                    name2Key.Add(iconKey.ToString, (parentCaption & "(" & CStr(captionCount) & ")"))
                 Else
-                    value = 1
-                    caption2Count.Add(nameCatchup, value)
-                    name2Key.Add(iconKey.ToString, nameCatchup)
+                    captionCount = 1
+                    caption2Count.Add(parentCaption, captionCount)
+                    name2Key.Add(iconKey.ToString, parentCaption)
                 End If
                 'End 20091028
             Next
@@ -367,18 +369,18 @@ Partial Public Class frmDataHandling
 
             If numOfDBIn > 0 Then
                 ' The single database input expands into one entry per selected table, so it takes
-                ' DBTblList.Length slots instead of one. Example: addonCode = 3 with 4 tables
+                ' DBTblList.Length slots instead of one. Example: inputCount = 3 with 4 tables
                 ' gives 3 + 4 - 1 = 6 entries, indexes 0 to 5.
-                ReDim inputDataInfo(addonCode + DBTblList.Length - 1 - 1)
+                ReDim inputDataInfo(inputCount + DBTblList.Length - 1 - 1)
             Else
-                ReDim inputDataInfo(addonCode - 1)
+                ReDim inputDataInfo(inputCount - 1)
             End If
 
             ' dataType
             Dim msg As String = "Rデータは入力として受け付けられません。"
             Dim msg2 As String = "Rデータ以外は入力として受け付けられません。"
-            For catchup = 0 To addonCode - 1 Step 1
-                dataPath = inputDataNames(catchup)
+            For i = 0 To inputCount - 1 Step 1
+                dataPath = inputDataNames(i)
 
                 ' A missing path is treated as a database table.
                 If dataPath Is Nothing Then
@@ -438,8 +440,8 @@ Partial Public Class frmDataHandling
             ' indexOfResult counts entries across all inputs. It indexes inputDataInfo, partInfo
             ' and colResults together, so all three must list results in the same order.
             indexOfResult = 0
-            For catchup = 0 To addonCode - 1 Step 1
-                dataPath = inputDataNames(catchup)
+            For i = 0 To inputCount - 1 Step 1
+                dataPath = inputDataNames(i)
                 If (dataPath) Is Nothing Then
                     inputType = DataType.IsTable
                 ElseIf Not (getTypeFromDataPath(dataPath, inputType)) Then
@@ -447,8 +449,8 @@ Partial Public Class frmDataHandling
                 End If
 
                 If inputType = DataType.IsTable Then
-                    IsIsTableType = True
-                    cntAddon = DBTblList.Length
+                    isTableType = True
+                    entryCount = DBTblList.Length
                 Else
                     dataRName = ""
                     inputKey = ""
@@ -460,23 +462,23 @@ Partial Public Class frmDataHandling
                     If StrComp(dataRName, ifoInputName) <> 0 Then
                         inputName = inputName + "." + dataRName
                     End If
-                    cntAddon = 1
+                    entryCount = 1
                     If inputType = DataType.IsRData Then
                         ' One entry per data frame that realizeRObjByVdt listed for this input's
                         ' object (its RID); the entries of one input come together.
                         Dim rid As Integer
                         isRData(m_vmsObj, dataPath, 0, rid)
-                        cntAddon = 0
-                        Do While indexOfResult + cntAddon < colResults.Length AndAlso colResults(indexOfResult + cntAddon) = rid
-                            cntAddon += 1
+                        entryCount = 0
+                        Do While indexOfResult + entryCount < colResults.Length AndAlso colResults(indexOfResult + entryCount) = rid
+                            entryCount += 1
                         Loop
                     End If
-                    IsIsTableType = False
+                    isTableType = False
                 End If
 
-                For value = 0 To cntAddon - 1 Step 1
-                    If IsIsTableType Then
-                        inputName = DBTblList(value)
+                For j = 0 To entryCount - 1 Step 1
+                    If isTableType Then
+                        inputName = DBTblList(j)
                         ' Each selected table is dumped to its own new temporary .vdt file.
                         dataPath = modCommon.m_vmsObj.getOneTempFile & ".vdt"
                         If Not makeResultVDT(inputName, DBTxtFile, DBScriptFile, dataPath, "DB") Then
@@ -509,7 +511,7 @@ Partial Public Class frmDataHandling
                     name2InputDataInfo.Add(inputName, inputDataInfo(indexOfResult))
                     indexOfResult = indexOfResult + 1
                 Next
-                IsIsTableType = False
+                isTableType = False
             Next
         Catch ex As System.Exception
             Exit Function
