@@ -328,13 +328,13 @@ Partial Public Class frmDataHandling
 
                 'Start 20091028
                 If caption2Count.Contains(parentCaption) Then
-                    captionCount = CInt((caption2Count(parentCaption)))
+                    captionCount = CInt(caption2Count(parentCaption))
                     captionCount = captionCount + 1
                     caption2Count(parentCaption) = captionCount
 
                     nameIndex = getIndexValueOrderedDictionary(parentCaption, name2Key)
                     If nameIndex >= 0 Then
-                        nameExisted = CStr((name2Key.Keys(nameIndex)))
+                        nameExisted = CStr(name2Key.Keys(nameIndex))
                         name2Key.RemoveAt(nameIndex)
                         name2Key.Insert(nameIndex, nameExisted, (parentCaption + "(1)"))
                     End If
@@ -455,7 +455,7 @@ Partial Public Class frmDataHandling
                     dataRName = ""
                     inputKey = ""
                     getKeyNName(dataPath, inputKey, dataRName)
-                    addonCaption = CStr((name2Key(inputKey)))
+                    addonCaption = CStr(name2Key(inputKey))
                     inputName = addonCaption
                     ' The data name is appended only when it differs from the default input name.
                     ' Example: caption "A" with data "out" gives "A.out".

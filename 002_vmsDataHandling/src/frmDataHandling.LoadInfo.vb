@@ -193,7 +193,7 @@ Partial Public Class frmDataHandling
                         End If
 
                         For index2 = 0 To name2InputDataInfo.Count - 1
-                            tmp = (CType(name2InputDataInfo.Item(index2), DataInfo))
+                            tmp = CType(name2InputDataInfo.Item(index2), DataInfo)
 
                             If StrComp(parentDir, tmp.Name) = 0 Then
                                 infoList(dataIdx - 1).ParentDataInfo = tmp
@@ -646,7 +646,7 @@ Partial Public Class frmDataHandling
                         tmpLines = Split(tmpKey, ifoJoinDelm)                'テーブル名取り出し
                         For j = 0 To tmpLines.Length - 1
                             If result2SnG.Contains(tmpLines(j)) Then
-                                bRet = CType(result2SnG.Item(tmpLines(j)), Object)(0)
+                                bRet = result2SnG.Item(tmpLines(j))(0)
                                 tmpStrings = New String() {bRet, sptStr}
                                 result2SnG.Item(tmpLines(j)) = tmpStrings
                             End If

@@ -311,7 +311,7 @@ ExitLabel:
                 output(i) = New DataInfo(rname, True, CType(dcmd.Item(i), String), DataType.IsRData, pwd_obj_name)
                 ' R outputs always claim a vdt unless the copy produced no file.
                 output(i).ExistVdt = True
-                If (System.IO.File.Exists(CType((dcmd.Item(i)), String)) = False) Then
+                If (System.IO.File.Exists(CType(dcmd.Item(i), String)) = False) Then
                     output(i).ExistVdt = False
                 End If
                 output(i).ParentDataInfo = ActiveDataInfo
