@@ -44,8 +44,6 @@ Partial Public Class frmDataHandling
         Dim larray As Integer
         If ActiveDataInfo.Type = DataType.IsTable Or ActiveDataInfo.Type = DataType.IsView Then
 
-            Dim splited() = Split(ActiveDataInfo.Name, ".")
-
             Dim tblList() As String = Nothing
 
             ' If the table list cannot be read, the sub exits before the empty-array fallback

@@ -98,11 +98,6 @@ Partial Public Class frmDataHandling
 
     Private Function getMergedIfoScript(ByRef mergedScript As String) As Boolean
 
-        Dim dataFullName As String = ""
-        Dim deleteScript As String = ""
-        Dim dataRName As String = ""
-        Dim typeName As String = ""
-        Dim inputKey As String = ""
         getMergedIfoScript = False
         Try
             ' Any earlier content of mergedScript is discarded. The order is header, database

@@ -216,8 +216,7 @@ Partial Public Class frmDataHandling
             If (addDisplayGv2(dcmd) = False) Then
                 GoTo ExitLabel
             End If
-            Dim outNode() As TreeNode
-            outNode = m_dataTree.AddNode(output)
+            m_dataTree.AddNode(output)
             ' The last output is shown after the run.
             selectDisplayGv2(output(output.Length - 1).DataPath)
             TargetTableTreeView.ResumeLayout(False)
@@ -322,8 +321,7 @@ ExitLabel:
             If addDisplayGv2(dcmd) = False Then
                 GoTo ExitLabel
             End If
-            Dim outNode() As TreeNode
-            outNode = m_dataTree.AddNode(output)
+            m_dataTree.AddNode(output)
             selectDisplayGv2(output(output.Length - 1).DataPath)
             TargetTableTreeView.ResumeLayout(False)
 

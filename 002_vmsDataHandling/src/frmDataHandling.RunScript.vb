@@ -371,7 +371,6 @@ Partial Public Class frmDataHandling
                 ElseIf line = "" Then
                     addLine = True
                 ElseIf line.IndexOf("( ""vdtFiles"" )") >= 0 Then
-                    Dim tempString As String = line.Substring(0, line.IndexOf("( ""vdtFiles"" )"))
                     replaceLine = "outputFolder = " & quote(outputFolder) & ";" & vbCrLf
                 End If
 
@@ -542,8 +541,7 @@ dump_to_file(result, "<%= resultFile %>" );
         makeResultTxtForR = False
 
         Dim sw As StreamWriter = Nothing
-        Dim tbName As String = "", id As String = "", DSN As String = "", pwd As String = ""
-        Dim colName() As String = New String() {}, colNo() As Integer = New Integer() {}, sqltype() As String = New String() {}
+        Dim colName() As String = New String() {}, colNo() As Integer = New Integer() {}
         Dim nrow As Integer, ncol As Integer
 
         Try
