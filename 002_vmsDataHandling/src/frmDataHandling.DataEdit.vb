@@ -254,16 +254,16 @@ Partial Public Class frmDataHandling
 
             '親結果の更新など
             Dim flowData As Object
-            Dim childeNodeSelected As Short
+            Dim childNodeCount As Short
             Dim nodeList() As Short = New Short() {}
 
             flowData = m_vmsObj.getVmsPrjFlow(m_myIconKey)
 
-            Call flowData.getMyChildrenNodeKey(m_myIconKey, childeNodeSelected, nodeList)
+            Call flowData.getMyChildrenNodeKey(m_myIconKey, childNodeCount, nodeList)
 
-            ' childeNodeSelected is the number of child keys filled into nodeList, and each of
+            ' childNodeCount is the number of child keys filled into nodeList, and each of
             ' those child icons has its result forgotten.
-            For cnt = 0 To childeNodeSelected - 1
+            For cnt = 0 To childNodeCount - 1
 
 
                 Call m_vmsObj.forgetVdmNodeResult(nodeList(cnt))
@@ -336,7 +336,7 @@ Partial Public Class frmDataHandling
         ' exception (no stored entry, an invalid tab number) returns False.
         replayParameter = False
 
-        Dim valiableLeft As String
+        Dim variableLeft As String
         Dim variableRight As String
 
         Dim paramText As String = String.Empty
@@ -369,13 +369,13 @@ Partial Public Class frmDataHandling
                 paramLine = paramSR.ReadLine
                 If paramLine Is Nothing Then Exit Do
 
-                valiableLeft = Nothing
+                variableLeft = Nothing
                 variableRight = Nothing
 
-                Call getBothSides(paramLine, valiableLeft, variableRight, "=")
+                Call getBothSides(paramLine, variableLeft, variableRight, "=")
                 ' The "操作" line carries a 1-based tab number. Without such a line, targetTab stays
                 ' 0.
-                If StrComp(valiableLeft, "操作", CompareMethod.Binary) = 0 Then
+                If StrComp(variableLeft, "操作", CompareMethod.Binary) = 0 Then
                     targetTab = CInt(variableRight)
                     Exit Do
                 End If

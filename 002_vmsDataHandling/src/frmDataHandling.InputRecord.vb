@@ -18,7 +18,7 @@ Partial Public Class frmDataHandling
             Dim lineStr As String
             Dim tmpScript As String = Nothing
             Dim nameR As String = Nothing
-            Dim stringSpace As String = Nothing
+            Dim resName As String = Nothing
             Dim index As Integer
             Dim r As Integer
             Dim q As Integer
@@ -30,7 +30,7 @@ Partial Public Class frmDataHandling
                 If lineStr Is Nothing Then Exit Do
 
                 ' Lines that contain read_file are never copied into the merged script. They only
-                ' set nameR and stringSpace, which the lines after them use to rename input
+                ' set nameR and resName, which the lines after them use to rename input
                 ' references.
                 If InStr(1, lineStr, "read_file") > 0 Then
 
@@ -40,8 +40,8 @@ Partial Public Class frmDataHandling
                     r = InStr(q + 1, lineStr, Chr(34))
                     nameR = Mid(lineStr, q + 1, r - q - 1)
 
-                    index = getNameFromDataPath(nameR, Me.name2InputDataInfo, stringSpace)
-                    If index < 0 Then index = getNameFromDataPath(nameR, Me.name2OutputDataInfo, stringSpace)
+                    index = getNameFromDataPath(nameR, Me.name2InputDataInfo, resName)
+                    If index < 0 Then index = getNameFromDataPath(nameR, Me.name2OutputDataInfo, resName)
                 Else
                     If InStr(1, lineStr, "dump_to_file(") > 0 And InStrRev(lineStr, "//") > 0 Then
                         Continue Do
@@ -58,8 +58,8 @@ Partial Public Class frmDataHandling
                     If InStr(1, lineStr, "def={") > 0 And InStrRev(lineStr, "//") > 0 Then
                         Continue Do
                     End If  'End 20091020
-                    If (nameR IsNot Nothing) And (stringSpace IsNot Nothing) And InStr(lineStr, "as.table") = 0 Then
-                        index = getNameFromDataPath(nameR, Me.name2InputDataInfo, stringSpace)
+                    If (nameR IsNot Nothing) And (resName IsNot Nothing) And InStr(lineStr, "as.table") = 0 Then
+                        index = getNameFromDataPath(nameR, Me.name2InputDataInfo, resName)
                         If index >= 0 Then
                             If name2InputDataInfo.Count > 1 Then
                                 ' Input names are numbered from 1 (index + 1) to match the aliases
@@ -70,9 +70,8 @@ Partial Public Class frmDataHandling
 
                         Else
                             ' Data that is not among the inputs (found among the outputs or not at
-                            ' all) is referred to by the stringSpace name from the last read_file
-                            ' lookup.
-                            lineStr = Replace(lineStr, ifoInputName, stringSpace)
+                            ' all) is referred to by resName from the last read_file lookup.
+                            lineStr = Replace(lineStr, ifoInputName, resName)
                         End If
 
                     End If
