@@ -409,17 +409,16 @@ Partial Public Class frmDataHandling
         Dim createTable As String = Nothing
         Dim sNameR As String = Nothing
 
-        Const deleteStr As String = "createSQL=#begin"
+        Const beginStr As String = "createSQL=#begin"
         Const endStr As String = "#end;"
-        Dim textStr As String
         Dim selectSQL As String
         Dim endIndexOfSelect As Integer
-        Dim leftParanthesis As Integer
+        Dim asSelectPos As Integer
         Dim startIndexOfSelect As Integer
 
         'テーブル、インデックス削除文、作成文生成
         Dim tblName As String
-        Dim tblName_view As String
+        Dim viewQuery As String
         Dim sqlCode As String
 
         'ビューを削除する
@@ -447,25 +446,23 @@ Partial Public Class frmDataHandling
             ' built with 0.
             createTable = createTable.Replace(deleteTableString, deleteViewString)
 
-            textStr = deleteStr
-
             ' InStr is 1-based and Substring is 0-based, so the SELECT text starts one character
             ' past the marker. With the marker at the very start, InStr gives 1, the start index
             ' is 17 and index 16 is skipped. The length stops just before the last "#end;".
-            startIndexOfSelect = InStr(createTable, textStr) + textStr.Length()
+            startIndexOfSelect = InStr(createTable, beginStr) + beginStr.Length()
 
-            endIndexOfSelect = InStrRev(createTable, "#end;")
+            endIndexOfSelect = InStrRev(createTable, endStr)
 
             selectSQL = createTable.Substring(startIndexOfSelect, endIndexOfSelect - startIndexOfSelect - 1)
 
 
             'as以降のselect文を取り出す
-            leftParanthesis = InStr(selectSQL, "as select")
+            asSelectPos = InStr(selectSQL, "as select")
 
             'sql文作成
-            tblName_view = selectSQL.Substring(leftParanthesis + "as".Length())
+            viewQuery = selectSQL.Substring(asSelectPos + "as".Length())
 
-            sqlCode = m_dbScript.getCreateTableScript(getResultName(ActiveDataInfo.Name), tblName_view, 0, True)
+            sqlCode = m_dbScript.getCreateTableScript(getResultName(ActiveDataInfo.Name), viewQuery, 0, True)
 
             createTable = createTable.Replace(selectSQL, sqlCode)
 
