@@ -257,16 +257,16 @@ ExitLabel:
             Const rprefix As String = "vrp"
             ' The R list holding the results is named from the current R id, for example id 3
             ' gives "vrp3". createAncData builds the same name.
-            Dim pwd_obj_name As String = rprefix & CurrRID.ToString
+            Dim rObjName As String = rprefix & CurrRID.ToString
 
             Dim dcmd As OrderedDictionary = New OrderedDictionary()
             Dim sngList As ArrayList = New ArrayList()
-            If (m_activeTab.makeScriptFileRData(pwd_obj_name, dcmd, sngList, outputFile, msg) = False) Then
+            If (m_activeTab.makeScriptFileRData(rObjName, dcmd, sngList, outputFile, msg) = False) Then
                 GoTo ExitLabel
             End If
 
 
-            scriptFile = getRunScript(pwd_obj_name, sngList)
+            scriptFile = getRunScript(rObjName, sngList)
 
             'OverwriteResult
             Dim outputlst() As String = CType(m_activeTab.OverwriteResult, String())
@@ -281,7 +281,7 @@ ExitLabel:
                     Next
                 Next
             End If
-            If RModCommon.runScript(scriptFile, pwd_obj_name, True, False) = False Then
+            If RModCommon.runScript(scriptFile, rObjName, True, False) = False Then
                 GoTo ExitLabel
             End If
 
@@ -307,7 +307,7 @@ ExitLabel:
             Dim rname As String
             For i = 0 To count
                 rname = CType(dcmd.Keys(i), String)
-                output(i) = New DataInfo(rname, True, CType(dcmd.Item(i), String), DataType.IsRData, pwd_obj_name)
+                output(i) = New DataInfo(rname, True, CType(dcmd.Item(i), String), DataType.IsRData, rObjName)
                 ' R outputs always claim a vdt unless the copy produced no file.
                 output(i).ExistVdt = True
                 If (System.IO.File.Exists(CType(dcmd.Item(i), String)) = False) Then

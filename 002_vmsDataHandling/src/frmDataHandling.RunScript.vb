@@ -20,8 +20,8 @@ Partial Public Class frmDataHandling
         Dim end_word As Integer
         Dim file_list() As String = Nothing
         Dim outputFolder As String
-        Dim System_column As String
-        Dim System_table As String
+        Dim viewMarker As String
+        Dim tableMarker As String
         Dim runSQL2form As String = "run_sql_on_db(def, createSQL, ""StopInError"");"
         Dim startChange As Boolean = False, inRead As Boolean = False, inCreateSQL As Boolean = False
         Dim afterRunSQL As Boolean = False
@@ -29,8 +29,8 @@ Partial Public Class frmDataHandling
         Dim prevReadLine As String = Nothing
 
         Dim tblNameRed As String = ""
-        System_column = ""
-        System_table = ""
+        viewMarker = ""
+        tableMarker = ""
         Dim Database As String
         Dim Owner As String
         Dim Pwd As String
@@ -62,8 +62,8 @@ Partial Public Class frmDataHandling
                 ' The first ten characters of the generated TABLE and VIEW scripts serve as
                 ' markers for the createSQL line to rewrite. A shorter script makes Substring
                 ' throw, which returns the original script.
-                System_table = m_dbScript.getCreateTableScript("TABLE", "", 0, True).Substring(0, 10)
-                System_column = m_dbScript.getCreateTableScript("VIEW", "", 1, True).Substring(0, 10)
+                tableMarker = m_dbScript.getCreateTableScript("TABLE", "", 0, True).Substring(0, 10)
+                viewMarker = m_dbScript.getCreateTableScript("VIEW", "", 1, True).Substring(0, 10)
 
                 '2015/03/04:バックアップ時に選択されたテーブルリストを元に
                 '置換スクリプトを作成してリストスクリプトを読み替える
@@ -140,7 +140,7 @@ Partial Public Class frmDataHandling
                             inCreateSQL = True  'createSQL部に入る
                         Else
                             '本文処理
-                            If inCreateSQL And ((line.IndexOf(System_table) >= 0) Or (line.IndexOf(System_column) >= 0)) Then
+                            If inCreateSQL And ((line.IndexOf(tableMarker) >= 0) Or (line.IndexOf(viewMarker) >= 0)) Then
                                 For I = 0 To ScriptReplace.Length - 1
                                     If ScriptReplace(I) <> tblArray(I) Then
                                         line = line.Replace(ScriptReplace(I), tblArray(I))
