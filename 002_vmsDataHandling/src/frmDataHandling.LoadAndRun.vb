@@ -109,13 +109,13 @@ Partial Public Class frmDataHandling
         Dim DataInfo As DataInfo
         Dim ddir As String = BigDataProperty.OutputFolder
         Dim deleteTable As String = ""
-        Dim DBName As String = ""
-        Dim DBServer As String = ""
+        Dim dsn As String = ""
+        Dim uid As String = ""
         Dim DBStr As String = ""
         Dim scriptStr As String = ""
         Dim Tscript As String = ""
-        Dim DBusr As String = ""
-        Dim DBpass As String = ""
+        Dim pswd As String = ""
+        Dim driver As String = ""
         Dim DBhost As String = ""
         Dim needDBCheck As Boolean = False
         Dim RunSuccess As Boolean = False
@@ -129,7 +129,7 @@ Partial Public Class frmDataHandling
                 Return RunSuccess
 
             Else
-                m_dbScript.getDBInfo(DBName, DBServer, DBusr, DBpass)
+                m_dbScript.getDBInfo(dsn, uid, pswd, driver)
 
                 If Not checkInfoMainODBC() Then GoTo errorEnd
 
@@ -163,9 +163,9 @@ Partial Public Class frmDataHandling
 
 
                 If needDBCheck Then
-                    replaceResult2SnGDict(DBpass, DBhost, DBServer.ToUpper())
+                    replaceResult2SnGDict(driver, DBhost, uid.ToUpper())
                     replaceDataInfo2DeleteScriptDict()
-                    replaceName2OutputDataInfoDict(DBpass, DBhost, DBServer.ToUpper())
+                    replaceName2OutputDataInfoDict(driver, DBhost, uid.ToUpper())
                 End If
 
                 ' First pass: visible results that already have a vdt get a result-making
