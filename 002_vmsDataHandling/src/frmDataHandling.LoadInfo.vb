@@ -29,8 +29,8 @@ Partial Public Class frmDataHandling
         Dim sReader As System.IO.StreamReader = Nothing
         Dim line As String
         Dim tmpPosition_Size() As String = New String(3) {}             '位置とサイズ配列
-        Dim bRet As Boolean = True
-        Dim m_val As Object
+        Dim existVdt As Boolean = True
+        Dim prjFlow As Object
 
         ' Every early exit returns False; True is set only after the whole file has been read.
         loadInfoData = False
@@ -44,7 +44,7 @@ Partial Public Class frmDataHandling
 
             '1> データ情報(出力数・入力数)を読み込む
 
-            m_val = m_vmsObj.getVmsPrjFlow(m_myIconKey)
+            prjFlow = m_vmsObj.getVmsPrjFlow(m_myIconKey)
 
             ' A file with no result count still has a one-slot array.
             ReDim infoList(0)
@@ -111,13 +111,13 @@ Partial Public Class frmDataHandling
                     dtSt = Split(fullName, ifoTreeDelm)
                     dataName = dtSt(dtSt.Count - 1)
 
-                    ' A line with only two fields keeps light_Flag and bRet from the previous
+                    ' A line with only two fields keeps light_Flag and existVdt from the previous
                     ' result line; for the first line these are 0 and True. A line with exactly
                     ' three fields throws on the fourth field.
                     If tmpArr.Length > 2 Then
 
                         light_Flag = CInt(tmpArr(2))
-                        bRet = CBool(tmpArr(3))
+                        existVdt = CBool(tmpArr(3))
 
                     End If
 
@@ -128,7 +128,7 @@ Partial Public Class frmDataHandling
                         ' Outside this case the result takes the next original output VDT in file
                         ' order, which advances outCount. Only light results without a VDT skip an
                         ' index, so the saved result order must stay as it is.
-                        If (light_Flag = 2 Or light_Flag = 3) And bRet = False Then
+                        If (light_Flag = 2 Or light_Flag = 3) And existVdt = False Then
 
                             '軽処理の場合、結果がテーブルのdbtファイルならばスクリプトからvdtファイルを作成
                             If existOutputVdt(m_vmsObj) Then
@@ -145,7 +145,7 @@ Partial Public Class frmDataHandling
                             tmpDataPath = m_vmsObj.getOutputVdtFile(outCount)
 
                             '実体のVDTパス取得
-                            tmpDataPath = m_val.getRealVdtPath(tmpDataPath)
+                            tmpDataPath = prjFlow.getRealVdtPath(tmpDataPath)
 
                             '結果vdt最大数に１加算
                             outCount += 1
@@ -155,7 +155,7 @@ Partial Public Class frmDataHandling
                     '結果クラスの生成
                     infoList(dataIdx - 1) = New DataInfo(dataName, O_Flag, tmpDataPath, CType(light_Flag, DataType))
                     infoList(dataIdx - 1).FullName = fullName
-                    infoList(dataIdx - 1).ExistVdt = bRet
+                    infoList(dataIdx - 1).ExistVdt = existVdt
 
                     'データの親子関係
                     index = fullName.LastIndexOf(ifoTreeDelm)
@@ -272,7 +272,7 @@ Partial Public Class frmDataHandling
 
         Dim scriptStr As String
         Dim bSptStart As Boolean
-        Dim vmsRet() As Object
+        Dim scriptPair() As Object
 
         loadInfoSpt = False
 
@@ -348,12 +348,12 @@ Partial Public Class frmDataHandling
 
                     '結果スクリプト数分読み込み
 
-                    vmsRet = New Object() {scriptStr, Nothing}
+                    scriptPair = New Object() {scriptStr, Nothing}
 
                     ' Every name in the group gets the same two-slot array: slot 0 holds the
                     ' script and slot 1 is filled later by loadInfoGUI.
                     For i = 0 To tmpStrings.Length - 1
-                        result2SnG.Item(tmpStrings(i)) = vmsRet
+                        result2SnG.Item(tmpStrings(i)) = scriptPair
                     Next
 
                 ElseIf StrComp(key, "削除数") = 0 Then                    '削除スクリプト数取得
@@ -591,7 +591,7 @@ Partial Public Class frmDataHandling
         Dim sReader As System.IO.StreamReader = Nothing
         Dim line As String
         Dim sptStr As String
-        Dim bRet As String
+        Dim savedScript As String
         Dim tmpKey As String                                            '一時的なキー
         Dim tmpStrings() As String
 
@@ -646,8 +646,8 @@ Partial Public Class frmDataHandling
                         tmpLines = Split(tmpKey, ifoJoinDelm)                'テーブル名取り出し
                         For j = 0 To tmpLines.Length - 1
                             If result2SnG.Contains(tmpLines(j)) Then
-                                bRet = result2SnG.Item(tmpLines(j))(0)
-                                tmpStrings = New String() {bRet, sptStr}
+                                savedScript = result2SnG.Item(tmpLines(j))(0)
+                                tmpStrings = New String() {savedScript, sptStr}
                                 result2SnG.Item(tmpLines(j)) = tmpStrings
                             End If
                         Next
