@@ -543,13 +543,13 @@ Partial Public Class frmDataHandling
 
         Dim TreeNode_IsCheck As Boolean
 
-        ' Restores the colour of the node being left based on its check state: 1 for checked, -1
-        ' for unchecked. AfterSelect then sets the new node to 0.
+        ' Restores the colour of the node being left based on its check state: HealthCheck for
+        ' checked, UnActive for unchecked. AfterSelect then sets the new node to Active.
         TreeNode_IsCheck = m_dataTree.SelectedNode.Checked
         If TreeNode_IsCheck = True Then
-            m_dataTree.SetColorNode(m_dataTree.SelectedNode, 1)
+            m_dataTree.SetColorNode(m_dataTree.SelectedNode, EnumActiveState.HealthCheck)
         Else
-            m_dataTree.SetColorNode(m_dataTree.SelectedNode, -1)
+            m_dataTree.SetColorNode(m_dataTree.SelectedNode, EnumActiveState.UnActive)
         End If
     End Sub
 
@@ -589,7 +589,7 @@ Partial Public Class frmDataHandling
                 NewExeButton.Enabled = True
             End If
 
-            m_dataTree.SetColorNode(m_dataTree.SelectedNode, 0) 'set the Color of select NODE to Black 
+            m_dataTree.SetColorNode(m_dataTree.SelectedNode, EnumActiveState.Active) 'set the Color of select NODE to Black 
 
 
             '起動時
@@ -664,10 +664,10 @@ Partial Public Class frmDataHandling
                 selectDict.Add(name, selectImage(0))
 
                 addDisplayGv2(selectDict)
-                m_dataTree.SetColorNode(selectNode, 1) '黒色
+                m_dataTree.SetColorNode(selectNode, EnumActiveState.HealthCheck) '黒色
             Else '削除する場合
                 deleteDisplayGv2(selectImage)
-                m_dataTree.SetColorNode(selectNode, -1)    '灰色
+                m_dataTree.SetColorNode(selectNode, EnumActiveState.UnActive)    '灰色
             End If
         Catch ex As Exception
 

@@ -128,7 +128,7 @@ Partial Public Class frmDataHandling
                         ' Outside this case the result takes the next original output VDT in file
                         ' order, which advances outCount. Only light results without a VDT skip an
                         ' index, so the saved result order must stay as it is.
-                        If (light_Flag = 2 Or light_Flag = 3) And existVdt = False Then
+                        If (light_Flag = DataType.IsTable Or light_Flag = DataType.IsView) And existVdt = False Then
 
                             '軽処理の場合、結果がテーブルのdbtファイルならばスクリプトからvdtファイルを作成
                             If existOutputVdt(m_vmsObj) Then
