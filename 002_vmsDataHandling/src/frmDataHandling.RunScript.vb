@@ -281,13 +281,11 @@ Partial Public Class frmDataHandling
                 result2SnG(tbFullName)(0) = runScript
                 result2SnG(tbFullName)(1) = vdpScript
             Else
-                Dim scripts As Object
                 Dim scriptArray() As String
                 ReDim scriptArray(1)
                 scriptArray(0) = runScript
                 scriptArray(1) = vdpScript
-                scripts = scriptArray
-                result2SnG.Insert(I, tbName, scripts)
+                result2SnG.Insert(I, tbName, scriptArray)
                 result2SnG.Remove(tbFullName)
             End If
         Next
