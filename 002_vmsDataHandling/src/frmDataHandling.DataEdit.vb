@@ -15,14 +15,6 @@ Imports vmsDataHandling.modCommon
 Partial Public Class frmDataHandling
     Inherits System.Windows.Forms.Form
 
-#Region "メンバー変数"
-
-#End Region
-
-#Region "表示速度向上のためのメンバー変数"
-
-#End Region
-
 #Region "共通処理"
 
     ''' <summary>
@@ -51,8 +43,6 @@ Partial Public Class frmDataHandling
         Dim addList As New System.Collections.ArrayList
         Dim larray As Integer
         If ActiveDataInfo.Type = DataType.IsTable Or ActiveDataInfo.Type = DataType.IsView Then
-
-            Dim splited() = Split(ActiveDataInfo.Name, ".")
 
             Dim tblList() As String = Nothing
 
@@ -264,16 +254,16 @@ Partial Public Class frmDataHandling
 
             '親結果の更新など
             Dim flowData As Object
-            Dim childeNodeSelected As Short
+            Dim childNodeCount As Short
             Dim nodeList() As Short = New Short() {}
 
             flowData = m_vmsObj.getVmsPrjFlow(m_myIconKey)
 
-            Call flowData.getMyChildrenNodeKey(m_myIconKey, childeNodeSelected, nodeList)
+            Call flowData.getMyChildrenNodeKey(m_myIconKey, childNodeCount, nodeList)
 
-            ' childeNodeSelected is the number of child keys filled into nodeList, and each of
+            ' childNodeCount is the number of child keys filled into nodeList, and each of
             ' those child icons has its result forgotten.
-            For cnt = 0 To childeNodeSelected - 1
+            For cnt = 0 To childNodeCount - 1
 
 
                 Call m_vmsObj.forgetVdmNodeResult(nodeList(cnt))
@@ -346,7 +336,7 @@ Partial Public Class frmDataHandling
         ' exception (no stored entry, an invalid tab number) returns False.
         replayParameter = False
 
-        Dim valiableLeft As String
+        Dim variableLeft As String
         Dim variableRight As String
 
         Dim paramText As String = String.Empty
@@ -379,13 +369,13 @@ Partial Public Class frmDataHandling
                 paramLine = paramSR.ReadLine
                 If paramLine Is Nothing Then Exit Do
 
-                valiableLeft = Nothing
+                variableLeft = Nothing
                 variableRight = Nothing
 
-                Call getBothSides(paramLine, valiableLeft, variableRight, "=")
+                Call getBothSides(paramLine, variableLeft, variableRight, "=")
                 ' The "操作" line carries a 1-based tab number. Without such a line, targetTab stays
                 ' 0.
-                If StrComp(valiableLeft, "操作", CompareMethod.Binary) = 0 Then
+                If StrComp(variableLeft, "操作", CompareMethod.Binary) = 0 Then
                     targetTab = CInt(variableRight)
                     Exit Do
                 End If
@@ -419,17 +409,16 @@ Partial Public Class frmDataHandling
         Dim createTable As String = Nothing
         Dim sNameR As String = Nothing
 
-        Const deleteStr As String = "createSQL=#begin"
+        Const beginStr As String = "createSQL=#begin"
         Const endStr As String = "#end;"
-        Dim textStr As String
         Dim selectSQL As String
         Dim endIndexOfSelect As Integer
-        Dim leftParanthesis As Integer
+        Dim asSelectPos As Integer
         Dim startIndexOfSelect As Integer
 
         'テーブル、インデックス削除文、作成文生成
         Dim tblName As String
-        Dim tblName_view As String
+        Dim viewQuery As String
         Dim sqlCode As String
 
         'ビューを削除する
@@ -457,25 +446,23 @@ Partial Public Class frmDataHandling
             ' built with 0.
             createTable = createTable.Replace(deleteTableString, deleteViewString)
 
-            textStr = deleteStr
-
             ' InStr is 1-based and Substring is 0-based, so the SELECT text starts one character
             ' past the marker. With the marker at the very start, InStr gives 1, the start index
             ' is 17 and index 16 is skipped. The length stops just before the last "#end;".
-            startIndexOfSelect = InStr(createTable, textStr) + textStr.Length()
+            startIndexOfSelect = InStr(createTable, beginStr) + beginStr.Length()
 
-            endIndexOfSelect = InStrRev(createTable, "#end;")
+            endIndexOfSelect = InStrRev(createTable, endStr)
 
             selectSQL = createTable.Substring(startIndexOfSelect, endIndexOfSelect - startIndexOfSelect - 1)
 
 
             'as以降のselect文を取り出す
-            leftParanthesis = InStr(selectSQL, "as select")
+            asSelectPos = InStr(selectSQL, "as select")
 
             'sql文作成
-            tblName_view = selectSQL.Substring(leftParanthesis + "as".Length())
+            viewQuery = selectSQL.Substring(asSelectPos + "as".Length())
 
-            sqlCode = m_dbScript.getCreateTableScript(getResultName(ActiveDataInfo.Name), tblName_view, 0, True)
+            sqlCode = m_dbScript.getCreateTableScript(getResultName(ActiveDataInfo.Name), viewQuery, 0, True)
 
             createTable = createTable.Replace(selectSQL, sqlCode)
 

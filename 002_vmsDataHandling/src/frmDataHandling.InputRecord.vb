@@ -9,14 +9,6 @@ Imports BDMCommon.VAPCommon
 Partial Public Class frmDataHandling
     Inherits System.Windows.Forms.Form
 
-#Region "Member Variables"
-
-#End Region
-#Region "Variables"
-
-#End Region
-#Region "Methods 10"
-
     Private Function getMergedIfoScriptByOne(ByVal script As String, _
                ByRef mergedScript As String) As Boolean
 
@@ -26,7 +18,7 @@ Partial Public Class frmDataHandling
             Dim lineStr As String
             Dim tmpScript As String = Nothing
             Dim nameR As String = Nothing
-            Dim stringSpace As String = Nothing
+            Dim resName As String = Nothing
             Dim index As Integer
             Dim r As Integer
             Dim q As Integer
@@ -38,7 +30,7 @@ Partial Public Class frmDataHandling
                 If lineStr Is Nothing Then Exit Do
 
                 ' Lines that contain read_file are never copied into the merged script. They only
-                ' set nameR and stringSpace, which the lines after them use to rename input
+                ' set nameR and resName, which the lines after them use to rename input
                 ' references.
                 If InStr(1, lineStr, "read_file") > 0 Then
 
@@ -48,8 +40,8 @@ Partial Public Class frmDataHandling
                     r = InStr(q + 1, lineStr, Chr(34))
                     nameR = Mid(lineStr, q + 1, r - q - 1)
 
-                    index = getNameFromDataPath(nameR, Me.name2InputDataInfo, stringSpace)
-                    If index < 0 Then index = getNameFromDataPath(nameR, Me.name2OutputDataInfo, stringSpace)
+                    index = getNameFromDataPath(nameR, Me.name2InputDataInfo, resName)
+                    If index < 0 Then index = getNameFromDataPath(nameR, Me.name2OutputDataInfo, resName)
                 Else
                     If InStr(1, lineStr, "dump_to_file(") > 0 And InStrRev(lineStr, "//") > 0 Then
                         Continue Do
@@ -66,8 +58,8 @@ Partial Public Class frmDataHandling
                     If InStr(1, lineStr, "def={") > 0 And InStrRev(lineStr, "//") > 0 Then
                         Continue Do
                     End If  'End 20091020
-                    If (nameR IsNot Nothing) And (stringSpace IsNot Nothing) And InStr(lineStr, "as.table") = 0 Then
-                        index = getNameFromDataPath(nameR, Me.name2InputDataInfo, stringSpace)
+                    If (nameR IsNot Nothing) And (resName IsNot Nothing) And InStr(lineStr, "as.table") = 0 Then
+                        index = getNameFromDataPath(nameR, Me.name2InputDataInfo, resName)
                         If index >= 0 Then
                             If name2InputDataInfo.Count > 1 Then
                                 ' Input names are numbered from 1 (index + 1) to match the aliases
@@ -78,9 +70,8 @@ Partial Public Class frmDataHandling
 
                         Else
                             ' Data that is not among the inputs (found among the outputs or not at
-                            ' all) is referred to by the stringSpace name from the last read_file
-                            ' lookup.
-                            lineStr = Replace(lineStr, ifoInputName, stringSpace)
+                            ' all) is referred to by resName from the last read_file lookup.
+                            lineStr = Replace(lineStr, ifoInputName, resName)
                         End If
 
                     End If
@@ -106,11 +97,6 @@ Partial Public Class frmDataHandling
 
     Private Function getMergedIfoScript(ByRef mergedScript As String) As Boolean
 
-        Dim dataFullName As String = ""
-        Dim deleteScript As String = ""
-        Dim dataRName As String = ""
-        Dim typeName As String = ""
-        Dim inputKey As String = ""
         getMergedIfoScript = False
         Try
             ' Any earlier content of mergedScript is discarded. The order is header, database
@@ -250,28 +236,30 @@ Partial Public Class frmDataHandling
 
     Private Function recordInputFile(ByVal tblSelect As Boolean) As Boolean
 
-        Dim nodeRecIcon As Short
+        Dim parentCount As Short
         Dim iconKey As Short
-        Dim addonCode As Short
+        Dim inputCount As Short
         Dim addonCaption As String = ""
         Dim dataPath As String = ""
         Dim dataRName As String = ""
         Dim inputType As DataType
-        Dim catchup As Integer = 0
-        Dim cntAddon As Integer = 0
-        Dim IsIsTableType As Boolean = False
+        Dim i As Integer = 0
+        Dim nameIndex As Integer = 0
+        Dim entryCount As Integer = 0
+        Dim isTableType As Boolean = False
         Dim keyList() As Short = New Short() {}
 
         Dim numOfDBIn As Integer = 0
         Dim serverName As String
         Dim databaseName As String
         Dim UID As String
-        Dim value As Integer
+        Dim captionCount As Integer
+        Dim j As Integer
         Dim caption2Count As Hashtable
         Dim inputDataNames() As String
         Dim nameExisted As String
         Dim name2Key As OrderedDictionary
-        Dim nameCatchup As String = ""
+        Dim parentCaption As String = ""
         Dim inputKey As String
         Dim inputName As String = ""
         Dim inputDataInfo As DataInfo()
@@ -287,20 +275,20 @@ Partial Public Class frmDataHandling
         recordInputFile = False
 
         Try
-            m_vmsObj.getMyParentIconKey(m_myIconKey, nodeRecIcon, keyList)
+            m_vmsObj.getMyParentIconKey(m_myIconKey, parentCount, keyList)
 
             prjFlow = m_vmsObj.getVmsPrjFlow(m_myIconKey)
             ' get dataPath
             ReDim inputDataNames(0)
-            m_vmsObj.getAddonCurrentInfo(m_myIconKey, addonCode, inputDataNames, addonCaption)
-            ' The array is trimmed or extended to exactly addonCode entries.
-            ReDim Preserve inputDataNames(addonCode - 1)
+            m_vmsObj.getAddonCurrentInfo(m_myIconKey, inputCount, inputDataNames, addonCaption)
+            ' The array is trimmed or extended to exactly inputCount entries.
+            ReDim Preserve inputDataNames(inputCount - 1)
 
             caption2Count = New Hashtable
             name2Key = New OrderedDictionary
-            For catchup = 0 To nodeRecIcon - 1 Step 1
-                iconKey = keyList(catchup)
-                nameCatchup = m_vmsObj.getMyCaption(iconKey, True).ToString
+            For i = 0 To parentCount - 1 Step 1
+                iconKey = keyList(i)
+                parentCaption = m_vmsObj.getMyCaption(iconKey, True).ToString
                 dataPath = ""
                 databaseName = ""
                 serverName = ""
@@ -321,7 +309,7 @@ Partial Public Class frmDataHandling
 
                 ' The file is actually run through a script to inspect its content. This is done
                 ' for every parent, so each one costs a temporary script, a CSV and a script run.
-                If IsDBImportData(inputDataNames(catchup), catchup, dataPath, databaseName, serverName, UID) Then
+                If IsDBImportData(inputDataNames(i), i, dataPath, databaseName, serverName, UID) Then
                     numOfDBIn = numOfDBIn + 1
                     If numOfDBIn > 1 Then
                         MsgBoxExclaModal("入力データアイコンは 1 つ以下にしてください。")
@@ -333,22 +321,22 @@ Partial Public Class frmDataHandling
                 End If
 
                 'Start 20091028
-                If caption2Count.Contains(nameCatchup) Then
-                    value = CInt((caption2Count(nameCatchup)))
-                    value = value + 1
-                    caption2Count(nameCatchup) = value
+                If caption2Count.Contains(parentCaption) Then
+                    captionCount = CInt(caption2Count(parentCaption))
+                    captionCount = captionCount + 1
+                    caption2Count(parentCaption) = captionCount
 
-                    cntAddon = getIndexValueOrderedDictionary(nameCatchup, name2Key)
-                    If cntAddon >= 0 Then
-                        nameExisted = CStr((name2Key.Keys(cntAddon)))
-                        name2Key.RemoveAt(cntAddon)
-                        name2Key.Insert(cntAddon, nameExisted, (nameCatchup + "(1)"))
+                    nameIndex = getIndexValueOrderedDictionary(parentCaption, name2Key)
+                    If nameIndex >= 0 Then
+                        nameExisted = CStr(name2Key.Keys(nameIndex))
+                        name2Key.RemoveAt(nameIndex)
+                        name2Key.Insert(nameIndex, nameExisted, (parentCaption + "(1)"))
                     End If
-                    name2Key.Add(iconKey.ToString, (nameCatchup & "(" & CStr(value) & ")"))
+                    name2Key.Add(iconKey.ToString, (parentCaption & "(" & CStr(captionCount) & ")"))
                 Else
-                    value = 1
-                    caption2Count.Add(nameCatchup, value)
-                    name2Key.Add(iconKey.ToString, nameCatchup)
+                    captionCount = 1
+                    caption2Count.Add(parentCaption, captionCount)
+                    name2Key.Add(iconKey.ToString, parentCaption)
                 End If
                 'End 20091028
             Next
@@ -375,18 +363,18 @@ Partial Public Class frmDataHandling
 
             If numOfDBIn > 0 Then
                 ' The single database input expands into one entry per selected table, so it takes
-                ' DBTblList.Length slots instead of one. Example: addonCode = 3 with 4 tables
+                ' DBTblList.Length slots instead of one. Example: inputCount = 3 with 4 tables
                 ' gives 3 + 4 - 1 = 6 entries, indexes 0 to 5.
-                ReDim inputDataInfo(addonCode + DBTblList.Length - 1 - 1)
+                ReDim inputDataInfo(inputCount + DBTblList.Length - 1 - 1)
             Else
-                ReDim inputDataInfo(addonCode - 1)
+                ReDim inputDataInfo(inputCount - 1)
             End If
 
             ' dataType
             Dim msg As String = "Rデータは入力として受け付けられません。"
             Dim msg2 As String = "Rデータ以外は入力として受け付けられません。"
-            For catchup = 0 To addonCode - 1 Step 1
-                dataPath = inputDataNames(catchup)
+            For i = 0 To inputCount - 1 Step 1
+                dataPath = inputDataNames(i)
 
                 ' A missing path is treated as a database table.
                 If dataPath Is Nothing Then
@@ -446,8 +434,8 @@ Partial Public Class frmDataHandling
             ' indexOfResult counts entries across all inputs. It indexes inputDataInfo, partInfo
             ' and colResults together, so all three must list results in the same order.
             indexOfResult = 0
-            For catchup = 0 To addonCode - 1 Step 1
-                dataPath = inputDataNames(catchup)
+            For i = 0 To inputCount - 1 Step 1
+                dataPath = inputDataNames(i)
                 If (dataPath) Is Nothing Then
                     inputType = DataType.IsTable
                 ElseIf Not (getTypeFromDataPath(dataPath, inputType)) Then
@@ -455,36 +443,36 @@ Partial Public Class frmDataHandling
                 End If
 
                 If inputType = DataType.IsTable Then
-                    IsIsTableType = True
-                    cntAddon = DBTblList.Length
+                    isTableType = True
+                    entryCount = DBTblList.Length
                 Else
                     dataRName = ""
                     inputKey = ""
                     getKeyNName(dataPath, inputKey, dataRName)
-                    addonCaption = CStr((name2Key(inputKey)))
+                    addonCaption = CStr(name2Key(inputKey))
                     inputName = addonCaption
                     ' The data name is appended only when it differs from the default input name.
                     ' Example: caption "A" with data "out" gives "A.out".
                     If StrComp(dataRName, ifoInputName) <> 0 Then
                         inputName = inputName + "." + dataRName
                     End If
-                    cntAddon = 1
+                    entryCount = 1
                     If inputType = DataType.IsRData Then
                         ' One entry per data frame that realizeRObjByVdt listed for this input's
                         ' object (its RID); the entries of one input come together.
                         Dim rid As Integer
                         isRData(m_vmsObj, dataPath, 0, rid)
-                        cntAddon = 0
-                        Do While indexOfResult + cntAddon < colResults.Length AndAlso colResults(indexOfResult + cntAddon) = rid
-                            cntAddon += 1
+                        entryCount = 0
+                        Do While indexOfResult + entryCount < colResults.Length AndAlso colResults(indexOfResult + entryCount) = rid
+                            entryCount += 1
                         Loop
                     End If
-                    IsIsTableType = False
+                    isTableType = False
                 End If
 
-                For value = 0 To cntAddon - 1 Step 1
-                    If IsIsTableType Then
-                        inputName = DBTblList(value)
+                For j = 0 To entryCount - 1 Step 1
+                    If isTableType Then
+                        inputName = DBTblList(j)
                         ' Each selected table is dumped to its own new temporary .vdt file.
                         dataPath = modCommon.m_vmsObj.getOneTempFile & ".vdt"
                         If Not makeResultVDT(inputName, DBTxtFile, DBScriptFile, dataPath, "DB") Then
@@ -517,7 +505,7 @@ Partial Public Class frmDataHandling
                     name2InputDataInfo.Add(inputName, inputDataInfo(indexOfResult))
                     indexOfResult = indexOfResult + 1
                 Next
-                IsIsTableType = False
+                isTableType = False
             Next
         Catch ex As System.Exception
             Exit Function
@@ -560,7 +548,5 @@ Partial Public Class frmDataHandling
 
         m_vmsObj.printMsgToVMS(msg)
     End Sub
-
-#End Region
 
 End Class
