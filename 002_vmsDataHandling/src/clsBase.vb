@@ -244,9 +244,9 @@ Public Class clsBase
   Public Function checkResultName(ByVal name As String, ByRef resultname As String) As Boolean
 
     Dim msg As String = ""
-    Dim strServer As String = ""
+    Dim strUserId As String = ""
     Dim strDB As String = ""
-    Dim strUser As String = ""
+    Dim strPassword As String = ""
     Dim strDBType As String = ""
     Dim name_ As String = name
     Try
@@ -274,7 +274,7 @@ Public Class clsBase
       For Each node In ActiveDataInfo.Node.Nodes
         Table_Derivation.Add(node.Text, node.Name)
       Next
-      m_dbScript.getDBInfo(strDB, strServer, strUser, strDBType)
+      m_dbScript.getDBInfo(strDB, strUserId, strPassword, strDBType)
       ' For Oracle or HDB connections only, matching uses an uppercase copy of the name. The
       ' original spelling is restored before the reserved-word check and is what gets returned.
       If strDB IsNot Nothing Then

@@ -166,7 +166,7 @@ Public Class clsRowSelection
         Dim errMsg As String = ""
         Dim dbName As String = ""
         Dim schName As String = ""
-        Dim userName As String = ""
+        Dim pswd As String = ""
         Dim dbType As String = ""
         Dim i, j As Integer
         Dim dataNames As ArrayList
@@ -217,7 +217,7 @@ Public Class clsRowSelection
             '===========================================================
             '空白と特定の予約語がないかをチェック　データ名チェック
 
-            Call m_dbScript.getDBInfo(dbName, schName, userName, dbType)
+            Call m_dbScript.getDBInfo(dbName, schName, pswd, dbType)
             ' For these database types, names are compared upper-cased.
             If dbName IsNot Nothing Then
                 If dbType.IndexOf("Oracle") >= 0 Then
@@ -411,7 +411,7 @@ Public Class clsRowSelection
 
         Dim dbName As String = ""
         Dim schName As String = ""
-        Dim userName As String = ""
+        Dim pswd As String = ""
         Dim dbType As String = ""
         Dim strTarget As String
 
@@ -441,7 +441,7 @@ Public Class clsRowSelection
             strTarget = dataRowParent.Item("対象").ToString()
             gui += "," + strTarget
 
-            Call m_dbScript.getDBInfo(dbName, schName, userName, dbType)
+            Call m_dbScript.getDBInfo(dbName, schName, pswd, dbType)
             ' Column names are quoted only for these database types.
             If (dbType.IndexOf("Oracle") >= 0) Or (dbType.IndexOf("PostgreSQL") >= 0) Or (dbType.IndexOf("HDB") >= 0) Then
                 colName = quote(colName)
@@ -799,7 +799,7 @@ Public Class clsRowSelection
         Dim strScriptDB As String = ""
         Dim dbName As String = ""
         Dim schName As String = ""
-        Dim userName As String = ""
+        Dim pswd As String = ""
         Dim dbType As String = ""
         Dim outputName As String
         Dim childrenRows As UltraWinDataSource.UltraDataRowsCollection
@@ -809,7 +809,7 @@ Public Class clsRowSelection
         Try
             childrenRows = dataRowParent.GetChildRows(0)
 
-            Call m_dbScript.getDBInfo(dbName, schName, userName, dbType)
+            Call m_dbScript.getDBInfo(dbName, schName, pswd, dbType)
             Dim defScript As String = m_dbScript.getDefScript(False) + "//" + vbCrLf
             Dim confirmName As String
             Dim schemaName As String = getDBName(ActiveDataInfo.Name)

@@ -103,7 +103,7 @@ Partial Public Class frmDataHandling
         Dim temp As String
         Dim info As DataInfo = Nothing
         Dim existBDInput As Boolean = False
-        Dim inDb As String = "", inTable As String = "", inUser As String = "", inPwd As String = ""
+        Dim inDsn As String = "", inUserId As String = "", inPassword As String = "", inDriver As String = ""
 
         outRdbTblNameTemp = ""
         outRdbViwNameTemp = ""
@@ -201,9 +201,9 @@ Partial Public Class frmDataHandling
             '選択DBテーブル名・出力DBテーブル名・出力RDBビュー名
             If DBTblList IsNot Nothing Then
                 ifoMainHeaderTemp &= "選択DBテーブル名=" & Join(DBTblList, ",") & vbCrLf
-                m_dbScript.getDBInfo(inDb, inTable, inUser, inPwd)
+                m_dbScript.getDBInfo(inDsn, inUserId, inPassword, inDriver)
                 ifoMainHeaderTemp &= "ODBC=" & _
-                                        inDb & "," & inTable & "," & inUser & "," & inPwd & vbCrLf
+                                        inDsn & "," & inUserId & "," & inPassword & "," & inDriver & vbCrLf
                 ifoMainHeaderTemp &= "出力DBテーブル名=" & outRdbTblNameTemp & vbCrLf
                 ifoMainHeaderTemp &= "出力DBビュー名=" & outRdbViwNameTemp & vbCrLf
             End If

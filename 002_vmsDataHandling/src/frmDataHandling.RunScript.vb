@@ -25,7 +25,7 @@ Partial Public Class frmDataHandling
         Dim runSQL2form As String = "run_sql_on_db(def, createSQL, ""StopInError"");"
         Dim startChange As Boolean = False, inRead As Boolean = False, inCreateSQL As Boolean = False
         Dim afterRunSQL As Boolean = False
-        Dim infoDBName As String, folderDBName As String
+        Dim driver As String, folderDBName As String
         Dim prevReadLine As String = Nothing
 
         Dim tblNameRed As String = ""
@@ -47,14 +47,14 @@ Partial Public Class frmDataHandling
         Database = ""
         Owner = ""
         Pwd = ""
-        infoDBName = ""
+        driver = ""
         ReDim ScriptReplace(0)
         ReDim tblArray(0)
 
         Try
             '書き込み用にDB接続情報を取得しておきます
             '2015/03/04:バックアップ時に接続情報が削除されるようになったため
-            m_dbScript.getDBInfo(Database, Owner, Pwd, infoDBName)
+            m_dbScript.getDBInfo(Database, Owner, Pwd, driver)
 
             modCommon.m_vmsObj.readInfoMsg("選択DBテーブル名", tblNameRed)
             If tblNameRed <> "" Then
@@ -491,7 +491,7 @@ dump_to_file(result, "<%= resultFile %>" );
         makeResultTxtForDB = False
 
         Dim sw As StreamWriter = Nothing
-        Dim tbName As String = "", id As String = "", DSN As String = "", pwd As String = ""
+        Dim driver As String = "", id As String = "", DSN As String = "", pwd As String = ""
         Dim colName() As String = New String(0) {}, colNo() As Short = New Short(0) {}, sqltype() As String = New String(0) {}
         Dim nrow As Integer, ncol As Integer
 
@@ -500,7 +500,7 @@ dump_to_file(result, "<%= resultFile %>" );
 
             sw.WriteLine("parameter,value")
 
-            m_dbScript.getDBInfo(DSN, id, pwd, tbName)
+            m_dbScript.getDBInfo(DSN, id, pwd, driver)
 
             sw.WriteLine("id," & id)
             sw.WriteLine("password," & pwd)
